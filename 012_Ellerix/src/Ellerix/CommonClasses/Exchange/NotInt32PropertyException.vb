@@ -1,0 +1,22 @@
+Imports System.Runtime.Serialization
+
+Namespace Ellerix.CommonClasses.Exchange
+<Serializable()> Public Class NotInt32PropertyException
+    Inherits Exception
+    Public Sub New()
+    End Sub
+    Public Sub New(ByVal message As String)
+        MyBase.New(message)
+    End Sub
+    Public Sub New(ByVal message As String, ByVal innerException As Exception)
+        MyBase.New(message, innerException)
+    End Sub
+    ''' <summary>
+    ''' Needed for the Serializable attribute to work: deserialization invokes this constructor to
+    ''' restore the exception.
+    ''' </summary>
+    Protected Sub New(ByVal info As SerializationInfo, ByVal context As StreamingContext)
+        MyBase.New(info, context)
+    End Sub
+End Class
+End Namespace

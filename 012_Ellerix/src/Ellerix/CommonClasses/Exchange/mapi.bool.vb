@@ -1,0 +1,402 @@
+Namespace Ellerix.CommonClasses.Exchange
+
+    ''' <summary>
+    ''' Each value is a MAPI property tag: the high 16 bits are the property ID and the low 16 bits
+    ''' are the type, 0x000B (PT_BOOLEAN) for every member here. For example, 131083 = 0x0002000B,
+    ''' which is ID 0x0002 and type 0x000B. Masking a value with &amp;HFFFF therefore always gives
+    ''' 11, and shifting it right by 16 gives the ID. The underlying type is Long because some tags
+    ''' exceed Int32.MaxValue.
+    ''' </summary>
+    Public Enum BooleanTags As Long
+        PR_ADATP3_DEFAULT = 1038483467
+        PR_ALTERNATE_RECIPIENT_ALLOWED = 131083
+        PR_ASSOCIATED = 1739194379 '67AA000Bh
+        PR_ATTACH_X400_XP = 2094727179
+        ''' <summary>
+        ''' 2147418123 = 0x7FFF000B, which is just under Int32.MaxValue (2147483647). This is the
+        ''' largest member that still fits in an Integer.
+        ''' </summary>
+        PR_ATTACHMENT_CONTACTPHOTO = 2147418123
+        PR_ATTACHMENT_HIDDEN = 2147352587
+        PR_ATTR_HIDDEN = 284426251 '10f4000bh
+        PR_ATTR_READONLY = 284557323 '10f6000bh
+        PR_ATTR_SYSTEM = 284491787 '10f5000bh
+        PR_AUTO_ADD_NEW_SUBS = 1709506571
+        PR_AUTO_FORWARDED = 327691 '0005000bh
+        PR_BEING_DELETED = 1728184331
+        PR_BILATERAL_DEFAULT = 1038745611
+        PR_CFG_ENABLE_DOWNLOAD = 1713438731
+        PR_CFG_ENABLE_UPLOAD = 1713373195
+        PR_CFG_GAL_ONLY = 1713700875
+        ''' <summary>
+        ''' PR_STORE_OFFLINE has the same value, 1714552843. Enum.GetName and ToString return only
+        ''' one of the two names, so code must not rely on getting this name back from the number.
+        ''' </summary>
+        PR_CFG_LAN_EXTERNAL_DELIVERY = 1714552843
+        PR_CFG_LAN_HEADERS = 1714421771
+        PR_CFG_LAN_LOCAL_AB = 1714487307
+        PR_CFG_LOCAL_HEADER = 1719664651
+        PR_CFG_NETBIOS_NTFY = 1713569803
+        PR_CFG_RAS_EXTERNAL_DELIVERY = 1715011595
+        PR_CFG_RAS_HEADERS = 1715470347
+        PR_CFG_RAS_INIT_ON_START = 1715601419
+        PR_CFG_RAS_LOCAL_AB = 1715535883
+        PR_CFG_RAS_TERM_ON_EXIT = 1715798027
+        PR_CFG_RAS_TERM_ON_HDRS = 1715666955
+        PR_CFG_RAS_TERM_ON_XFER = 1715732491
+        PR_CFG_REMEMBER = 1711669259
+        PR_CFG_SESSION_LOG = 1711538187
+        PR_CI_NOTIFICATION_ENABLED = 240975883
+        PR_CI_SEARCH_ENABLED = 240910347
+        PR_CONTENT_RETURN_REQUESTED = 655371
+        PR_CONV_PROHIBITED_DEFAULT = 1039073291
+        PR_CONVERSION_INDICATION = 1879048203
+        PR_CONVERSION_PROHIBITED = 973275147
+        PR_CONVERSION_WITH_LOSS_PROHIBITED = 851979
+        PR_CORRELATE = 235667467 '0E0C000Bh
+        PR_DAM_BACK_PATCHED = 1715929099
+        PR_DECLINE_CONFLICTING_MEETING_REQUESTS = 1752104971
+        PR_DECLINE_RECURRING_MEETING_REQUESTS = 1752039435
+        PR_DEFAULT_PROFILE = 1023672331
+        PR_DEFAULT_STORE = 872415243
+        PR_DELEGATED_BY_RULE = 1071841291
+        PR_DELETE_AFTER_SUBMIT = 234946571 '0E01000Bh
+        PR_DESIGN_IN_PROGRESS = 1071906827
+        PR_DISABLE_FULL_FIDELITY = 284295179
+        PR_DISABLE_PERUSER_READ = 1724186635
+        PR_DISC_VAL = 4849675 '4A000Bh
+        PR_DISCLOSE_RECIPIENTS = 973340683
+        PR_DISCLOSURE_OF_RECIPIENTS = 1179659
+        PR_DISCRETE_VALUES = 235798539
+        PR_DL_EXPANSION_PROHIBITED = 1310731
+        PR_DMS_ENABLED = 1716715531
+        PR_DMS_MESSAGE = 1716781067
+        ''' <summary>
+        ''' From here the PR_EMS_AB_ values are above Int32.MaxValue. For example, 2173108235 =
+        ''' 0x8187000B. CInt on such a member throws OverflowException. A 32-bit API sees the same
+        ''' bit pattern as the negative Integer -2121859061 (2173108235 - 4294967296).
+        ''' </summary>
+        PR_EMS_AB_ANONYMOUS_ACCESS = 2173108235
+        PR_EMS_AB_AUTOREPLY = 2148204555
+        PR_EMS_AB_CAN_PRESERVE_DNS = 2153775115
+        PR_EMS_AB_CLIENT_ACCESS_ENABLED = 2351169547
+        PR_EMS_AB_CLOCK_ALERT_REPAIR = 2153906187
+        PR_EMS_AB_CLOCK_WARNING_REPAIR = 2154037259
+        PR_EMS_AB_CONNECTION_TYPE = 2175991819
+        PR_EMS_AB_DEFAULT_MESSAGE_FORMAT = 2352414731
+        PR_EMS_AB_DELEGATE_USER = 2353594379
+        PR_EMS_AB_DELIVER_AND_REDIRECT = 2154627083
+        PR_EMS_AB_DISABLE_DEFERRED_COMMIT = 2351104011
+        PR_EMS_AB_DISPLAY_NAME_OVERRIDE = 2147549195
+        PR_EMS_AB_DXA_ADMIN_COPY = 2155347979
+        PR_EMS_AB_DXA_ADMIN_FORWARD = 2155413515
+        PR_EMS_AB_DXA_APPEND_REQCN = 2155544587
+        PR_EMS_AB_DXA_EXPORT_NOW = 2155937803
+        PR_EMS_AB_DXA_IMPORT_NOW = 2156265483
+        PR_EMS_AB_DXA_PREV_EXPORT_NATIVE_ONLY = 2156789771
+        PR_EMS_AB_ENABLE_COMPATIBILITY = 2352087051
+        PR_EMS_AB_ENABLED = 2350972939
+        PR_EMS_AB_ENABLED_PROTOCOL_CFG = 2175270923
+        PR_EMS_AB_ENCRYPT = 2158166027
+        PR_EMS_AB_EXPAND_DLS_LOCALLY = 2158231563
+        PR_EMS_AB_EXPORT_CUSTOM_RECIPIENTS = 2158362635
+        PR_EMS_AB_EXTENDED_CHARS_ALLOWED = 2158428171
+        PR_EMS_AB_FILTER_LOCAL_ADDRESSES = 2158821387
+        PR_EMS_AB_HIDE_DL_MEMBERSHIP = 2159542283
+        PR_EMS_AB_HIDE_FROM_ADDRESS_BOOK = 2159607819
+        PR_EMS_AB_HTTP_PUB_GAL = 2174418955
+        PR_EMS_AB_INBOUND_ACCEPT_ALL = 2350907403
+        PR_EMS_AB_INBOUND_NEWSFEED_TYPE = 2350841867
+        PR_EMS_AB_IS_DELETED = 2160066571
+        PR_EMS_AB_IS_SINGLE_VALUED = 2160132107
+        PR_EMS_AB_LIST_PUBLIC_FOLDERS = 2354053131
+        PR_EMS_AB_LOCAL_INITIAL_TURN = 2160590859
+        PR_EMS_AB_MAINTAIN_AUTOREPLY_HISTORY = 2160853003
+        PR_EMS_AB_MDB_USE_DEFAULTS = 2161377291
+        PR_EMS_AB_MESSAGE_TRACKING_ENABLED = 2161442827
+        PR_EMS_AB_MODERATED = 2175533067
+        PR_EMS_AB_MONITOR_CLOCK = 2161508363
+        PR_EMS_AB_MONITOR_SERVERS = 2161573899
+        PR_EMS_AB_MONITOR_SERVICES = 2161639435
+        PR_EMS_AB_NNTP_DISTRIBUTIONS_FLAG = 2175008779
+        PR_EMS_AB_OOF_REPLY_TO_ORIGINATOR = 2164195339
+        PR_EMS_AB_OUTBOUND_HOST_TYPE = 2175795211
+        PR_EMS_AB_OVERRIDE_NNTP_CONTENT_FORMAT = 2177237003
+        PR_EMS_AB_PRESERVE_INTERNET_CONTENT = 2351038475
+        PR_EMS_AB_PROXY_GENERATION_ENABLED = 2175860747
+        PR_EMS_AB_REPORT_TO_ORIGINATOR = 2166358027
+        PR_EMS_AB_REPORT_TO_OWNER = 2166423563
+        PR_EMS_AB_REQUIRE_SSL = 2351235083
+        PR_EMS_AB_RETURN_EXACT_MSG_SIZE = 2354184203
+        PR_EMS_AB_SEND_EMAIL_MESSAGE = 2352021515
+        PR_EMS_AB_SEND_TNEF = 2173763595
+        PR_EMS_AB_SUPPORT_SMIME_SIGNATURES = 2353528843
+        PR_EMS_AB_TRANSPORT_EXPEDITED_DATA = 2169372683
+        PR_EMS_AB_TWO_WAY_ALTERNATE_FACILITY = 2169569291
+        PR_EMS_AB_USE_SERVER_VALUES = 2172518411
+        PR_EMS_AB_USE_SITE_VALUES = 2172846091
+        PR_EMS_AB_X25_LEASED_OR_SWITCHED = 2170421259
+        PR_FORCE_CLIENT_REFRESH = 1705050123
+        PR_FORM_HIDDEN = 856096779
+        PR_FROM_I_HAVE = 1073676299
+        PR_GENERATE_EXCHANGE_VIEWS = 921239563
+        PR_HAS_ATTACH_FROM_IMAIL = 1717174283
+        PR_HAS_DAMS = 1072300043
+        PR_HAS_MODERATOR_RULES = 1715404811
+        PR_HAS_NAMED_PROPERTIES = 1716125707
+        PR_HAS_RULES = 1715077131
+        PR_HASATTACH = 236650507 '0E1B000Bh
+        PR_IMPLICIT_CONVERSION_PROHIBITED = 1441803
+        PR_IN_CONFLICT = 1718353931
+        ''' <summary>
+        ''' PR_MSG_IN_OST shares this value, so either name parses to 1728315403 and a reverse
+        ''' lookup can yield either.
+        ''' </summary>
+        PR_IN_OST = 1728315403
+        PR_IN_TRANSIT = 1712848907
+        PR_INCOMPLETE_COPY = 3473419
+        PR_INTERNET_MDNS = 1722089483
+        PR_IPM_RETURN_REQUESTED = 201457675
+        PR_IS_NEWSGROUP = 1721171979
+        PR_IS_NEWSGROUP_ANCHOR = 1721106443
+        PR_ITEM_LEVEL_ACL = 1025769483
+        PR_KEEP_CLEARPROPS = 1037828107
+        PR_LOCK_PERSISTENT = 939982859
+        PR_MAIL_PERMISSION = 973996043
+        PR_MESSAGE_CC_ME = 5767179 '0058000Bh
+        PR_MESSAGE_PROCESSED = 1709703179
+        PR_MESSAGE_RECIP_ME = 5832715 '0059000Bh
+        PR_MESSAGE_TO_ME = 5701643 '0057000Bh
+        PR_MM_USE_ADATP3 = 1880358923
+        PR_MM_USE_BILATERAL = 1880489995
+        PR_MSG_FOLDER_TEMPLATE_RES_4 = 1729298443
+        PR_MSG_FOLDER_TEMPLATE_RES_5 = 1729363979
+        PR_MSG_FOLDER_TEMPLATE_RES_6 = 1729429515
+        PR_MSG_IN_OST = 1728315403
+        PR_MSP_SIGN_DEFAULT = 1038549003
+        PR_NEW_SUBS_GET_AUTO_ADD = 1709572107
+        PR_NON_RECEIPT_NOTIFICATION_REQUESTED = 201719819
+        PR_NON_WIN32_ACL = 1025703947
+        PR_NOT_822_RENDERABLE = 1733492747
+        PR_OFFLINE_RETRIEVE_ALL_REMOTE_MAIL = 1730740235
+        PR_OOF_STATE = 1713176587
+        PR_ORIGINATOR_DELIVERY_REPORT_REQUESTED = 2293771 '23000B
+        PR_ORIGINATOR_NON_DELIVERY_REPORT_REQUESTED = 201850891
+        PR_OST_VALIDATED = 2080571403
+        PR_OUTLOOK_AUTOARCHIVE_DELETE_EXPIRED_MESSAGES = 52559883
+        PR_OUTLOOK_AUTOARCHIVE_DO_AUTO_ARCHIVE = 52428811
+        PR_OUTLOOK_AUTOARCHIVE_INCLUDE_DONT_AGE_ME = 54263819
+        PR_OUTLOOK_AUTOARCHIVE_PROMPT_FOR_AUTO_ARCHIVE = 52494347
+        PR_OUTLOOK_GENERAL_AUTO_NAME_CHECK = 53608459
+        PR_OUTLOOK_GENERAL_COMMA_ADDRESS_SEPARATOR = 55574539
+        PR_OUTLOOK_GENERAL_CONFIRM_ON_DELETE = 17891339
+        PR_OUTLOOK_GENERAL_EMPTY_WASTEBASKET = 18153483
+        PR_OUTLOOK_GENERAL_REMOVE_SCHEDULE_PLUS = 54788107
+        PR_OUTLOOK_GENERAL_SELECT_ENTIRE_WORD = 18350091
+        PR_OUTLOOK_GENERAL_USE_SCHEDULE_PLUS = 53149707
+        PR_OUTLOOK_MAIL_ARRIVES_CHANGE_POINTER_ON_NEW_MAIL = 37683211
+        PR_OUTLOOK_MAIL_ARRIVES_NOTIFY_WITH_DIALOG_ON_NEW_MAIL = 37748747
+        PR_OUTLOOK_MAIL_ARRIVES_PLAY_SOUND_WHEN_NEW_MAIL = 37617675
+        PR_OUTLOOK_SENDING_ADD_SIG_TO_NEW_MESSAGE = 54001675
+        PR_OUTLOOK_SENDING_ADD_SIG_TO_REPLY_MESSAGE = 54067211
+        PR_OUTLOOK_SENDING_CLOSE_ORIGINAL_MESSAGE = 20054027
+        PR_OUTLOOK_SENDING_GEN_DELIVERY_RECEIPT = 21757963
+        PR_OUTLOOK_SENDING_GEN_READ_RECEIPT = 21037067
+        PR_OUTLOOK_SENDING_INCLUDE_ORG_MESSAGE = 19922955
+        PR_OUTLOOK_SENDING_INDENT_ORG_MESSAGE = 19988491
+        PR_OUTLOOK_SENDING_MARK_MY_COMMENTS_WITH = 51970059
+        PR_OUTLOOK_SENDING_SAVE_FORWARDS = 33882123
+        PR_OUTLOOK_SENDING_SAVE_REPLIES = 34078731
+        PR_OUTLOOK_SENDING_SAVE_SENT_MAIL = 21102603
+        PR_OUTLOOK_SENDING_SHOW_BCC = 21692427
+        PR_OUTLOOK_SENDING_SHOWFROM = 21823499
+        PR_P772_DEFAULT = 1037172747
+        PR_PF_DISALLOW_MDB_WIDE_EXPIRY = 1730347019
+        PR_PF_PLATINUM_HOME_MDB = 1730019339
+        PR_PF_PROXY_REQUIRED = 1730084875
+        PR_PHYSICAL_DELIVERY_BUREAU_FAX_DELIVERY = 201981963
+        PR_PHYSICAL_FORWARDING_ADDRESS_REQUESTED = 202244107
+        PR_PHYSICAL_FORWARDING_PROHIBITED = 202309643
+        PR_POST_REPLY_DENIED = 272564235
+        PR_PREPROCESS = 237109259
+        PR_PREVENT_MSG_CREATE = 1710489611
+        PR_PROCESS_MEETING_REQUESTS = 1751973899
+        PR_PROCESSED = 1896480779
+        PR_PROOF_OF_DELIVERY_REQUESTED = 202506251
+        PR_PROOF_OF_SUBMISSION_REQUESTED = 2621451 '28000B
+        ''' <summary>
+        ''' PR_WIZARD_NO_PAB_PAGE shares this value, 1728118795. Compare numerically rather than by
+        ''' name.
+        ''' </summary>
+        PR_PST_REMEMBER_PW = 1728118795
+        PR_PUBLISH_IN_ADDRESS_BOOK = 1072037899
+        PR_READ = 241762315
+        PR_READ_RECEIPT_REQUESTED = 2686987
+        PR_RECIPIENT_REASSIGNMENT_PROHIBITED = 2818059 '2B000Bh
+        PR_REMOTE_VALIDATE_OK = 1041039371
+        PR_REPLY_REQUESTED = 202833931
+        PR_RESPONSE_REQUESTED = 6488075 '63000Bh
+        PR_RESPONSIBILITY = 235864075
+        PR_RETURNED_IPM = 3342347 '0033000Bh
+        PR_RTF_IN_SYNC = 236912651 '0E1F000Bh
+        PR_SECURE_IN_SITE = 1721630731
+        PR_SECURE_ORIGINATION = 1071972363
+        PR_SELECTABLE = 906559499
+        PR_SEND_NATIVE_BODY = 1714880523
+        PR_SEND_RICH_INFO = 977272843 '3A40000Bh
+        ''' <summary>
+        ''' PR_TEMP_SEND_RICH_INFO shares this value, 1711865867.
+        ''' </summary>
+        PR_SEND_RICH_INFO_ONLY = 1711865867
+        PR_SHOW_PROPERTIES = 1039138827
+        PR_SOFT_DELETES = 1075904523
+        PR_STORE_OFFLINE = 1714552843
+        PR_STORE_SLOWLINK = 2081030155
+        PR_SUBFOLDER = 1728577547
+        PR_SUBFOLDERS = 906625035
+        PR_SYNCEVENT_FIRED = 1716453387
+        PR_TEMP_SEND_RICH_INFO = 1711865867
+        PR_TRANSFER_ENABLED = 1714028555
+        PR_URL_COMP_NAME_SET = 241303563
+        PR_USE_MFI_FOR_SMTP = 1039466507
+        PR_WIZARD_NO_PAB_PAGE = 1728118795
+        PR_WIZARD_NO_PST_PAGE = 1728053259
+        PR_X400_DEFERRED_DELIVERY_CANCEL = 1040777227
+
+        ''' <summary>
+        ''' The ptag block reuses many PR_ values under other names. Converting a number back to a
+        ''' name can return a PR_ name where a ptag name was written, or the reverse. Storage and
+        ''' comparison should use the numeric value.
+        ''' </summary>
+        ptagAlternateRecipientAllowed = 131083 'PR_ALTERNATE_RECIPIENT_ALLOWED
+        ptagAssociated = 1739194379 'PR_ASSOCIATED = 67AA000Bh
+        ptagAttrHidden = 284426251 'PR_ATTR_HIDDEN = 10f4000bh
+        ptagAttrReadonly = 284557323 'PR_ATTR_READONLY = 10f6000bh
+        ptagAttrSystem = 284491787 'PR_ATTR_SYSTEM = 10f5000bh
+        ptagAutoForwarded = 327691 'PR_AUTO_FORWARDED = 0005000bh
+        ''' <summary>
+        ''' ptagConvTopicOffSync and ptagLocalDeliveryDone also equal 1735524363. Three names map to
+        ''' one tag, so a name read back from this value is ambiguous.
+        ''' </summary>
+        ptagAutoReply = 1735524363
+        ptagCiNotificationEnabled = 240975883 'PR_CI_NOTIFICATION_ENABLED
+        ptagCiSearchEnabled = 240910347 'PR_CI_SEARCH_ENABLED
+        ptagClientIsOwner = 1706229771
+        ptagContentReturnRequested = 655371 'PR_CONTENT_RETURN_REQUESTED
+        ptagConversionWithLossProhibited = 851979 'PR_CONVERSION_WITH_LOSS_PROHIBITED
+        ptagConvTopicOffSync = 1735524363
+        ptagDamBackPatched = 1715929099 'PR_DAM_BACK_PATCHED
+        ptagDeleteAfterSubmit = 234946571 'PR_DELETE_AFTER_SUBMIT = 0E01000Bh
+        ptagDeliveryReportRequested = 2293771 'PR_ORIGINATOR_DELIVERY_REPORT_REQUESTED = 23000B
+        ptagDesignInProgress = 1071906827 'PR_DESIGN_IN_PROGRESS
+        ptagDisableFullFidelity = 284295179
+        ptagDisablePerUserRead = 1724186635
+        ptagDisclosureOfRecipients = 1179659 'PR_DISCLOSURE_OF_RECIPIENTS
+        ptagDiscreteValues = 235798539
+        ptagDLExpansionProhibited = 1310731 'PR_DL_EXPANSION_PROHIBITED
+        ptagForceClientRefresh = 1705050123
+        ptagFromIHave = 1073676299
+        ''' <summary>
+        ''' ptagIsExtendedRule has the same value, 1738145803.
+        ''' </summary>
+        ptagGWFolder = 1738145803
+        ptagHasAttach = 236650507 'PR_HASATTACH = 0E1B000Bh
+        ptagHasAttachFromImail = 1717174283
+        ptagHasDAMs = 1072300043 'PR_HAS_DAMS
+        ptagHasModeratorRules = 1715404811
+        ptagHasNamedProperties = 1716125707 'PR_HAS_NAMED_PROPERTIES 
+        ptagHasRules = 1715077131
+        ptagImplicitConversionProhibited = 1441803 'PR_IMPLICIT_CONVERSION_PROHIBITED
+        ptagInConflict = 1718353931
+        ptagIncrSyncProgressMode = 1081344011
+        ptagIncrSyncProgressPerMsg = 1081409547
+        ptagInternetMdns = 1722089483 'PR_INTERNET_MDNS
+        ptagInternetNoSender = 1081081867
+        ptagInTransitState = 1712848907
+        ptagIPMFolder = 1738211339
+        ptagIsDeleted = 1746468875
+        ptagIsExtendedRule = 1738145803
+        ptagIsNewsgroup = 1721171979
+        ptagIsNewsgroupAnchor = 1721106443
+        ptagItemLevelACL = 1025769483
+        ptagLISNewMail = 1707409419
+        ptagLISSubfolders = 1694498827
+        ptagLocalDeliveryDone = 1735524363
+        ''' <summary>
+        ''' ptagOkToDelete and ptagTemporary share 1735196683 with this name.
+        ''' </summary>
+        ptagLocalized = 1735196683
+        ptagMailboxInCreation = 1745551371
+        ptagMessageCcMe = 5767179 'PR_MESSAGE_CC_ME
+        ptagMessageProcessed = 1709703179 'PR_MESSAGE_PROCESSED
+        ptagMessageRecipMe = 5832715 'PR_MESSAGE_RECIP_ME
+        ptagMessageToMe = 5701643 'PR_MESSAGE_TO_ME
+        ptagMsgFolderDummy = 1728839691
+        ''' <summary>
+        ''' ptagNoLocalDelivery, ptagSoftDeleted and ptagXrefComplete all equal 1735393291.
+        ''' Enum.Parse accepts any of the four names, but ToString yields only one.
+        ''' </summary>
+        ptagMsgFolderTemplateRes13 = 1735393291
+        ptagMsgFolderTemplateRes4 = 1729298443 'PR_MSG_FOLDER_TEMPLATE_RES_4
+        ptagMsgFolderTemplateRes5 = 1729363979 'PR_MSG_FOLDER_TEMPLATE_RES_5
+        ptagMsgFolderTemplateRes6 = 1729429515 'PR_MSG_FOLDER_TEMPLATE_RES_6
+        ptagNamedPropIdFree = 1743912971
+        ptagNoLocalDelivery = 1735393291
+        ptagNonDeliveryReportRequested = 201850891 'PR_ORIGINATOR_NON_DELIVERY_REPORT_REQUESTED
+        ''' <summary>
+        ''' This is the same value as ptagNonReceiptNotificationRequested. Both spellings parse to
+        ''' 201719819.
+        ''' </summary>
+        ptagNonReceiptNotificationReq = 201719819
+        ptagNonReceiptNotificationRequested = 201719819 'PR_NON_RECEIPT_NOTIFICATION_REQUESTED
+        ptagNonWin32ACL = 1025703947 'PR_NON_WIN32_ACL
+        ptagNot822Renderable = 1733492747 'PR_NOT_822_RENDERABLE
+        ptagOkToDelete = 1735196683
+        ptagOOFState = 1713176587 'PR_OOF_STATE
+        ptagPFDisallowMdbWideExpiry = 1730347019
+        ptagPFPlatinumHomeMdb = 1730019339
+        ptagPFProxyRequired = 1730084875
+        ptagPhysicalDeliveryBureauFaxDelivery = 201981963 'PR_PHYSICAL_DELIVERY_BUREAU_FAX_DELIVERY
+        ptagPhysicalForwardingAddressRequested = 202244107 'PR_PHYSICAL_FORWARDING_ADDRESS_REQUESTED
+        ptagPhysicalForwardingProhibited = 202309643
+        ptagPreventMsgCreate = 1710489611
+        ptagProofOfDeliveryRequested = 202506251 'PR_PROOF_OF_DELIVERY_REQUESTED
+        ptagProofOfSubmissionRequested = 2621451 'PR_PROOF_OF_SUBMISSION_REQUESTED = 28000B
+        ptagPublishInAddressBook = 1072037899 'PR_PUBLISH_IN_ADDRESS_BOOK
+        ptagRcvdBySet = 1739456523
+        ptagRcvdRepresentingSet = 1739522059
+        ptagRead = 241762315 'PR_READ
+        ptagReadReceiptRequested = 2686987 'PR_READ_RECEIPT_REQUESTED
+        ptagRecipientReassignmentProhibited = 2818059 'PR_RECIPIENT_REASSIGNMENT_PROHIBITED
+        ptagReplyRequested = 202833931 'PR_REPLY_REQUESTED
+        ptagRequiresRefResolve = 1733361675
+        ptagResponsibility = 235864075 'PR_RESPONSIBILITY
+        ptagReturnRequested = 201457675 'PR_IPM_RETURN_REQUESTED
+        ptagRTFInSync = 236912651 'PR_RTF_IN_SYNC = 000E1F000Bh 
+        ptagSecureInSite = 1721630731
+        ptagSecureOrigination = 1071972363
+        ptagSendRichInfo = 977272843 '3A40000Bh
+        ptagSharedReceiptHandling = 1739390987
+        ptagShowJournaledBCC = 245366795
+        ptagSoftDeleted = 1735393291
+        ptagStoreSlowLink = 2081030155
+        ptagSubfolder = 1728577547
+        ptagSubfolderEntriesAdded = 1744044043
+        ptagSubFolders = 906625035 'PR_SUBFOLDERS
+        ptagSyncEventFired = 1716453387 'PR_SYNCEVENT_FIRED
+        ptagTemporary = 1735196683
+        ptagTransferEnabled = 1714028555 'PR_TRANSFER_ENABLED
+        ''' <summary>
+        ''' This equals ptagMsgFolderTemplateRes4 and PR_MSG_FOLDER_TEMPLATE_RES_4 (1729298443).
+        ''' </summary>
+        ptagUnModified = 1729298443
+        ptagURLCompNameMungable = 241565707
+        ptagURLCompNameSet = 241303563
+        ''' <summary>
+        ''' This equals PR_ASSOCIATED and ptagAssociated (1739194379, 0x67AA000B).
+        ''' </summary>
+        ptagViewSearchFolder = 1739194379
+        ptagXrefComplete = 1735393291
+    End Enum
+
+End Namespace
