@@ -1,0 +1,18 @@
+' Stand-in for ComponentFactory.Krypton.Toolkit.KryptonBorderEdge: a thin line between controls.
+Namespace ComponentFactory.Krypton.Toolkit
+
+    Public Class KryptonBorderEdge
+        Inherits Control
+
+        Public Sub New()
+            BackColor = SystemColors.ControlDark
+            StateCommon = New PaletteState(Me)
+            Size = New Size(50, 1)
+        End Sub
+
+        Public ReadOnly Property StateCommon As PaletteState
+        Public Property PaletteMode As PaletteMode
+        Public Overrides Property AutoSize As Boolean
+    End Class
+
+End Namespace

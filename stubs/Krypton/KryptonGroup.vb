@@ -1,0 +1,31 @@
+' Stand-in for ComponentFactory.Krypton.Toolkit.KryptonGroup: a bordered group whose panel holds
+' its controls.
+Namespace ComponentFactory.Krypton.Toolkit
+
+    Public Class KryptonGroup
+        Inherits Panel
+        Implements ISupportInitialize
+
+        Public Sub New()
+            Panel = New KryptonPanel With {.Dock = DockStyle.Fill}
+            StateCommon = New PaletteState(Panel)
+            StateNormal = New PaletteState(Panel)
+            BorderStyle = BorderStyle.FixedSingle
+            Controls.Add(Panel)
+        End Sub
+
+        Public ReadOnly Property Panel As KryptonPanel
+        Public ReadOnly Property StateCommon As PaletteState
+        Public ReadOnly Property StateNormal As PaletteState
+        Public Property PaletteMode As PaletteMode
+        Public Property GroupBackStyle As PaletteBackStyle
+        Public Property GroupBorderStyle As PaletteBorderStyle
+
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
+    End Class
+
+End Namespace
