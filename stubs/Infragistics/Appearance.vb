@@ -114,12 +114,52 @@ Namespace Infragistics.Win
 
     ''' <summary>Font settings of an appearance.</summary>
     Public Class FontData
+        Private _bold, _italic, _underline, _strikeout As DefaultableBoolean
+
+        Friend Event Changed As EventHandler
+
         Public Property Name As String
         Public Property SizeInPoints As Single
+
         Public Property Bold As DefaultableBoolean
+            Get
+                Return _bold
+            End Get
+            Set(ByVal value As DefaultableBoolean)
+                _bold = value
+                RaiseEvent Changed(Me, EventArgs.Empty)
+            End Set
+        End Property
+
         Public Property Italic As DefaultableBoolean
+            Get
+                Return _italic
+            End Get
+            Set(ByVal value As DefaultableBoolean)
+                _italic = value
+                RaiseEvent Changed(Me, EventArgs.Empty)
+            End Set
+        End Property
+
         Public Property Underline As DefaultableBoolean
+            Get
+                Return _underline
+            End Get
+            Set(ByVal value As DefaultableBoolean)
+                _underline = value
+                RaiseEvent Changed(Me, EventArgs.Empty)
+            End Set
+        End Property
+
         Public Property Strikeout As DefaultableBoolean
+            Get
+                Return _strikeout
+            End Get
+            Set(ByVal value As DefaultableBoolean)
+                _strikeout = value
+                RaiseEvent Changed(Me, EventArgs.Empty)
+            End Set
+        End Property
 
         Public Property BoldAsString As String
             Get
@@ -161,8 +201,14 @@ Namespace Infragistics.Win
     End Class
 
     Public Class Appearance
+        Private _backColor, _foreColor As Color
+        Private _image As Object
+        Private WithEvents _fontData As New FontData
+
+        ''' <summary>Raised when a setting that a control shows changes.</summary>
+        Friend Event Changed As EventHandler
+
         Public Property AlphaLevel As Short
-        Public Property BackColor As Color
         Public Property BackColor2 As Color
         Public Property BackColorAlpha As Alpha
         Public Property BackGradientStyle As GradientStyle
@@ -171,10 +217,7 @@ Namespace Infragistics.Win
         Public Property BorderColor2 As Color
         Public Property BorderColor3DBase As Color
         Public Property Cursor As Cursor
-        Public ReadOnly Property FontData As New FontData
-        Public Property ForeColor As Color
         Public Property ForegroundAlpha As Alpha
-        Public Property Image As Object
         Public Property ImageAlpha As Alpha
         Public Property ImageBackground As Image
         Public Property ImageBackgroundAlpha As Alpha
@@ -186,6 +229,46 @@ Namespace Infragistics.Win
         Public Property TextVAlign As VAlign
         Public Property TextTrimming As TextTrimming
         Public Property ThemedElementAlpha As Alpha
+
+        Public Property BackColor As Color
+            Get
+                Return _backColor
+            End Get
+            Set(ByVal value As Color)
+                _backColor = value
+                RaiseEvent Changed(Me, EventArgs.Empty)
+            End Set
+        End Property
+
+        Public Property ForeColor As Color
+            Get
+                Return _foreColor
+            End Get
+            Set(ByVal value As Color)
+                _foreColor = value
+                RaiseEvent Changed(Me, EventArgs.Empty)
+            End Set
+        End Property
+
+        Public Property Image As Object
+            Get
+                Return _image
+            End Get
+            Set(ByVal value As Object)
+                _image = value
+                RaiseEvent Changed(Me, EventArgs.Empty)
+            End Set
+        End Property
+
+        Public ReadOnly Property FontData As FontData
+            Get
+                Return _fontData
+            End Get
+        End Property
+
+        Private Sub FontDataChanged(ByVal sender As Object, ByVal e As EventArgs) Handles _fontData.Changed
+            RaiseEvent Changed(Me, EventArgs.Empty)
+        End Sub
 
         Public Property TextHAlignAsString As String
             Get
@@ -211,19 +294,27 @@ Namespace Infragistics.Win
             For Each p In GetType(Appearance).GetProperties()
                 If p.CanWrite Then p.SetValue(Me, p.GetValue(blank, Nothing), Nothing)
             Next
-            _FontData = New FontData
+            _fontData = New FontData
+            RaiseEvent Changed(Me, EventArgs.Empty)
         End Sub
 
-        ''' <summary>Gives the control the colours, font and image that are set.</summary>
-        Friend Sub ApplyTo(ByVal target As Control)
+        ''' <summary>Shows the appearance on the control now, and again whenever it changes.</summary>
+        Friend Sub Attach(ByVal target As Control)
+            ApplyTo(target, False)
+            AddHandler Changed, Sub() ApplyTo(target, True)
+        End Sub
+
+        ''' <summary>Gives the control the colours, font and image that are set. Empty colours are
+        ''' given too when includeEmpty is set, which brings back the control's own.</summary>
+        Friend Sub ApplyTo(ByVal target As Control, ByVal includeEmpty As Boolean)
             If target Is Nothing Then Return
-            If Not BackColor.IsEmpty Then
+            If includeEmpty OrElse Not BackColor.IsEmpty Then
                 Try
                     target.BackColor = BackColor
                 Catch ex As ArgumentException ' a control that takes no transparent colour keeps its own
                 End Try
             End If
-            If Not ForeColor.IsEmpty Then target.ForeColor = ForeColor
+            If includeEmpty OrElse Not ForeColor.IsEmpty Then target.ForeColor = ForeColor
             If Cursor IsNot Nothing Then target.Cursor = Cursor
             Dim f As Font = FontData.ToFont(target.Font)
             If f IsNot target.Font Then target.Font = f
@@ -232,16 +323,20 @@ Namespace Infragistics.Win
                 If img IsNot Nothing Then CType(target, Label).Image = img
                 CType(target, Label).TextAlign = ContentAlignment(CType(target, Label).TextAlign)
             ElseIf TypeOf target Is ButtonBase Then
-                If img IsNot Nothing Then CType(target, ButtonBase).Image = img : CType(target, ButtonBase).ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
+                If img IsNot Nothing Then
+                    CType(target, ButtonBase).Image = img
+                    CType(target, ButtonBase).TextImageRelation = TextImageRelation.ImageBeforeText
+                End If
                 CType(target, ButtonBase).TextAlign = ContentAlignment(CType(target, ButtonBase).TextAlign)
             End If
         End Sub
 
-        ''' <summary>The text alignment set here, over the one given where a direction is left at its default.</summary>
+        ''' <summary>The text alignment set here, over the given one in a direction left at its default.</summary>
         Friend Function ContentAlignment(ByVal current As System.Drawing.ContentAlignment) As System.Drawing.ContentAlignment
             If TextHAlign = HAlign.Default AndAlso TextVAlign = VAlign.Default Then Return current
-            Dim col As Integer = Math.Log(CInt(current), 2) Mod 4   ' 0 left, 1 centre, 2 right
-            Dim row As Integer = Math.Log(CInt(current), 2) \ 4     ' 0 top, 1 middle, 2 bottom
+            Dim bit As Integer = CInt(Math.Log(CInt(current), 2))
+            Dim col As Integer = bit Mod 4   ' 0 left, 1 centre, 2 right
+            Dim row As Integer = bit \ 4     ' 0 top, 1 middle, 2 bottom
             If TextHAlign <> HAlign.Default Then col = CInt(TextHAlign) - 1
             If TextVAlign <> VAlign.Default Then row = CInt(TextVAlign) - 1
             Return CType(1 << (row * 4 + col), System.Drawing.ContentAlignment)

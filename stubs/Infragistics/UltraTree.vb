@@ -338,7 +338,7 @@ Namespace Infragistics.Win.UltraWinTree
             End Get
             Set(ByVal value As Appearance)
                 _appearance = value
-                value.ApplyTo(Me)
+                value.Attach(Me)
             End Set
         End Property
 
