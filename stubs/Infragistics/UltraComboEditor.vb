@@ -66,6 +66,7 @@ Namespace Infragistics.Win.UltraWinEditors
         End Sub
 
         Public Shadows ReadOnly Property Items As ValueListItemsCollection
+        Public Property AlwaysInEditMode As Boolean
         Public Property BorderStyle As UIElementBorderStyle
         Public Property ButtonStyle As UIElementButtonStyle
         Public Property DisplayStyle As EmbeddableElementDisplayStyle

@@ -458,8 +458,8 @@ Namespace Infragistics.Win.UltraWinGrid
         Public Property SelectedCellAppearance As Appearance
         Public Property SelectedRowAppearance As Appearance
         Public Property TipStyleCell As TipStyle
-        Public ReadOnly Property RowAppearance As New Appearance
-        Public ReadOnly Property RowSelectorAppearance As New Appearance
+        Public Property RowAppearance As New Appearance
+        Public Property RowSelectorAppearance As New Appearance
 
         ''' <summary>Extended selects many rows, Single one, None none.</summary>
         Public Property SelectTypeRow As SelectType

@@ -50,6 +50,13 @@ Namespace Infragistics.Win.UltraWinListView
 
     Public Class UltraListViewSubItemColumn
         Inherits UltraListViewColumnBase
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ByVal key As String)
+            Me.Key = key
+        End Sub
     End Class
 
     Public Class UltraListViewMainColumn

@@ -205,6 +205,36 @@ Namespace Infragistics.Win.UltraWinTree
             End Set
         End Property
 
+        Private _enabled As Boolean = True
+        Private _hiddenFrom As TreeNodeCollection
+
+        ''' <summary>A disabled node is shown greyed.</summary>
+        Public Property Enabled As Boolean
+            Get
+                Return _enabled
+            End Get
+            Set(ByVal value As Boolean)
+                _enabled = value
+                ForeColor = If(value, Color.Empty, SystemColors.GrayText)
+            End Set
+        End Property
+
+        ''' <summary>A hidden node leaves its parent's nodes until it is shown again.</summary>
+        Public Property Visible As Boolean
+            Get
+                Return _hiddenFrom Is Nothing
+            End Get
+            Set(ByVal value As Boolean)
+                If Not value AndAlso _hiddenFrom Is Nothing Then
+                    _hiddenFrom = If(MyBase.Parent IsNot Nothing, MyBase.Parent.Nodes, If(TreeView Is Nothing, Nothing, TreeView.Nodes))
+                    If _hiddenFrom IsNot Nothing Then Remove()
+                ElseIf value AndAlso _hiddenFrom IsNot Nothing Then
+                    _hiddenFrom.Add(Me)
+                    _hiddenFrom = Nothing
+                End If
+            End Set
+        End Property
+
         Public Sub BringIntoView()
             EnsureVisible()
         End Sub

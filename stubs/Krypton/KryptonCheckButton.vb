@@ -12,6 +12,15 @@ Namespace ComponentFactory.Krypton.Toolkit
 
         Public ReadOnly Property Values As ContentValues
         Public Property ButtonStyle As ButtonStyle
+
+        Public Shadows Property AutoSizeMode As AutoSizeMode
+            Get
+                Return GetAutoSizeMode()
+            End Get
+            Set(ByVal value As AutoSizeMode)
+                SetAutoSizeMode(value)
+            End Set
+        End Property
     End Class
 
 End Namespace
