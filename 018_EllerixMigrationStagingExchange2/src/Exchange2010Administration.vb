@@ -243,7 +243,7 @@ exit_:
         ' Read from the Control section of the app settings with a default of False. When the
         ' setting is on, forest scope is requested before the cmdlet runs. The same check opens
         ' every cmdlet method below.
-        If Common.ObtainAppSetting("UseAdServerSettingsEntireForest", Common.AppSettingType.boolean, "Control", False, "") = True Then
+        If Common.ObtainAppSetting("UseAdServerSettingsEntireForest", Common.AppSettingType.LOGICALTYPE, "Control", False, "") = True Then
             Dim strError As String = String.Empty
             If SetRecipeintScopeViewEntireForest(strError) = False Then
                 Errors = strError
@@ -328,7 +328,7 @@ exit_:
         End If
 
 
-        If Common.ObtainAppSetting("UseAdServerSettingsEntireForest", Common.AppSettingType.boolean, "Control", False, "") = True Then
+        If Common.ObtainAppSetting("UseAdServerSettingsEntireForest", Common.AppSettingType.LOGICALTYPE, "Control", False, "") = True Then
             Dim strError As String = String.Empty
             If SetRecipeintScopeViewEntireForest(strError) = False Then
                 Errors = strError
@@ -406,7 +406,7 @@ exit_:
             GoTo exit_
         End If
 
-        If Common.ObtainAppSetting("UseAdServerSettingsEntireForest", Common.AppSettingType.boolean, "Control", False, "") = True Then
+        If Common.ObtainAppSetting("UseAdServerSettingsEntireForest", Common.AppSettingType.LOGICALTYPE, "Control", False, "") = True Then
             Dim strError As String = String.Empty
             If SetRecipeintScopeViewEntireForest(strError) = False Then
                 Errors = strError
@@ -480,7 +480,7 @@ exit_:
             GoTo exit_
         End If
 
-        If Common.ObtainAppSetting("UseAdServerSettingsEntireForest", Common.AppSettingType.boolean, "Control", False, "") = True Then
+        If Common.ObtainAppSetting("UseAdServerSettingsEntireForest", Common.AppSettingType.LOGICALTYPE, "Control", False, "") = True Then
             Dim strError As String = String.Empty
             If SetRecipeintScopeViewEntireForest(strError) = False Then
                 Errors = strError
@@ -561,7 +561,7 @@ exit_:
         End If
 
 
-        If Common.ObtainAppSetting("UseAdServerSettingsEntireForest", Common.AppSettingType.boolean, "Control", False, "") = True Then
+        If Common.ObtainAppSetting("UseAdServerSettingsEntireForest", Common.AppSettingType.LOGICALTYPE, "Control", False, "") = True Then
             Dim strError As String = String.Empty
             If SetRecipeintScopeViewEntireForest(strError) = False Then
                 Errors = strError
@@ -642,7 +642,7 @@ exit_:
             Return False
         End If
 
-        If Common.ObtainAppSetting("UseAdServerSettingsEntireForest", Common.AppSettingType.boolean, "Control", False, "") = True Then
+        If Common.ObtainAppSetting("UseAdServerSettingsEntireForest", Common.AppSettingType.LOGICALTYPE, "Control", False, "") = True Then
             Dim strError As String = String.Empty
             If SetRecipeintScopeViewEntireForest(strError) = False Then
                 Errors = strError
@@ -746,7 +746,7 @@ exit_:
         End If
 
 
-        If Common.ObtainAppSetting("UseAdServerSettingsEntireForest", Common.AppSettingType.boolean, "Control", False, "") = True Then
+        If Common.ObtainAppSetting("UseAdServerSettingsEntireForest", Common.AppSettingType.LOGICALTYPE, "Control", False, "") = True Then
             Dim strError As String = String.Empty
             If SetRecipeintScopeViewEntireForest(strError) = False Then
                 Errors = strError
@@ -845,7 +845,7 @@ exit_:
             Return False
         End If
 
-        If Common.ObtainAppSetting("UseAdServerSettingsEntireForest", Common.AppSettingType.boolean, "Control", False, "") = True Then
+        If Common.ObtainAppSetting("UseAdServerSettingsEntireForest", Common.AppSettingType.LOGICALTYPE, "Control", False, "") = True Then
             Dim strError As String = String.Empty
             If SetRecipeintScopeViewEntireForest(strError) = False Then
                 Errors = strError
@@ -930,7 +930,7 @@ exit_:
             Return False
         End If
 
-        If Common.ObtainAppSetting("UseAdServerSettingsEntireForest", Common.AppSettingType.boolean, "Control", False, "") = True Then
+        If Common.ObtainAppSetting("UseAdServerSettingsEntireForest", Common.AppSettingType.LOGICALTYPE, "Control", False, "") = True Then
             Dim strError As String = String.Empty
             If SetRecipeintScopeViewEntireForest(strError) = False Then
                 Errors = strError
@@ -1008,7 +1008,7 @@ exit_:
         End If
 
 
-        If Common.ObtainAppSetting("UseAdServerSettingsEntireForest", Common.AppSettingType.boolean, "Control", False, "") = True Then
+        If Common.ObtainAppSetting("UseAdServerSettingsEntireForest", Common.AppSettingType.LOGICALTYPE, "Control", False, "") = True Then
             Dim strError As String = String.Empty
             If SetRecipeintScopeViewEntireForest(strError) = False Then
                 Errors = strError
@@ -1101,7 +1101,7 @@ exit_:
             Return Nothing
         End If
 
-        If Common.ObtainAppSetting("UseAdServerSettingsEntireForest", Common.AppSettingType.boolean, "Control", False, "") = True Then
+        If Common.ObtainAppSetting("UseAdServerSettingsEntireForest", Common.AppSettingType.LOGICALTYPE, "Control", False, "") = True Then
             Dim strError As String = String.Empty
             If SetRecipeintScopeViewEntireForest(strError) = False Then
                 Errors = strError
@@ -1218,7 +1218,7 @@ exit_:
             Return Nothing
         End If
 
-        If Common.ObtainAppSetting("UseAdServerSettingsEntireForest", Common.AppSettingType.boolean, "Control", False, "") = True Then
+        If Common.ObtainAppSetting("UseAdServerSettingsEntireForest", Common.AppSettingType.LOGICALTYPE, "Control", False, "") = True Then
             Dim strError As String = String.Empty
             If SetRecipeintScopeViewEntireForest(strError) = False Then
                 Errors = strError
@@ -1339,7 +1339,7 @@ exit_:
         Dim sReturn As List(Of EX2010Server) = Nothing
         Errors = String.Empty
 
-        If Common.ObtainAppSetting("UseAdServerSettingsEntireForest", Common.AppSettingType.boolean, "Control", False, "") = True Then
+        If Common.ObtainAppSetting("UseAdServerSettingsEntireForest", Common.AppSettingType.LOGICALTYPE, "Control", False, "") = True Then
             Dim strError As String = String.Empty
             If SetRecipeintScopeViewEntireForest(strError) = False Then
                 Errors = strError
@@ -1402,7 +1402,7 @@ exit_:
         Dim MoveRequest As Object = Nothing
         Errors = String.Empty
 
-        If Common.ObtainAppSetting("UseAdServerSettingsEntireForest", Common.AppSettingType.boolean, "Control", False, "") = True Then
+        If Common.ObtainAppSetting("UseAdServerSettingsEntireForest", Common.AppSettingType.LOGICALTYPE, "Control", False, "") = True Then
             Dim strError As String = String.Empty
             If SetRecipeintScopeViewEntireForest(strError) = False Then
                 Errors = strError
@@ -1480,7 +1480,7 @@ exit_:
             Return Nothing
         End If
 
-        If Common.ObtainAppSetting("UseAdServerSettingsEntireForest", Common.AppSettingType.boolean, "Control", False, "") = True Then
+        If Common.ObtainAppSetting("UseAdServerSettingsEntireForest", Common.AppSettingType.LOGICALTYPE, "Control", False, "") = True Then
             Dim strError As String = String.Empty
             If SetRecipeintScopeViewEntireForest(strError) = False Then
                 Errors = strError
@@ -1556,7 +1556,7 @@ exit_:
         End If
 
 
-        If Common.ObtainAppSetting("UseAdServerSettingsEntireForest", Common.AppSettingType.boolean, "Control", False, "") = True Then
+        If Common.ObtainAppSetting("UseAdServerSettingsEntireForest", Common.AppSettingType.LOGICALTYPE, "Control", False, "") = True Then
             Dim strError As String = String.Empty
             If SetRecipeintScopeViewEntireForest(strError) = False Then
                 Errors = strError
@@ -1632,7 +1632,7 @@ exit_:
         End If
 
 
-        If Common.ObtainAppSetting("UseAdServerSettingsEntireForest", Common.AppSettingType.boolean, "Control", False, "") = True Then
+        If Common.ObtainAppSetting("UseAdServerSettingsEntireForest", Common.AppSettingType.LOGICALTYPE, "Control", False, "") = True Then
             Dim strError As String = String.Empty
             If SetRecipeintScopeViewEntireForest(strError) = False Then
                 Errors = strError
@@ -1710,7 +1710,7 @@ exit_:
 
 
 
-        If Common.ObtainAppSetting("UseAdServerSettingsEntireForest", Common.AppSettingType.boolean, "Control", False, "") = True Then
+        If Common.ObtainAppSetting("UseAdServerSettingsEntireForest", Common.AppSettingType.LOGICALTYPE, "Control", False, "") = True Then
             Dim strError As String = String.Empty
             If SetRecipeintScopeViewEntireForest(strError) = False Then
                 Errors = strError
@@ -1789,7 +1789,7 @@ exit_:
         End If
 
 
-        If Common.ObtainAppSetting("UseAdServerSettingsEntireForest", Common.AppSettingType.boolean, "Control", False, "") = True Then
+        If Common.ObtainAppSetting("UseAdServerSettingsEntireForest", Common.AppSettingType.LOGICALTYPE, "Control", False, "") = True Then
             Dim strError As String = String.Empty
             If SetRecipeintScopeViewEntireForest(strError) = False Then
                 Errors = strError
@@ -1859,7 +1859,7 @@ exit_:
             GoTo exit_
         End If
 
-        If Common.ObtainAppSetting("UseAdServerSettingsEntireForest", Common.AppSettingType.boolean, "Control", False, "") = True Then
+        If Common.ObtainAppSetting("UseAdServerSettingsEntireForest", Common.AppSettingType.LOGICALTYPE, "Control", False, "") = True Then
             Dim strError As String = String.Empty
             If SetRecipeintScopeViewEntireForest(strError) = False Then
                 Errors = strError

@@ -32,7 +32,7 @@ Imports System.IO
     Public ReadOnly Property GetDirObject(ByVal Is55 As Boolean) As DirectoryEntry
         Get
             If _userName <> String.Empty OrElse _Domain <> String.Empty Then
-                Return Common.GetAdObject(_domainController, _Domain, _userName, Password, Is55, False, Nothing)
+                Return LDAP.Common.GetAdObject(_domainController, _Domain, _userName, Password, Is55, False, Nothing)
             Else
                 Return Nothing
             End If
@@ -147,7 +147,7 @@ Imports System.IO
     Shared Function IsAdBasedLdapServer(ByVal DcName As String, ByVal LdapPort As String, ByVal Username As String, ByVal Domain As String, ByVal Password As String) As Boolean
         Try
             Dim DE As DirectoryEntry = Nothing
-            DE = Common.GetAdObject(String.Concat("LDAP://", DcName, ":", LdapPort), Domain, Username, Password, False, False, Nothing)
+            DE = LDAP.Common.GetAdObject(String.Concat("LDAP://", DcName, ":", LdapPort), Domain, Username, Password, False, False, Nothing)
             If DE IsNot Nothing Then
                 Try
                     DE.Close()
@@ -240,7 +240,7 @@ Imports System.IO
 
         Try
             Dim RootDSE As New DirectoryEntry(String.Concat("LDAP://", Me._domainController, ":", Me._LdapPort, "/RootDSE"))
-            _domainNamingContext = Common.GetStringProp(RootDSE, "defaultNamingContext", vbCr)
+            _domainNamingContext = LDAP.Common.GetStringProp(RootDSE, "defaultNamingContext", vbCr)
             RootDSE.Close()
         Catch ex As Exception
 

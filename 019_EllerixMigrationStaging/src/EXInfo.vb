@@ -99,6 +99,20 @@ Public Class EXOrgInfo
     End Set
   End Property
   Private _exchangeVersionString As String
+  ''' <summary>
+  ''' The version found in the forest. Setting it also sets ExchangeVersionString to its year
+  ''' ("2010" for Exchange2010), the form the callers compare.
+  ''' </summary>
+  Public Property ExchangeVersion As iBase.Exchange
+    Get
+      Return _exchangeVersion
+    End Get
+    Set(value As iBase.Exchange)
+      _exchangeVersion = value
+      _exchangeVersionString = value.ToString.Replace("Exchange", "")
+    End Set
+  End Property
+  Private _exchangeVersion As iBase.Exchange
   Public Property ExchangeFunctionalMode As String
   Public Property ExchangeConfigLocation As String
   Public Property DefaultGlobalAddressList As String

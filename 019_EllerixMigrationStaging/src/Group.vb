@@ -622,7 +622,7 @@ EndChecks:
                     Logic.DoGetMailNickName(targetMailNickName, _BaseDirObject, Me._Options, Me._TargetGC)
                     ' Exactly one path runs. Org values "2000" and "2003" go through
                     ' Ex2000and2003Mgmt, and every other value goes through DoTargetEnableObject.
-                    If Me._TargetExchangeOrg(False) <> "2000" AndAlso Me._TargetExchangeOrg(False) <> "2003" Then
+                    If Me._TargetExchangeOrg.ExchangeVersionString(False) <> "2000" AndAlso Me._TargetExchangeOrg.ExchangeVersionString(False) <> "2003" Then
                         Dim isEnableValid As Boolean
                         Dim status4 As iBase.Status = Logic.DoTargetEnableObject(targetECsource, _
                                       targetMailNickName, _
@@ -637,7 +637,7 @@ EndChecks:
                                       _SourceDirectory)
                         If isEnableValid = True Then Return status4
                     End If
-                    If Me._TargetExchangeOrg(False) = "2000" OrElse Me._TargetExchangeOrg(False) = "2003" Then
+                    If Me._TargetExchangeOrg.ExchangeVersionString(False) = "2000" OrElse Me._TargetExchangeOrg.ExchangeVersionString(False) = "2003" Then
                         Dim MailEnabler As New Ex2000and2003Mgmt
                         Try
                             Logic.LogEvent("Starting to Mail enable the target object.", Options.LogInfo, False, False, ConsoleColor.Green)

@@ -2205,7 +2205,7 @@ Public Class LDAP
                             sb.Append("<not set>")
                         Else
                             sb.AppendLine().AppendLine().Append(pName & ":...")
-                            For Each val In CType(o, System.Array)
+                            For Each val As Object In CType(o, System.Array)
                                 If TypeOf (val) Is DateTime Then
                                     Try
                                         sb.Append(CType(val, Date).ToString("f"))

@@ -1,6 +1,6 @@
 Imports System.DirectoryServices
 Imports System.Security.Principal
-Imports Ellerix.Migration.Staging.iBase
+Imports LinkAttrib = Ellerix.Migration.Staging.iBase.LinkAttrib
 Imports Ellerix.Migration.Staging.Logic
 Imports Ellerix.Migration.Staging.LDAP
 
@@ -310,7 +310,7 @@ Partial Public Class Logic
                 For Each s As String In props
                     ' Attributes the entry does not hold are skipped, so no empty commit is sent
                     ' for them.
-                    If Common.GetProp(Ouser, s, False) IsNot Nothing Then
+                    If LDAP.Common.GetProp(Ouser, s, False) IsNot Nothing Then
                         Try
 
                             ' Each attribute is reloaded, cleared and committed on its own, so one
@@ -380,9 +380,9 @@ Partial Public Class Logic
                 ' With neither domain nor user name given, empty credentials are passed for the
                 ' bind.
                 If domain = String.Empty And userName = String.Empty Then
-                    ServerDirEntry = Common.GetAdObject(ServerPath, "", "", "", False, False, Nothing)
+                    ServerDirEntry = LDAP.Common.GetAdObject(ServerPath, "", "", "", False, False, Nothing)
                 Else
-                    ServerDirEntry = Common.GetAdObject(ServerPath, domain, userName, password, False, False, Nothing)
+                    ServerDirEntry = LDAP.Common.GetAdObject(ServerPath, domain, userName, password, False, False, Nothing)
 
                 End If
                 ' Reading the Guid forces the bind. A bad path or bad credentials fail here, and

@@ -224,7 +224,7 @@ Partial Public Class Logic
 
                     ' The connection details, password included, are kept on the result so later
                     ' calls can reconnect with the same credentials.
-                    exOrgInfo.Creds = New iCredential.NetCredential
+                    exOrgInfo.Creds = New NetCredential
                     exOrgInfo.Creds.Domain = domain
                     exOrgInfo.Creds.LdapPort = ldapPort
                     exOrgInfo.Creds.Password = password

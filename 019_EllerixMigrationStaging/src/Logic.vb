@@ -2,7 +2,7 @@ Imports System.DirectoryServices
 Imports System.Security.Principal
 Imports System.Text.RegularExpressions
 Imports Ellerix.Migration.Staging.Logic.JobInstanceLog
-Imports iBase
+Imports LinkAttrib = Ellerix.Migration.Staging.iBase.LinkAttrib
 
 Partial Public Class Logic
 
@@ -19,7 +19,7 @@ Partial Public Class Logic
   ''' <param name="LinkAttribute">The linking attribute</param>
   ''' <param name="TargetInfo">The NetCred of the target forest</param>
   ''' <returns>DirectoryEntry or Nothing</returns>
-  Public Shared Function FindMatchBasedOnGUIDActive(Gc As DirectoryEntry, SourceDeGuid As String, LinkAttribute As Global.iBase.LinkAttrib, _
+  Public Shared Function FindMatchBasedOnGUIDActive(Gc As DirectoryEntry, SourceDeGuid As String, LinkAttribute As iBase.LinkAttrib, _
                                                           TargetInfo As NetCredential, options As options) As DirectoryEntry
     If Gc Is Nothing OrElse String.IsNullOrEmpty(SourceDeGuid) Then Throw New ArgumentException("Arguments cannot be null or empty")
     Dim filterFormat As String = ("Migrating:" + SourceDeGuid)

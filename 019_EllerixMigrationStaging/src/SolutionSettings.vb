@@ -17,7 +17,7 @@ Public Class SolutionSettings
 #Region "Constuctor"
     Public Sub New(ByVal DomainController As String, ByVal port As Integer, ByVal UserName As String, ByVal Domain As String, ByVal Passsword As String, ByVal ExchangeConfigLocation As String)
         'Build top level container
-        Dim ExchangeDirAp As DirectoryEntry = Common.GetAdObject("LDAP://" & DomainController & ":" & port.ToString & "/" & ExchangeConfigLocation, Domain, UserName, Passsword, False, False, Nothing)
+        Dim ExchangeDirAp As DirectoryEntry = LDAP.Common.GetAdObject("LDAP://" & DomainController & ":" & port.ToString & "/" & ExchangeConfigLocation, Domain, UserName, Passsword, False, False, Nothing)
         _ExchangeConfigLocation = "LDAP://" & DomainController & ":" & port.ToString & "/" & ExchangeConfigLocation
         Dim ellerixContainer As DirectoryEntry = Nothing
         ' Find throws when the child is missing, so the test comes first. Otherwise the container
@@ -26,8 +26,8 @@ Public Class SolutionSettings
             ellerixContainer = ExchangeDirAp.Children.Find("CN=" & "Ellerix")
         Else
             ellerixContainer = ExchangeDirAp.Children.Add("CN=" & "Ellerix", "Container")
-            Common.SetProp(ellerixContainer, "adminDescription", "This object supports the Ellerix migration solutions and should not be removed", False)
-            Common.SetProp(ellerixContainer, "displayName", "Ellerix", True)
+            LDAP.Common.SetProp(ellerixContainer, "adminDescription", "This object supports the Ellerix migration solutions and should not be removed", False)
+            LDAP.Common.SetProp(ellerixContainer, "displayName", "Ellerix", True)
         End If
         Me._RootContainer = ellerixContainer
 
@@ -49,13 +49,13 @@ Public Class SolutionSettings
             Container = _RootContainer.Children.Find("CN=" & ProductName)
         Else
             Container = _RootContainer.Children.Add("CN=" & ProductName, "Container")
-            Common.SetProp(Container, "adminDescription", "This object supports the Ellerix migration solutions and should not be removed", False)
-            Common.SetProp(Container, "displayName", ProductName, True)
+            LDAP.Common.SetProp(Container, "adminDescription", "This object supports the Ellerix migration solutions and should not be removed", False)
+            LDAP.Common.SetProp(Container, "displayName", ProductName, True)
         End If
         ' Each stored value has the form key≥value. For example, "Server≥dc1" gives the key
         ' "Server" and the value "dc1".
         If Container.Properties.Contains(StorageProperty) Then
-            Dim Exists As Object = Common.GetProp(Container, StorageProperty, True)
+            Dim Exists As Object = LDAP.Common.GetProp(Container, StorageProperty, True)
             For Each c As String In Exists
                 If c.Contains(propDelim) Then
                     Dim d() As String = c.Split(CChar(propDelim))
@@ -85,8 +85,8 @@ Public Class SolutionSettings
             Container = _RootContainer.Children.Find("CN=" & ProductName)
         Else
             Container = _RootContainer.Children.Add("CN=" & ProductName, "Container")
-            Common.SetProp(Container, "adminDescription", "This object supports the Ellerix migration solutions and should not be removed", False)
-            Common.SetProp(Container, "displayName", ProductName, True)
+            LDAP.Common.SetProp(Container, "adminDescription", "This object supports the Ellerix migration solutions and should not be removed", False)
+            LDAP.Common.SetProp(Container, "displayName", ProductName, True)
         End If
 
         ' Entries are stored unescaped. A key or value that contains the delimiter is saved but
@@ -95,7 +95,7 @@ Public Class SolutionSettings
         For Each kvp As KeyValuePair(Of String, String) In Settings
             NewVals.Add(kvp.Key & propDelim & kvp.Value)
         Next
-        Common.SetProp(Container, StorageProperty, NewVals.ToArray, True)
+        LDAP.Common.SetProp(Container, StorageProperty, NewVals.ToArray, True)
 
         Container.Close()
         Container.Dispose()

@@ -154,7 +154,7 @@ Imports System.DirectoryServices
         ' The wizard path stops here, so the four advanced options only affect the filter when
         ' CallingfromWizard is False.
         If CallingfromWizard = False Then
-            _ResolvedProductionFilter = DoFilterString(_ResolvedProductionFilter, _ExcludeHiddenFromAddressBook, _ExcludeDisabledWindowsAccounts, _OnlyHiddenFromAB, _OnlyDisabledWindowsAccount)
+            _ResolvedProductionFilter = Common.DoFilterString(_ResolvedProductionFilter, _ExcludeHiddenFromAddressBook, _ExcludeDisabledWindowsAccounts, _OnlyHiddenFromAB, _OnlyDisabledWindowsAccount)
         End If
 
 

@@ -930,7 +930,7 @@ TargetNotMatchingSkipRest:
                 ' The indexer's string is compared exactly. Only "2000" and "2003" take the
                 ' pre-2007 path; any other value, including an unrecognised one, takes store
                 ' assignment and DoTargetEnableObject.
-                If Not _TargetExchangeOrg(False) = "2000" AndAlso Not _TargetExchangeOrg(False) = "2003" Then
+                If Not _TargetExchangeOrg.ExchangeVersionString(False) = "2000" AndAlso Not _TargetExchangeOrg.ExchangeVersionString(False) = "2003" Then
                     ' The store must be chosen before enabling because DoTargetEnableObject takes
                     ' TargetDB.
                     tmpStatus = DoTargetMailboxStoreAssignment(TargetDB, ShouldReturn)
@@ -947,7 +947,7 @@ TargetNotMatchingSkipRest:
                     LogEvent("Completed call to enable object in target forest..", _Options.LogInfo)
                 End If
                 'Add handler to mail enabel 2000/2003 object as mailbox enables are not supported in 2003 and lower.
-                If _TargetExchangeOrg(False) = "2000" OrElse _TargetExchangeOrg(False) = "2003" Then
+                If _TargetExchangeOrg.ExchangeVersionString(False) = "2000" OrElse _TargetExchangeOrg.ExchangeVersionString(False) = "2003" Then
 
                     ''Make code forward compatible with Exchange 2007 and UP
                     If _Options.TargetObjectType = iBase.ObjectType.MailEnabledUser Then

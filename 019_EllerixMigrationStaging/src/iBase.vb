@@ -85,6 +85,17 @@ Public Interface iBase
         None = 0
     End Enum
 
+    Enum Exchange
+        Exchange2000 = 1
+        Exchange2003 = 2
+        Exchange2007 = 3
+        Exchange2010 = 5
+        Exchange2013 = 6
+        Exchange2016 = 7
+        Exchange2019 = 8
+        Unknown = 0
+    End Enum
+
     Enum ExchangeOperatingMode
         ExchangeNativeMode = 0
         ExchangeMixedMode = 2
