@@ -17,18 +17,18 @@ Partial Public Class FZ
             oref.Add(obj)
         End If
         If (idx <> -1) Then
-            bw.Write(CType(GetMarker(Markers.arrayReference), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectIsLinkedRef), UInt16))
             bw.Write(idx)
-            bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
         Else
             Dim tObj As Type = obj.GetType
-            bw.Write(CType(GetMarker(Markers.fzUINTarray), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectIsUInt32Array), UInt16))
             bw.Write(obj.Length)
             Dim val As UInt32
             For Each val In obj
                 bw.Write(val)
             Next
-            bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
         End If
         Return CType((bw.BaseStream.Position - startPos),Integer)
     End Function
@@ -42,18 +42,18 @@ Partial Public Class FZ
             oref.Add(obj)
         End If
         If (idx <> -1) Then
-            bw.Write(CType(GetMarker(Markers.arrayReference), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectIsLinkedRef), UInt16))
             bw.Write(idx)
-            bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
         Else
             Dim tObj As Type = obj.GetType
-            bw.Write(CType(GetMarker(Markers.fzUSHORTarray), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectIsUInt16Array), UInt16))
             bw.Write(obj.Length)
             Dim val As UInt16
             For Each val In obj
                 bw.Write(val)
             Next
-            bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
         End If
         Return CType((bw.BaseStream.Position - startPos),Integer)
     End Function
@@ -67,18 +67,18 @@ Partial Public Class FZ
             oref.Add(obj)
         End If
         If (idx <> -1) Then
-            bw.Write(CType(GetMarker(Markers.arrayReference), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectIsLinkedRef), UInt16))
             bw.Write(idx)
-            bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
         Else
             Dim tObj As Type = obj.GetType
-            bw.Write(CType(GetMarker(Markers.fzLONGarray), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectIsInt64Array), UInt16))
             bw.Write(obj.Length)
             Dim val As Int64
             For Each val In obj
                 bw.Write(val)
             Next
-            bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
         End If
         Return CType((bw.BaseStream.Position - startPos),Integer)
     End Function
@@ -92,18 +92,18 @@ Partial Public Class FZ
             oref.Add(obj)
         End If
         If (idx <> -1) Then
-            bw.Write(CType(GetMarker(Markers.arrayReference), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectIsLinkedRef), UInt16))
             bw.Write(idx)
-            bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
         Else
             Dim tObj As Type = obj.GetType
-            bw.Write(CType(GetMarker(Markers.fzINTarray), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectIsInt32Array), UInt16))
             bw.Write(obj.Length)
             Dim val As Int32
             For Each val In obj
                 bw.Write(val)
             Next
-            bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
         End If
         Return CType((bw.BaseStream.Position - startPos),Integer)
     End Function
@@ -117,18 +117,18 @@ Partial Public Class FZ
             oref.Add(obj)
         End If
         If (idx <> -1) Then
-            bw.Write(CType(GetMarker(Markers.arrayReference), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectIsLinkedRef), UInt16))
             bw.Write(idx)
-            bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
         Else
             Dim tObj As Type = obj.GetType
-            bw.Write(CType(GetMarker(Markers.fzSHORTarray), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectIsInt16Array), UInt16))
             bw.Write(obj.Length)
             Dim val As Int16
             For Each val In obj
                 bw.Write(val)
             Next
-            bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
         End If
         Return CType((bw.BaseStream.Position - startPos),Integer)
     End Function
@@ -142,18 +142,18 @@ Partial Public Class FZ
             oref.Add(obj)
         End If
         If (idx <> -1) Then
-            bw.Write(CType(GetMarker(Markers.arrayReference), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectIsLinkedRef), UInt16))
             bw.Write(idx)
-            bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
         Else
             Dim tObj As Type = obj.GetType
-            bw.Write(CType(GetMarker(Markers.fzSBYTEarray), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectIsSByteArray), UInt16))
             bw.Write(obj.Length)
             Dim val As SByte
             For Each val In obj
                 bw.Write(val)
             Next
-            bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
         End If
         Return CType((bw.BaseStream.Position - startPos),Integer)
     End Function
@@ -167,13 +167,13 @@ Partial Public Class FZ
             oref.Add(obj)
         End If
         If (idx <> -1) Then
-            bw.Write(CType(GetMarker(Markers.arrayReference), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectIsLinkedRef), UInt16))
             bw.Write(idx)
-            bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
         Else
-            bw.Write(CType(GetMarker(Markers.chars), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectIsCharArray), UInt16))
             bw.Write(New String(obj))
-            bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
         End If
         Return CType((bw.BaseStream.Position - startPos),Integer)
     End Function
@@ -187,17 +187,17 @@ Partial Public Class FZ
             oref.Add(obj)
         End If
         If (idx <> -1) Then
-            bw.Write(CType(GetMarker(Markers.arrayReference), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectIsLinkedRef), UInt16))
             bw.Write(idx)
-            bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
         Else
-            bw.Write(CType(GetMarker(Markers.booleans), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectIsBooleanArray), UInt16))
             bw.Write(obj.Length)
             Dim val As Boolean
             For Each val In obj
                 bw.Write(val)
             Next
-            bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
         End If
         Return CType((bw.BaseStream.Position - startPos),Integer)
     End Function
@@ -211,11 +211,11 @@ Partial Public Class FZ
             oref.Add(obj)
         End If
         If (idx <> -1) Then
-            bw.Write(CType(GetMarker(Markers.arrayReference), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectIsLinkedRef), UInt16))
             bw.Write(idx)
-            bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
         Else
-            bw.Write(CType(GetMarker(Markers.stringArray), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectIsStringArray), UInt16))
             bw.Write(obj.Length)
             For Each val As String In obj
                 Dim strIdx As Integer = GetStrIndex(val, sref)
@@ -230,18 +230,18 @@ Partial Public Class FZ
                 End If
                 If (idx = -1) Then
                     If (strIdx <> -1) Then
-                        bw.Write(CType(GetMarker(Markers.stringReference), UInt16))
+                        bw.Write(CType(GetMarker(Markers.ObjectIsLinkedStr), UInt16))
                         bw.Write(strIdx)
                     Else
-                        bw.Write(CType(GetMarker(Markers.value), UInt16))
+                        bw.Write(CType(GetMarker(Markers.ObjectIsString), UInt16))
                         bw.Write(val)
                     End If
                 Else
-                    bw.Write(CType(GetMarker(Markers.arrayReference), UInt16))
+                    bw.Write(CType(GetMarker(Markers.ObjectIsLinkedRef), UInt16))
                     bw.Write(idx)
                 End If
             Next
-            bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
         End If
         Return CType((bw.BaseStream.Position - s1),Integer)
     End Function
@@ -253,17 +253,17 @@ Partial Public Class FZ
     
     Private Shared Function FreezeDate(ByVal obj As DateTime, ByVal bw As BinaryWriter) As Integer
         Dim s1 As Long = bw.BaseStream.Position
-        bw.Write(CType(GetMarker(Markers.fzDATETIME), UInt16))
+        bw.Write(CType(GetMarker(Markers.ObjectIsDate), UInt16))
         bw.Write(obj.Ticks)
-        bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+        bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
         Return CType((bw.BaseStream.Position - s1),Integer)
     End Function
     
     Private Shared Function FreezeGuid(ByVal obj As Guid, ByVal bw As BinaryWriter) As Integer
         Dim s1 As Long = bw.BaseStream.Position
-        bw.Write(CType(GetMarker(Markers.guid), UInt16))
+        bw.Write(CType(GetMarker(Markers.ObjectIsGuid), UInt16))
         bw.Write(obj.ToByteArray)
-        bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+        bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
         Return CType((bw.BaseStream.Position - s1),Integer)
     End Function
     
@@ -276,15 +276,15 @@ Partial Public Class FZ
             oref.Add(obj)
         End If
         If (idx <> -1) Then
-            bw.Write(CType(GetMarker(Markers.arrayReference), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectIsLinkedRef), UInt16))
             bw.Write(idx)
-            bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
         Else
             Dim tObj As Type = obj.GetType
-            bw.Write(CType(GetMarker(Markers.bytes), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectIsByteArray), UInt16))
             bw.Write(obj.Length)
             bw.Write(obj)
-            bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
         End If
         Return CType((bw.BaseStream.Position - startPos),Integer)
     End Function
@@ -303,17 +303,17 @@ Partial Public Class FZ
         Dim startPos As Integer = CType(bw.BaseStream.Position,Integer)
         If (idx2 = -1) Then
             If (idx <> -1) Then
-                bw.Write(CType(GetMarker(Markers.stringReference), UInt16))
+                bw.Write(CType(GetMarker(Markers.ObjectIsLinkedStr), UInt16))
                 bw.Write(idx)
             Else
-                bw.Write(CType(GetMarker(Markers.value), UInt16))
+                bw.Write(CType(GetMarker(Markers.ObjectIsString), UInt16))
                 bw.Write(obj)
             End If
         Else
-            bw.Write(CType(GetMarker(Markers.arrayReference), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectIsLinkedRef), UInt16))
             bw.Write(idx2)
         End If
-        bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+        bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
         Return CType((bw.BaseStream.Position - startPos),Integer)
     End Function
     
@@ -338,13 +338,13 @@ Partial Public Class FZ
             oref.Add(obj)
         End If
         If (idx <> -1) Then
-            bw.Write(CType(GetMarker(Markers.arrayReference), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectIsLinkedRef), UInt16))
             bw.Write(idx)
-            bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
         Else
-            bw.Write(CType(GetMarker(Markers.securestring), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectIsSecureString), UInt16))
             bw.Write(unencrypted)
-            bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
         End If
 
         Return CType((bw.BaseStream.Position - startPos),Integer)
@@ -359,13 +359,13 @@ Partial Public Class FZ
             oref.Add(obj)
         End If
         If (idx <> -1) Then
-            bw.Write(CType(GetMarker(Markers.arrayReference), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectIsLinkedRef), UInt16))
             bw.Write(idx)
-            bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
         Else
-            bw.Write(CType(GetMarker(Markers.uri), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectIsURI), UInt16))
             bw.Write(obj.ToString)
-            bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
         End If
         Return CType((bw.BaseStream.Position - startPos),Integer)
     End Function
@@ -379,7 +379,7 @@ Partial Public Class FZ
             oref.Add(obj)
         End If
         If (idx <> -1) Then
-            bw.Write(CType(GetMarker(Markers.arrayReference), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectIsLinkedRef), UInt16))
             bw.Write(idx)
             Return CType((bw.BaseStream.Position - startPos),Integer)
         End If
@@ -389,9 +389,9 @@ Partial Public Class FZ
             s = ("," + obj.Assembly.GetName.Name)
         End If
         ' write design-time type
-        bw.Write(CType(GetMarker(Markers.type), UInt16))
+        bw.Write(CType(GetMarker(Markers.ObjectIsType), UInt16))
         bw.Write((obj.FullName + s))
-        bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+        bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
         Return CType((bw.BaseStream.Position - startPos),Integer)
     End Function
     
@@ -400,114 +400,114 @@ Partial Public Class FZ
         Dim startPos As Integer = CType(bw.BaseStream.Position,Integer)
         If TypeOf obj Is Boolean Then
             
-            bw.Write(CType(GetMarker(Markers.fzBOOLEAN), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectIsBoolean), UInt16))
             bw.Write(CType(obj,Boolean))
-            bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
             Return CType((bw.BaseStream.Position - startPos),Integer)
             
         ElseIf TypeOf obj Is Char Then
             
-            bw.Write(CType(GetMarker(Markers.fzCHAR), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectIsChar), UInt16))
             bw.Write(CType(obj,Char))
-            bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
             Return CType((bw.BaseStream.Position - startPos),Integer)
             
         ElseIf TypeOf obj Is Byte Then
             
-            bw.Write(CType(GetMarker(Markers.fzBYTE), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectIsByte), UInt16))
             bw.Write(CType(obj,Byte))
-            bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
             Return CType((bw.BaseStream.Position - startPos),Integer)
             
         ElseIf TypeOf obj Is Int16 Then
             
-            bw.Write(CType(GetMarker(Markers.fzSHORT), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectIsInt16), UInt16))
             bw.Write(CType(obj,Int16))
-            bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
             Return CType((bw.BaseStream.Position - startPos),Integer)
             
         ElseIf TypeOf obj Is Int32 Then
             
-            bw.Write(CType(GetMarker(Markers.fzINT), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectIsInt32), UInt16))
             bw.Write(CType(obj,Int32))
-            bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
             Return CType((bw.BaseStream.Position - startPos),Integer)
             
         ElseIf TypeOf obj Is Int64 Then
             
-            bw.Write(CType(GetMarker(Markers.fzLONG), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectIsInt64), UInt16))
             bw.Write(CType(obj,Int64))
-            bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
             Return CType((bw.BaseStream.Position - startPos),Integer)
             
         ElseIf TypeOf obj Is UInt16 Then
             
-            bw.Write(CType(GetMarker(Markers.fzUSHORT), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectIsUInt16), UInt16))
             bw.Write(CType(obj,UInt16))
-            bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
             Return CType((bw.BaseStream.Position - startPos),Integer)
             
         ElseIf TypeOf obj Is UInt32 Then
             
-            bw.Write(CType(GetMarker(Markers.fzUINT), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectIsUInt32), UInt16))
             bw.Write(CType(obj,UInt32))
-            bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
             Return CType((bw.BaseStream.Position - startPos),Integer)
             
         ElseIf TypeOf obj Is UInt64 Then
             
-            bw.Write(CType(GetMarker(Markers.fzULONG), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectIsUInt64), UInt16))
             bw.Write(CType(obj,UInt64))
-            bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
             Return CType((bw.BaseStream.Position - startPos),Integer)
             
         ElseIf TypeOf obj Is Single Then
             
-            bw.Write(CType(GetMarker(Markers.fzFLOAT), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectIsSingle), UInt16))
             bw.Write(CType(obj,Single))
-            bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
             Return CType((bw.BaseStream.Position - startPos),Integer)
             
         ElseIf TypeOf obj Is Double Then
             
-            bw.Write(CType(GetMarker(Markers.fzDOUBLE), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectIsDouble), UInt16))
             bw.Write(CType(obj,Double))
-            bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
             Return CType((bw.BaseStream.Position - startPos),Integer)
             
         ElseIf TypeOf obj Is Decimal Then
             
-            bw.Write(CType(GetMarker(Markers.fzDECIMAL), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectIsDecimal), UInt16))
             bw.Write(CType(obj,Decimal))
-            bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
             Return CType((bw.BaseStream.Position - startPos),Integer)
             
         ElseIf TypeOf obj Is DateTime Then
             
-            bw.Write(CType(GetMarker(Markers.fzDATETIME), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectIsDate), UInt16))
             bw.Write(CType(obj,DateTime).Ticks)
-            bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
             Return CType((bw.BaseStream.Position - startPos),Integer)
             
         ElseIf TypeOf obj Is SByte Then
             
-            bw.Write(CType(GetMarker(Markers.fzSBYTE), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectIsSByte), UInt16))
             bw.Write(CType(obj,SByte))
-            bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
             Return CType((bw.BaseStream.Position - startPos),Integer)
             
         ElseIf TypeOf obj Is Guid Then
             
-            bw.Write(CType(GetMarker(Markers.guid), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectIsGuid), UInt16))
             bw.Write(CType(obj,Guid).ToByteArray())
-            bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
             Return CType((bw.BaseStream.Position - startPos),Integer)
             
         Else
             Dim tObj As Type = obj.GetType
             Dim objFields As FieldInfo() = tObj.GetFields(BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.Public)
 
-            bw.Write(CType(GetMarker(Markers.obj), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectStart), UInt16))
             Dim s As String = ""
             ' Add the assembly name if the type is not a builtin type
             If (Not tObj.Assembly.GetName.Name.Equals("mscorlib", StringComparison.OrdinalIgnoreCase)) Then
@@ -520,13 +520,14 @@ Partial Public Class FZ
 
                 s = ("," + tObj.Assembly.GetName.Name)
             End If
+            s = tObj.FullName & s
             Dim idx As Integer = GetStrIndex(s, sref)
             If (idx = -1) Then
-                bw.Write(CType(GetMarker(Markers.assembly), UInt16))
+                bw.Write(CType(GetMarker(Markers.ObjectTypeName), UInt16))
                 bw.Write(s)
                 sref.Add(s)
             Else
-                bw.Write(CType(GetMarker(Markers.assemblyReference), UInt16))
+                bw.Write(CType(GetMarker(Markers.ObjectTypeNameRef), UInt16))
                 bw.Write(idx)
             End If
             bw.Write(CType(0,Byte))
@@ -547,7 +548,7 @@ Partial Public Class FZ
                 
                 Dim vFields = From fi In bFields Where (fi.Attributes And FieldAttributes.NotSerialized) <> FieldAttributes.NotSerialized 
                 If vFields.Count <> 0 Then
-                    bw.Write(CType(GetMarker(Markers.base), UInt16))
+                    bw.Write(CType(GetMarker(Markers.BaseTypeStart), UInt16))
                     Dim s2 As String = ("," + bObj.Assembly.GetName.Name)
                     If bObj.Assembly.GetName.Name.Equals("mscorlib", StringComparison.OrdinalIgnoreCase) Then
                         s2 = ""
@@ -556,11 +557,11 @@ Partial Public Class FZ
                     Dim idx2 As Integer = GetStrIndex(n, sref)
                     If (idx2 = -1) Then
                         ' this string is new
-                        bw.Write(CType(GetMarker(Markers.assembly), UInt16))
+                        bw.Write(CType(GetMarker(Markers.ObjectTypeName), UInt16))
                         bw.Write(n)
                         sref.Add(n)
                     Else
-                        bw.Write(CType(GetMarker(Markers.assemblyReference), UInt16))
+                        bw.Write(CType(GetMarker(Markers.ObjectTypeNameRef), UInt16))
                         bw.Write(idx2)
                     End If
                     Dim fld2 As FieldInfo
@@ -571,7 +572,7 @@ Partial Public Class FZ
                 End If
                 bObj = bObj.BaseType
             End While
-            bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
             Return CType((bw.BaseStream.Position - startPos),Integer)
         End If
     End Function
@@ -585,23 +586,23 @@ Partial Public Class FZ
             oref.Add(obj)
         End If
         If (idx <> -1) Then
-            bw.Write(CType(GetMarker(Markers.arrayReference), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectIsLinkedRef), UInt16))
             bw.Write(idx)
-            bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
         Else
-            bw.Write(CType(GetMarker(Markers.cultureinfo), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectIsCultureInfo), UInt16))
             ' write culture name.
             Dim strIdx As Integer = GetStrIndex(obj.Name, sref)
             If (strIdx = -1) Then
                 ' this string is new
-                bw.Write(CType(GetMarker(Markers.highfrequency), UInt16))
+                bw.Write(CType(GetMarker(Markers.CultureInfoName), UInt16))
                 bw.Write(obj.Name)
                 sref.Add(obj.Name)
             Else
-                bw.Write(CType(GetMarker(Markers.assemblyReference), UInt16))
+                bw.Write(CType(GetMarker(Markers.ObjectTypeNameRef), UInt16))
                 bw.Write(strIdx)
             End If
-            bw.Write(CType(GetMarker(Markers.endRef), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
         End If
         Return CType((bw.BaseStream.Position - startPos),Integer)
     End Function
@@ -615,7 +616,7 @@ Partial Public Class FZ
             ' this instance is new
             oref.Add(obj)
         End If
-        bw.Write(CType(GetMarker(Markers.fzarray), UInt16))
+        bw.Write(CType(GetMarker(Markers.ObjectIsArray), UInt16))
         Dim s As String = tObj.GetElementType.Assembly.GetName.Name
         If s = "mscorlib" Then
             s = ""
@@ -625,11 +626,11 @@ Partial Public Class FZ
         Dim ElementType As String = (tObj.GetElementType.FullName + s)
         Dim idx2 As Integer = GetStrIndex(ElementType, sref)
         If (idx2 = -1) Then
-            bw.Write(CType(GetMarker(Markers.assembly), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectTypeName), UInt16))
             bw.Write(ElementType)
             sref.Add(ElementType)
         Else
-            bw.Write(CType(GetMarker(Markers.assemblyReference), UInt16))
+            bw.Write(CType(GetMarker(Markers.ObjectTypeNameRef), UInt16))
             bw.Write(idx2)
         End If
         bw.Write(obj.Length)
@@ -637,7 +638,7 @@ Partial Public Class FZ
         While e.MoveNext
             FreezeArrayElement(e.Current, oref, sref, bw, IgnoreUnsupportedTypes)
         End While
-        bw.Write(CType(GetMarker(Markers.arrayElemsEnd), UInt16))
+        bw.Write(CType(GetMarker(Markers.ElementArrayEnd), UInt16))
         Return CType((bw.BaseStream.Position - startPos),Integer)
     End Function
     
@@ -650,18 +651,18 @@ Partial Public Class FZ
             oref.Add(e)
         End If
         If (idx <> -1) Then
-            bw.Write(CType(GetMarker(Markers.nullFollows), UInt16))
+            bw.Write(CType(GetMarker(Markers.ElementIsLinkedRef), UInt16))
             bw.Write(idx)
-            bw.Write(CType(GetMarker(Markers.NextElemOrDone), UInt16))
+            bw.Write(CType(GetMarker(Markers.ElementEnd), UInt16))
         Else
             Dim eltObj As Type = e.GetType
-            bw.Write(CType(GetMarker(Markers.NestedArrayBegin), UInt16))
+            bw.Write(CType(GetMarker(Markers.ElementIsInt32Array), UInt16))
             bw.Write(e.Length)
             Dim val As Int32
             For Each val In e
                 bw.Write(val)
             Next
-            bw.Write(CType(GetMarker(Markers.NextElemOrDone), UInt16))
+            bw.Write(CType(GetMarker(Markers.ElementEnd), UInt16))
         End If
         Return CType((bw.BaseStream.Position - startPos),Integer)
     End Function

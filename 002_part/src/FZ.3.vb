@@ -13,26 +13,26 @@ Partial Public Class FZ
         Dim refIndex As Integer = -1
 
         If e Is Nothing Then
-            bw.Write(CUShort(GetMarker(Markers.mvbNothing)))
+            bw.Write(CUShort(GetMarker(Markers.ElementIsEmpty)))
             size = 2
         Else
             Dim t As Type = e.GetType
 
             Dim ignoreAttributes() As Object = t.GetCustomAttributes(GetType(IgnoreAttribute), False)
             If ignoreAttributes.Length = 1 Then
-                bw.Write(CUShort(GetMarker(Markers.mvbNothing)))
+                bw.Write(CUShort(GetMarker(Markers.ElementIsEmpty)))
                 size = 2
                 Return size
             End If
 
             If TypeIsAHandleType(t) Then
-                bw.Write(CUShort(GetMarker(Markers.mvbNothing)))
+                bw.Write(CUShort(GetMarker(Markers.ElementIsEmpty)))
                 size = 2
                 Return size
             End If
 
             If t.IsCOMObject OrElse t.IsInterface OrElse t Is GetType(IntPtr) OrElse t Is GetType(UIntPtr) Then
-                bw.Write(CUShort(GetMarker(Markers.mvbNothing)))
+                bw.Write(CUShort(GetMarker(Markers.ElementIsEmpty)))
                 size = 2
                 Return size
             End If
@@ -156,20 +156,20 @@ Partial Public Class FZ
 
             refIndex = GetRefIndex(e, oref)
             If refIndex <> -1 Then
-                bw.Write(CUShort(GetMarker(Markers.mvbObjectRevision)))
+                bw.Write(CUShort(GetMarker(Markers.ElementIsLinkedRef)))
                 bw.Write(refIndex)
-                bw.Write(CUShort(GetMarker(Markers.mvbObjectTerminator)))
+                bw.Write(CUShort(GetMarker(Markers.ElementObjectEnd)))
                 size = CInt(bw.BaseStream.Position - savedPosition1)
             Else
 
 
                 If Not (e Is Nothing) Then
-                    bw.Write(CUShort(GetMarker(Markers.mvbObject)))
+                    bw.Write(CUShort(GetMarker(Markers.ElementIsObject)))
                     If FreezeObject(e, oref, sref, bw, IgnoreUnsupportedTypes) Then
-                        bw.Write(CUShort(GetMarker(Markers.mvbObjectTerminator)))
+                        bw.Write(CUShort(GetMarker(Markers.ElementObjectEnd)))
                     Else
                         bw.BaseStream.Position = streamStartposition
-                        bw.Write(CUShort(GetMarker(Markers.mvbNothing)))
+                        bw.Write(CUShort(GetMarker(Markers.ElementIsEmpty)))
                         size = 2
                         Return size
                     End If
@@ -191,14 +191,14 @@ Partial Public Class FZ
             oref.Add(e)
         End If
         If refIndex <> -1 Then     'ahhhhh?, I've already pickled you! You mad man
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectRevision)))
+            bw.Write(CUShort(GetMarker(Markers.ElementIsLinkedRef)))
             bw.Write(refIndex)
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectTerminator)))
+            bw.Write(CUShort(GetMarker(Markers.ElementObjectEnd)))
             size = CInt(bw.BaseStream.Position - savedPosition1)
 
         Else
             Dim t As Type = e.GetType
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectArrayTypeArray)))
+            bw.Write(CUShort(GetMarker(Markers.ElementIsTypeArray)))
             bw.Write(e.Length)
 
             For Each value As Type In e
@@ -211,19 +211,10 @@ Partial Public Class FZ
 
                 Dim typefullname As String = value.FullName & assemblyname
 
-                Dim sidx As Integer = GetStrIndex(typefullname, sref)
-
-                If sidx = -1 Then
-                    bw.Write(CUShort(GetMarker(Markers.mvbString)))
-                    bw.Write(typefullname)
-                    sref.Add(typefullname)
-                Else
-                    bw.Write(CUShort(GetMarker(Markers.mvbStringRefIndex)))
-                    bw.Write(sidx)
-                End If
+                bw.Write(typefullname)
 
             Next
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectTerminator)))
+            bw.Write(CUShort(GetMarker(Markers.ElementObjectEnd)))
 
             size = CInt(bw.BaseStream.Position - savedPosition1)
         End If
@@ -243,20 +234,20 @@ Partial Public Class FZ
         End If
 
         If refIndex <> -1 Then     'ahhhhh?, I've already pickled you! You mad man
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectRevision)))
+            bw.Write(CUShort(GetMarker(Markers.ElementIsLinkedRef)))
             bw.Write(refIndex)
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectTerminator)))
+            bw.Write(CUShort(GetMarker(Markers.ElementObjectEnd)))
             size = CInt(bw.BaseStream.Position - savedPosition1)
 
         Else
             Dim t As Type = e.GetType
-            bw.Write(CUShort(GetMarker(Markers.mvbGuidArray)))
+            bw.Write(CUShort(GetMarker(Markers.ElementIsGuidArray)))
             bw.Write(e.Length)
 
             For Each value As Guid In e
                 bw.Write(value.ToByteArray)
             Next
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectTerminator)))
+            bw.Write(CUShort(GetMarker(Markers.ElementObjectEnd)))
 
             size = CInt(bw.BaseStream.Position - savedPosition1)
         End If
@@ -275,19 +266,19 @@ Partial Public Class FZ
         End If
 
         If refIndex <> -1 Then     'ahhhhh?, I've already pickled you! You mad man
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectRevision)))
+            bw.Write(CUShort(GetMarker(Markers.ElementIsLinkedRef)))
             bw.Write(refIndex)
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectTerminator)))
+            bw.Write(CUShort(GetMarker(Markers.ElementObjectEnd)))
             size = CInt(bw.BaseStream.Position - savedPosition1)
         Else
             Dim t As Type = e.GetType
-            bw.Write(CUShort(GetMarker(Markers.mvbDateArray)))
+            bw.Write(CUShort(GetMarker(Markers.ElementIsDateArray)))
             bw.Write(e.Length)
 
             For Each value As DateTime In e
                 bw.Write(value.Ticks)
             Next
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectTerminator)))
+            bw.Write(CUShort(GetMarker(Markers.ElementObjectEnd)))
 
             size = CInt(bw.BaseStream.Position - savedPosition1)
         End If
@@ -306,20 +297,20 @@ Partial Public Class FZ
         End If
 
         If refIndex <> -1 Then     'ahhhhh?, I've already pickled you! You mad man
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectRevision)))
+            bw.Write(CUShort(GetMarker(Markers.ElementIsLinkedRef)))
             bw.Write(refIndex)
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectTerminator)))
+            bw.Write(CUShort(GetMarker(Markers.ElementObjectEnd)))
             size = CInt(bw.BaseStream.Position - savedPosition1)
 
         Else
             Dim t As Type = e.GetType
-            bw.Write(CUShort(GetMarker(Markers.mvbDecimalArray)))
+            bw.Write(CUShort(GetMarker(Markers.ElementIsDecimalArray)))
             bw.Write(e.Length)
 
             For Each value As [Decimal] In e
                 bw.Write(value)
             Next
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectTerminator)))
+            bw.Write(CUShort(GetMarker(Markers.ElementObjectEnd)))
 
             size = CInt(bw.BaseStream.Position - savedPosition1)
 
@@ -339,20 +330,20 @@ Partial Public Class FZ
         End If
 
         If refIndex <> -1 Then     'ahhhhh?, I've already pickled you! You mad man
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectRevision)))
+            bw.Write(CUShort(GetMarker(Markers.ElementIsLinkedRef)))
             bw.Write(refIndex)
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectTerminator)))
+            bw.Write(CUShort(GetMarker(Markers.ElementObjectEnd)))
             size = CInt(bw.BaseStream.Position - savedPosition1)
 
         Else
             Dim t As Type = e.GetType
-            bw.Write(CUShort(GetMarker(Markers.mvbDoubleArray)))
+            bw.Write(CUShort(GetMarker(Markers.ElementIsDoubleArray)))
             bw.Write(e.Length)
 
             For Each value As Double In e
                 bw.Write(value)
             Next
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectTerminator)))
+            bw.Write(CUShort(GetMarker(Markers.ElementObjectEnd)))
 
             size = CInt(bw.BaseStream.Position - savedPosition1)
         End If
@@ -371,20 +362,20 @@ Partial Public Class FZ
         End If
 
         If refIndex <> -1 Then     'ahhhhh?, I've already pickled you! You mad man
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectRevision)))
+            bw.Write(CUShort(GetMarker(Markers.ElementIsLinkedRef)))
             bw.Write(refIndex)
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectTerminator)))
+            bw.Write(CUShort(GetMarker(Markers.ElementObjectEnd)))
             size = CInt(bw.BaseStream.Position - savedPosition1)
 
         Else
             Dim t As Type = e.GetType
-            bw.Write(CUShort(GetMarker(Markers.mvbSingleArray)))
+            bw.Write(CUShort(GetMarker(Markers.ElementIsSingleArray)))
             bw.Write(e.Length)
 
             For Each value As Single In e
                 bw.Write(value)
             Next
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectTerminator)))
+            bw.Write(CUShort(GetMarker(Markers.ElementObjectEnd)))
 
             size = CInt(bw.BaseStream.Position - savedPosition1)
         End If
@@ -403,19 +394,19 @@ Partial Public Class FZ
         End If
 
         If refIndex <> -1 Then     'ahhhhh?, I've already pickled you! You mad man
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectRevision)))
+            bw.Write(CUShort(GetMarker(Markers.ElementIsLinkedRef)))
             bw.Write(refIndex)
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectTerminator)))
+            bw.Write(CUShort(GetMarker(Markers.ElementObjectEnd)))
             size = CInt(bw.BaseStream.Position - savedPosition1)
         Else
             Dim t As Type = e.GetType
-            bw.Write(CUShort(GetMarker(Markers.mvbUInt64Array)))
+            bw.Write(CUShort(GetMarker(Markers.ElementIsUInt64Array)))
             bw.Write(e.Length)
 
             For Each value As UInt64 In e
                 bw.Write(value)
             Next
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectTerminator)))
+            bw.Write(CUShort(GetMarker(Markers.ElementObjectEnd)))
 
             size = CInt(bw.BaseStream.Position - savedPosition1)
         End If
@@ -434,21 +425,21 @@ Partial Public Class FZ
         End If
 
         If refIndex <> -1 Then     'ahhhhh?, I've already pickled you! You mad man
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectRevision)))
+            bw.Write(CUShort(GetMarker(Markers.ElementIsLinkedRef)))
             bw.Write(refIndex)
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectTerminator)))
+            bw.Write(CUShort(GetMarker(Markers.ElementObjectEnd)))
             objectSize = CInt(bw.BaseStream.Position - savedPosition1)
         Else
 
             Dim t As Type = e.GetType
-            bw.Write(CUShort(GetMarker(Markers.mvbUInt32Array)))
+            bw.Write(CUShort(GetMarker(Markers.ElementIsUInt32Array)))
             bw.Write(e.Length)
 
             For Each value As UInteger In e
                 bw.Write(value)
             Next
 
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectTerminator)))
+            bw.Write(CUShort(GetMarker(Markers.ElementObjectEnd)))
 
             objectSize = CInt(bw.BaseStream.Position - savedPosition1)
         End If
@@ -466,21 +457,21 @@ Partial Public Class FZ
         End If
 
         If refIndex <> -1 Then     'ahhhhh?, I've already pickled you! You mad man
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectRevision)))
+            bw.Write(CUShort(GetMarker(Markers.ElementIsLinkedRef)))
             bw.Write(refIndex)
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectTerminator)))
+            bw.Write(CUShort(GetMarker(Markers.ElementObjectEnd)))
             size = CInt(bw.BaseStream.Position - savedPosition1)
         Else
 
             Dim t As Type = e.GetType
-            bw.Write(CUShort(GetMarker(Markers.mvbUShortArray)))
+            bw.Write(CUShort(GetMarker(Markers.ElementIsUInt16Array)))
             bw.Write(e.Length)
 
             For Each value As UInt16 In e
                 bw.Write(value)
             Next
 
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectTerminator)))
+            bw.Write(CUShort(GetMarker(Markers.ElementObjectEnd)))
 
             size = CInt(bw.BaseStream.Position - savedPosition1)
         End If
@@ -499,21 +490,21 @@ Partial Public Class FZ
         End If
 
         If refIndex <> -1 Then     'ahhhhh?, I've already pickled you! You mad man
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectRevision)))
+            bw.Write(CUShort(GetMarker(Markers.ElementIsLinkedRef)))
             bw.Write(refIndex)
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectTerminator)))
+            bw.Write(CUShort(GetMarker(Markers.ElementObjectEnd)))
             objectSize = CInt(bw.BaseStream.Position - savedPosition1)
         Else
 
             Dim t As Type = e.GetType
-            bw.Write(CUShort(GetMarker(Markers.mvbLongArray)))
+            bw.Write(CUShort(GetMarker(Markers.ElementIsInt64Array)))
             bw.Write(e.Length)
 
             For Each value As Long In e
                 bw.Write(value)
             Next
 
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectTerminator)))
+            bw.Write(CUShort(GetMarker(Markers.ElementObjectEnd)))
 
             objectSize = CInt(bw.BaseStream.Position - savedPosition1)
         End If
@@ -532,21 +523,21 @@ Partial Public Class FZ
         End If
 
         If refIndex <> -1 Then     'ahhhhh?, I've already pickled you! You mad man
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectRevision)))
+            bw.Write(CUShort(GetMarker(Markers.ElementIsLinkedRef)))
             bw.Write(refIndex)
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectTerminator)))
+            bw.Write(CUShort(GetMarker(Markers.ElementObjectEnd)))
             size = CInt(bw.BaseStream.Position - savedPosition1)
         Else
 
             Dim t As Type = e.GetType
-            bw.Write(CUShort(GetMarker(Markers.mvbShortArray)))
+            bw.Write(CUShort(GetMarker(Markers.ElementIsInt16Array)))
             bw.Write(e.Length)
 
             For Each value As Int16 In e
                 bw.Write(value)
             Next
 
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectTerminator)))
+            bw.Write(CUShort(GetMarker(Markers.ElementObjectEnd)))
 
             size = CInt(bw.BaseStream.Position - savedPosition1)
         End If
@@ -567,21 +558,21 @@ Partial Public Class FZ
         End If
 
         If refIndex <> -1 Then     'ahhhhh?, I've already pickled you! You mad man
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectRevision)))
+            bw.Write(CUShort(GetMarker(Markers.ElementIsLinkedRef)))
             bw.Write(refIndex)
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectTerminator)))
+            bw.Write(CUShort(GetMarker(Markers.ElementObjectEnd)))
             objectSize = CInt(bw.BaseStream.Position - savedPosition1)
         Else
 
             Dim t As Type = e.GetType
-            bw.Write(CUShort(GetMarker(Markers.mvbSByteArray)))
+            bw.Write(CUShort(GetMarker(Markers.ElementIsSByteArray)))
             bw.Write(e.Length)
 
             For Each value As SByte In e
                 bw.Write(value)
             Next
 
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectTerminator)))
+            bw.Write(CUShort(GetMarker(Markers.ElementObjectEnd)))
 
             objectSize = CInt(bw.BaseStream.Position - savedPosition1)
         End If
@@ -600,20 +591,19 @@ Partial Public Class FZ
         End If
 
         If refIndex <> -1 Then     'ahhhhh?, I've already pickled you! You mad man
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectRevision)))
+            bw.Write(CUShort(GetMarker(Markers.ElementIsLinkedRef)))
             bw.Write(refIndex)
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectTerminator)))
+            bw.Write(CUShort(GetMarker(Markers.ElementObjectEnd)))
             objectSize = CInt(bw.BaseStream.Position - savedPosition1)
         Else
 
             Dim t As Type = e.GetType
-            bw.Write(CUShort(GetMarker(Markers.mvbCharArray)))
-            bw.Write(e.Length)
+            bw.Write(CUShort(GetMarker(Markers.ElementIsCharArray)))
 
             bw.Write(New String(e)) 'store as string
 
 
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectTerminator)))
+            bw.Write(CUShort(GetMarker(Markers.ElementObjectEnd)))
 
             objectSize = CInt(bw.BaseStream.Position - savedPosition1)
         End If
@@ -631,21 +621,21 @@ Partial Public Class FZ
         End If
 
         If refIndex <> -1 Then     'ahhhhh?, I've already pickled you! You mad man
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectRevision)))
+            bw.Write(CUShort(GetMarker(Markers.ElementIsLinkedRef)))
             bw.Write(refIndex)
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectTerminator)))
+            bw.Write(CUShort(GetMarker(Markers.ElementObjectEnd)))
             size = CInt(bw.BaseStream.Position - savedPosition1)
         Else
 
             Dim t As Type = e.GetType
-            bw.Write(CUShort(GetMarker(Markers.mvbBooleanArray)))
+            bw.Write(CUShort(GetMarker(Markers.ElementIsBooleanArray)))
             bw.Write(e.Length)
 
             For Each value As [Boolean] In e
                 bw.Write(value)
             Next
 
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectTerminator)))
+            bw.Write(CUShort(GetMarker(Markers.ElementObjectEnd)))
 
             size = CInt(bw.BaseStream.Position - savedPosition1)
         End If
@@ -664,12 +654,12 @@ Partial Public Class FZ
         End If
 
         If refIndex <> -1 Then     'ahhhhh?, I've already pickled you! You mad man
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectRevision)))
+            bw.Write(CUShort(GetMarker(Markers.ElementIsLinkedRef)))
             bw.Write(refIndex)
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectTerminator)))
+            bw.Write(CUShort(GetMarker(Markers.ElementObjectEnd)))
             size = CInt(bw.BaseStream.Position - savedPosition1)
         Else
-            bw.Write(CUShort(GetMarker(Markers.mvbStringArray)))
+            bw.Write(CUShort(GetMarker(Markers.ElementIsStringArray)))
             bw.Write(e.Length)
 
             For Each value As String In e
@@ -685,18 +675,18 @@ Partial Public Class FZ
 
                 If refIndex = -1 Then
                     If sidx <> -1 Then
-                        bw.Write(CUShort(GetMarker(Markers.mvbStringRef)))
+                        bw.Write(CUShort(GetMarker(Markers.ObjectIsLinkedStr)))
                         bw.Write(sidx)
                     Else
-                        bw.Write(CUShort(GetMarker(Markers.mvbStringLiteral)))
+                        bw.Write(CUShort(GetMarker(Markers.ObjectIsString)))
                         bw.Write(value)
                     End If
                 Else
-                    bw.Write(CUShort(GetMarker(Markers.mvbObjectRevision)))
+                    bw.Write(CUShort(GetMarker(Markers.ObjectIsLinkedRef)))
                     bw.Write(refIndex)
                 End If
             Next
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectTerminator)))
+            bw.Write(CUShort(GetMarker(Markers.ElementObjectEnd)))
             size = CInt(bw.BaseStream.Position - savedPosition1)
         End If
 
@@ -707,7 +697,7 @@ Partial Public Class FZ
         Dim savedPosition1 As Long = bw.BaseStream.Position
         Dim size As Integer
 
-        bw.Write(CUShort(GetMarker(Markers.mvbDateLiteral)))
+        bw.Write(CUShort(GetMarker(Markers.ElementIsDate)))
         bw.Write(e.Ticks)
         size = CInt(bw.BaseStream.Position - savedPosition1)
 
@@ -718,7 +708,7 @@ Partial Public Class FZ
         Dim savedPosition1 As Long = bw.BaseStream.Position
         Dim size As Integer
 
-        bw.Write(CUShort(GetMarker(Markers.mvbGuidLiteral)))
+        bw.Write(CUShort(GetMarker(Markers.ElementIsGuid)))
         bw.Write(e.ToByteArray)
         size = CInt(bw.BaseStream.Position - savedPosition1)
 
@@ -742,22 +732,22 @@ Partial Public Class FZ
 
         If refIndex = -1 Then
             If sidx <> -1 Then
-                bw.Write(CUShort(GetMarker(Markers.mvbStringRef)))
+                bw.Write(CUShort(GetMarker(Markers.ElementIsLinkedStr)))
                 bw.Write(sidx)
-                bw.Write(CUShort(GetMarker(Markers.mvbObjectTerminator)))
+                bw.Write(CUShort(GetMarker(Markers.ElementObjectEnd)))
                 size = CInt(bw.BaseStream.Position - savedPosition1)
                 Return size
             Else
-                bw.Write(CUShort(GetMarker(Markers.mvbStringLiteral)))
+                bw.Write(CUShort(GetMarker(Markers.ElementIsString)))
                 bw.Write(e)
-                bw.Write(CUShort(GetMarker(Markers.mvbObjectTerminator)))
+                bw.Write(CUShort(GetMarker(Markers.ElementObjectEnd)))
                 size = CInt(bw.BaseStream.Position - savedPosition1)
                 Return size
             End If
         Else
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectRevision)))
+            bw.Write(CUShort(GetMarker(Markers.ElementIsLinkedRef)))
             bw.Write(refIndex)
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectTerminator)))
+            bw.Write(CUShort(GetMarker(Markers.ElementObjectEnd)))
             size = CInt(bw.BaseStream.Position - savedPosition1)
             Return size
         End If
@@ -774,9 +764,9 @@ Partial Public Class FZ
         End If
 
         If refIndex <> -1 Then     'ahhhhh?, I've already pickled you! You mad man
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectRevision)))
+            bw.Write(CUShort(GetMarker(Markers.ElementIsLinkedRef)))
             bw.Write(refIndex)
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectTerminator)))
+            bw.Write(CUShort(GetMarker(Markers.ElementObjectEnd)))
             size = CInt(bw.BaseStream.Position - savedPosition1)
         Else
 
@@ -786,9 +776,9 @@ Partial Public Class FZ
             Dim c As New Encryption.Symmetric(Symmetric.Provider.DES, True)
             s = c.Encrypt(New Encryption.Data(s), k).ToBase64()
 
-            bw.Write(CUShort(GetMarker(Markers.mvbSecureStringLiteral)))
+            bw.Write(CUShort(GetMarker(Markers.ElementIsSecureString)))
             bw.Write(s)
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectTerminator)))
+            bw.Write(CUShort(GetMarker(Markers.ElementObjectEnd)))
             size = CInt(bw.BaseStream.Position - savedPosition1)
         End If
 
@@ -806,16 +796,16 @@ Partial Public Class FZ
         End If
 
         If refIndex <> -1 Then     'ahhhhh?, I've already pickled you! You mad man
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectRevision)))
+            bw.Write(CUShort(GetMarker(Markers.ElementIsLinkedRef)))
             bw.Write(refIndex)
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectTerminator)))
+            bw.Write(CUShort(GetMarker(Markers.ElementObjectEnd)))
             size = CInt(bw.BaseStream.Position - savedPosition1)
         Else
 
             Dim s As String = CType(e, System.Uri).ToString
-            bw.Write(CUShort(GetMarker(Markers.mvbURILiteral)))
+            bw.Write(CUShort(GetMarker(Markers.ElementIsURI)))
             bw.Write(s)
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectTerminator)))
+            bw.Write(CUShort(GetMarker(Markers.ElementObjectEnd)))
             size = CInt(bw.BaseStream.Position - savedPosition1)
         End If
 
@@ -833,16 +823,16 @@ Partial Public Class FZ
         End If
 
         If refIndex <> -1 Then     'ahhhhh?, I've already pickled you! You mad man
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectRevision)))
+            bw.Write(CUShort(GetMarker(Markers.ElementIsLinkedRef)))
             bw.Write(refIndex)
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectTerminator)))
+            bw.Write(CUShort(GetMarker(Markers.ElementObjectEnd)))
             size = CInt(bw.BaseStream.Position - savedPosition1)
         Else
 
-            bw.Write(CUShort(GetMarker(Markers.mvbByteArray)))
+            bw.Write(CUShort(GetMarker(Markers.ElementIsByteArray)))
             bw.Write(e.Length)
             bw.Write(CType(e, Byte()))
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectTerminator)))
+            bw.Write(CUShort(GetMarker(Markers.ElementObjectEnd)))
             size = CInt(bw.BaseStream.Position - savedPosition1)
         End If
         Return size
@@ -858,9 +848,9 @@ Partial Public Class FZ
         End If
 
         If refIndex <> -1 Then     'ahhhhh?, I've already pickled you! You mad man
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectRevision)))
+            bw.Write(CUShort(GetMarker(Markers.ElementIsLinkedRef)))
             bw.Write(refIndex)
-            bw.Write(CUShort(GetMarker(Markers.mvbObjectTerminator)))
+            bw.Write(CUShort(GetMarker(Markers.ElementObjectEnd)))
             objectSize = CInt(bw.BaseStream.Position - savedPosition)
         Else
 
@@ -879,7 +869,7 @@ Partial Public Class FZ
                     Next
 
                     If numbyte = e.Length Then
-                        bw.Write(CUShort(GetMarker(Markers.mvbPrimitiveByteArray)))
+                        bw.Write(CUShort(GetMarker(Markers.ElementIsByteArrayInObjectArray)))
                         bw.Write(e.Length)
                         Dim cb(e.Length - 1) As Byte ' Byte()
                         Dim idx As Int32 = 0
@@ -887,14 +877,13 @@ Partial Public Class FZ
                             cb(idx) = CByte(e(idx))
                         Next
                         bw.Write(cb)
-                        bw.Write(CUShort(GetMarker(Markers.mvbArray)))
+                        bw.Write(CUShort(GetMarker(Markers.ElementArrayEnd)))
                     Else
-                        bw.Write(CUShort(GetMarker(Markers.mvbStartOfArray)))
+                        bw.Write(CUShort(GetMarker(Markers.ElementIsArray)))
                         FreezeArray(CType(e, Array), oref, sref, bw, IgnoreUnsupportedTypes)
-                        bw.Write(CUShort(GetMarker(Markers.mvbArray)))
                     End If
                 Else
-                    bw.Write(CUShort(GetMarker(Markers.mvbNothing)))
+                    bw.Write(CUShort(GetMarker(Markers.ElementIsEmpty)))
                 End If
             Catch e1 As Exception
 

@@ -14,17 +14,17 @@ Partial Public Class FZ
         rix = GetRefIndex(fobj, oref) 'look for referenced types
         If rix = -1 Then oref.Add(fobj)
         If (rix <> -1) Then
-            bw.Write(GetMarker(Markers.ReferenceType)) 'write other reference type marker
+            bw.Write(GetMarker(Markers.FieldIsLinkedRef)) 'write other reference type marker
             bw.Write(f.Name)
             bw.Write(rix)
-            bw.Write(GetMarker(Markers.DataEnd))
+            bw.Write(GetMarker(Markers.FieldEnd))
             Return (bw.BaseStream.Position - _start)
         End If
-        bw.Write(GetMarker(Markers.SByteA))
+        bw.Write(GetMarker(Markers.FieldIsSByteArray))
         bw.Write(f.Name)
         bw.Write(fobj.Length)
         For Each v As SByte In fobj : bw.Write(v) : Next
-        bw.Write(GetMarker(Markers.DataEnd))
+        bw.Write(GetMarker(Markers.FieldEnd))
         Return (bw.BaseStream.Position - _start)
     End Function
     Private Shared Function FreezeFieldCharArray(ByVal fobj() As Char, ByVal f As FieldInfo, ByVal oref As objRefs, ByVal bw As BinaryWriter) As Integer
@@ -33,17 +33,16 @@ Partial Public Class FZ
         rix = GetRefIndex(fobj, oref) 'look for referenced types
         If rix = -1 Then oref.Add(fobj)
         If (rix <> -1) Then
-            bw.Write(GetMarker(Markers.ReferenceType)) 'write other reference type marker
+            bw.Write(GetMarker(Markers.FieldIsLinkedRef)) 'write other reference type marker
             bw.Write(f.Name)
             bw.Write(rix)
-            bw.Write(GetMarker(Markers.DataEnd))
+            bw.Write(GetMarker(Markers.FieldEnd))
             Return (bw.BaseStream.Position - _start)
         End If
-        bw.Write(GetMarker(Markers.CharA))
+        bw.Write(GetMarker(Markers.FieldIsCharArray))
         bw.Write(f.Name)
-        bw.Write(fobj.Length)
         bw.Write(New String(fobj))
-        bw.Write(GetMarker(Markers.DataEnd))
+        bw.Write(GetMarker(Markers.FieldEnd))
         Return (bw.BaseStream.Position - _start)
     End Function
     Private Shared Function FreezeFieldBooleanArray(ByVal fobj() As Boolean, ByVal f As FieldInfo, ByVal oref As objRefs, ByVal bw As BinaryWriter) As Integer
@@ -52,17 +51,17 @@ Partial Public Class FZ
         rix = GetRefIndex(fobj, oref) 'look for referenced types
         If rix = -1 Then oref.Add(fobj)
         If (rix <> -1) Then
-            bw.Write(GetMarker(Markers.ReferenceType)) 'write other reference type marker
+            bw.Write(GetMarker(Markers.FieldIsLinkedRef)) 'write other reference type marker
             bw.Write(f.Name)
             bw.Write(rix)
-            bw.Write(GetMarker(Markers.DataEnd))
+            bw.Write(GetMarker(Markers.FieldEnd))
             Return (bw.BaseStream.Position - _start)
         End If
-        bw.Write(GetMarker(Markers.BooleanA))
+        bw.Write(GetMarker(Markers.FieldIsBooleanArray))
         bw.Write(f.Name)
         bw.Write(fobj.Length)
         For Each v As Boolean In fobj : bw.Write(v) : Next
-        bw.Write(GetMarker(Markers.DataEnd))
+        bw.Write(GetMarker(Markers.FieldEnd))
         Return (bw.BaseStream.Position - _start)
     End Function
     Private Shared Function FreezeFieldStringArray(ByVal fobj() As String, ByVal f As FieldInfo, ByVal oref As objRefs, ByVal sref As strRefs, ByVal bw As BinaryWriter) As Integer
@@ -71,18 +70,18 @@ Partial Public Class FZ
         rix = GetRefIndex(fobj, oref) 'look for referenced types
         If rix = -1 Then oref.Add(fobj)
         If (rix <> -1) Then
-            bw.Write(GetMarker(Markers.ReferenceType)) 'write other reference type marker
+            bw.Write(GetMarker(Markers.FieldIsLinkedRef)) 'write other reference type marker
             bw.Write(f.Name)
             bw.Write(rix)
-            bw.Write(GetMarker(Markers.DataEnd))
+            bw.Write(GetMarker(Markers.FieldEnd))
             Return (bw.BaseStream.Position - _start)
         End If
-        bw.Write(GetMarker(Markers.StringA))
+        bw.Write(GetMarker(Markers.FieldIsStringArray))
         bw.Write(f.Name)
         bw.Write(fobj.Length)
         For Each V As String In fobj
             If V Is Nothing Then
-                bw.Write(GetMarker(Markers.NullData))
+                bw.Write(GetMarker(Markers.ElementIsEmpty))
                 Continue For
             End If
             Dim six As Integer = GetStrIndex(V, sref) 'need for string values as well!
@@ -91,30 +90,30 @@ Partial Public Class FZ
             If rix = -1 Then oref.Add(V)
             If rix = -1 Then
                 If (six <> -1) Then
-                    bw.Write(GetMarker(Markers.SharedStringReference))
+                    bw.Write(GetMarker(Markers.FieldIsLinkedStr))
                     bw.Write(six)
                     Continue For
                 End If
-                bw.Write(GetMarker(Markers.StringData))
+                bw.Write(GetMarker(Markers.FieldIsString))
                 bw.Write(V)
             Else
-                bw.Write(GetMarker(Markers.ReferenceType))
+                bw.Write(GetMarker(Markers.FieldIsLinkedRef))
                 bw.Write(rix)
             End If
         Next
-        bw.Write(GetMarker(Markers.DataEnd))
+        bw.Write(GetMarker(Markers.FieldEnd))
         Return (bw.BaseStream.Position - _start)
     End Function
     Private Shared Function FreezeFieldDate(ByVal fobj As Date, ByVal f As FieldInfo, ByVal bw As BinaryWriter) As Integer
         Dim p As Long = bw.BaseStream.Position
-        bw.Write(GetMarker(Markers.DateType))
+        bw.Write(GetMarker(Markers.FieldIsDate))
         bw.Write(f.Name)
         bw.Write(fobj.Ticks)
         Return (bw.BaseStream.Position - p)
     End Function
     Private Shared Function FreezeFieldGuid(ByVal fobj As Guid, ByVal f As FieldInfo, ByVal bw As BinaryWriter) As Integer
         Dim p As Long = bw.BaseStream.Position
-        bw.Write(GetMarker(Markers.GuidType))
+        bw.Write(GetMarker(Markers.FieldIsGuid))
         bw.Write(f.Name)
         bw.Write(fobj.ToByteArray)
         Return (bw.BaseStream.Position - p)
@@ -128,22 +127,22 @@ Partial Public Class FZ
         Dim p As Long = bw.BaseStream.Position
         If (rix = -1) Then
             If six <> -1 Then
-                bw.Write(GetMarker(Markers.SharedStringReference))
+                bw.Write(GetMarker(Markers.FieldIsLinkedStr))
                 bw.Write(f.Name)
                 bw.Write(six)
-                bw.Write(GetMarker(Markers.DataEnd))
+                bw.Write(GetMarker(Markers.FieldEnd))
                 Return (bw.BaseStream.Position - p)
             End If
-            bw.Write(GetMarker(Markers.StringData))
+            bw.Write(GetMarker(Markers.FieldIsString))
             bw.Write(f.Name)
             bw.Write(fobj)
-            bw.Write(GetMarker(Markers.DataEnd))
+            bw.Write(GetMarker(Markers.FieldEnd))
             Return (bw.BaseStream.Position - p)
         Else
-            bw.Write(GetMarker(Markers.ReferenceType))
+            bw.Write(GetMarker(Markers.FieldIsLinkedRef))
             bw.Write(f.Name)
             bw.Write(rix)
-            bw.Write(GetMarker(Markers.DataEnd))
+            bw.Write(GetMarker(Markers.FieldEnd))
             Return (bw.BaseStream.Position - p)
         End If
     End Function
@@ -163,16 +162,16 @@ Partial Public Class FZ
         rix = GetRefIndex(fobj, oref) 'look for referenced types
         If rix = -1 Then oref.Add(fobj)
         If (rix <> -1) Then
-            bw.Write(GetMarker(Markers.ReferenceType)) 'write other reference type marker
+            bw.Write(GetMarker(Markers.FieldIsLinkedRef)) 'write other reference type marker
             bw.Write(f.Name)
             bw.Write(rix)
-            bw.Write(GetMarker(Markers.DataEnd))
+            bw.Write(GetMarker(Markers.FieldEnd))
             Return (bw.BaseStream.Position - _start)
         End If
-        bw.Write(GetMarker(Markers.SecureString))
+        bw.Write(GetMarker(Markers.FieldIsSecureString))
         bw.Write(f.Name)
         bw.Write(_ss)
-        bw.Write(GetMarker(Markers.DataEnd))
+        bw.Write(GetMarker(Markers.FieldEnd))
         Return (bw.BaseStream.Position - _start)
     End Function
     Private Shared Function FreezeFieldURI(ByVal fobj As Uri, ByVal f As FieldInfo, ByVal oref As objRefs, ByVal bw As BinaryWriter) As Integer
@@ -181,16 +180,16 @@ Partial Public Class FZ
         rix = GetRefIndex(fobj, oref) 'look for referenced types
         If rix = -1 Then oref.Add(fobj)
         If (rix <> -1) Then
-            bw.Write(GetMarker(Markers.ReferenceType)) 'write other reference type marker
+            bw.Write(GetMarker(Markers.FieldIsLinkedRef)) 'write other reference type marker
             bw.Write(f.Name)
             bw.Write(rix)
-            bw.Write(GetMarker(Markers.DataEnd))
+            bw.Write(GetMarker(Markers.FieldEnd))
             Return (bw.BaseStream.Position - _start)
         End If
-        bw.Write(GetMarker(Markers.URI))
+        bw.Write(GetMarker(Markers.FieldIsURI))
         bw.Write(f.Name)
         bw.Write(fobj.ToString)
-        bw.Write(GetMarker(Markers.DataEnd))
+        bw.Write(GetMarker(Markers.FieldEnd))
         Return (bw.BaseStream.Position - _start)
     End Function
     Private Shared Function FreezeFieldValueType(ByVal fobj As System.ValueType, ByVal f As FieldInfo, ByVal oref As objRefs, ByVal sref As strRefs, ByVal bw As BinaryWriter, ByVal IgnoreUnsupportedTypes As Boolean) As Integer
@@ -200,94 +199,94 @@ Partial Public Class FZ
         Select Case True
 
             Case TypeOf fobj Is Boolean OrElse _tc = TypeCode.Boolean
-                bw.Write(GetMarker(Markers.BooleanType))
+                bw.Write(GetMarker(Markers.FieldIsBoolean))
                 bw.Write(f.Name)
                 bw.Write(CType(fobj, Boolean))
-                bw.Write(GetMarker(Markers.DataEnd))
+                bw.Write(GetMarker(Markers.FieldEnd))
             Case TypeOf fobj Is Char
-                bw.Write(GetMarker(Markers.CharType))
+                bw.Write(GetMarker(Markers.FieldIsChar))
                 bw.Write(f.Name)
                 bw.Write(CType(fobj, Char))
-                bw.Write(GetMarker(Markers.DataEnd))
+                bw.Write(GetMarker(Markers.FieldEnd))
             Case TypeOf fobj Is Byte OrElse _tc = TypeCode.Byte
-                bw.Write(GetMarker(Markers.ByteType))
+                bw.Write(GetMarker(Markers.FieldIsByte))
                 bw.Write(f.Name)
                 bw.Write(CType(fobj, Byte))
-                bw.Write(GetMarker(Markers.DataEnd))
+                bw.Write(GetMarker(Markers.FieldEnd))
             Case TypeOf fobj Is Short OrElse _tc = TypeCode.Int16
-                bw.Write(GetMarker(Markers.Int16Type)) 'Short
+                bw.Write(GetMarker(Markers.FieldIsInt16)) 'Short
                 bw.Write(f.Name)
                 bw.Write(CType(fobj, Short))
-                bw.Write(GetMarker(Markers.DataEnd))
+                bw.Write(GetMarker(Markers.FieldEnd))
             Case TypeOf fobj Is Integer OrElse _tc = TypeCode.Int32
-                bw.Write(GetMarker(Markers.Int32Type)) 'Integer
+                bw.Write(GetMarker(Markers.FieldIsInt32)) 'Integer
                 bw.Write(f.Name)
                 bw.Write(CType(fobj, Integer))
-                bw.Write(GetMarker(Markers.DataEnd))
+                bw.Write(GetMarker(Markers.FieldEnd))
             Case TypeOf fobj Is Long OrElse _tc = TypeCode.Int64
-                bw.Write(GetMarker(Markers.Int64Type))
+                bw.Write(GetMarker(Markers.FieldIsInt64))
                 bw.Write(f.Name)
                 bw.Write(CType(fobj, Long))
-                bw.Write(GetMarker(Markers.DataEnd))
+                bw.Write(GetMarker(Markers.FieldEnd))
             Case TypeOf fobj Is UInt16 OrElse _tc = TypeCode.UInt16
-                bw.Write(GetMarker(Markers.UInt16Type))
+                bw.Write(GetMarker(Markers.FieldIsUInt16))
                 bw.Write(f.Name)
                 bw.Write(CType(fobj, UInt16))
-                bw.Write(GetMarker(Markers.DataEnd))
+                bw.Write(GetMarker(Markers.FieldEnd))
             Case TypeOf fobj Is UInt32 OrElse _tc = TypeCode.UInt32
-                bw.Write(GetMarker(Markers.UInt32Type))
+                bw.Write(GetMarker(Markers.FieldIsUInt32))
                 bw.Write(f.Name)
                 bw.Write(CType(fobj, UInt32))
-                bw.Write(GetMarker(Markers.DataEnd))
+                bw.Write(GetMarker(Markers.FieldEnd))
             Case TypeOf fobj Is UInt64 OrElse _tc = TypeCode.UInt64
-                bw.Write(GetMarker(Markers.UInt64Type))
+                bw.Write(GetMarker(Markers.FieldIsUInt64))
                 bw.Write(f.Name)
                 bw.Write(CType(fobj, UInt64))
-                bw.Write(GetMarker(Markers.DataEnd))
+                bw.Write(GetMarker(Markers.FieldEnd))
             Case TypeOf fobj Is Single
-                bw.Write(GetMarker(Markers.SingleType))
+                bw.Write(GetMarker(Markers.FieldIsSingle))
                 bw.Write(f.Name)
                 bw.Write(CType(fobj, Single))
-                bw.Write(GetMarker(Markers.DataEnd))
+                bw.Write(GetMarker(Markers.FieldEnd))
             Case TypeOf fobj Is Double
-                bw.Write(GetMarker(Markers.DoubleType))
+                bw.Write(GetMarker(Markers.FieldIsDouble))
                 bw.Write(f.Name)
                 bw.Write(CType(fobj, Double))
-                bw.Write(GetMarker(Markers.DataEnd))
+                bw.Write(GetMarker(Markers.FieldEnd))
             Case TypeOf fobj Is Decimal
-                bw.Write(GetMarker(Markers.DecimalType))
+                bw.Write(GetMarker(Markers.FieldIsDecimal))
                 bw.Write(f.Name)
                 bw.Write(CType(fobj, Decimal))
-                bw.Write(GetMarker(Markers.DataEnd))
+                bw.Write(GetMarker(Markers.FieldEnd))
             Case TypeOf fobj Is Date
-                bw.Write(GetMarker(Markers.DateType))
+                bw.Write(GetMarker(Markers.FieldIsDate))
                 bw.Write(f.Name)
                 bw.Write(CType(fobj, Date).Ticks)
-                bw.Write(GetMarker(Markers.DataEnd))
+                bw.Write(GetMarker(Markers.FieldEnd))
             Case TypeOf fobj Is SByte OrElse _tc = TypeCode.SByte
-                bw.Write(GetMarker(Markers.SByteType))
+                bw.Write(GetMarker(Markers.FieldIsSByte))
                 bw.Write(f.Name)
                 bw.Write(CType(fobj, SByte))
-                bw.Write(GetMarker(Markers.DataEnd))
+                bw.Write(GetMarker(Markers.FieldEnd))
             Case TypeOf fobj Is System.Guid
-                bw.Write(GetMarker(Markers.GuidType))
+                bw.Write(GetMarker(Markers.FieldIsGuid))
                 bw.Write(f.Name)
                 bw.Write(CType(fobj, Guid).ToByteArray)
-                bw.Write(GetMarker(Markers.DataEnd))
+                bw.Write(GetMarker(Markers.FieldEnd))
 
             Case Else 'it's a custom structure type or a system type we don't handle yet ¿?
                 Dim ftype As Type = fobj.GetType 'dereference the boxed containing type
                 Dim _fields() As FieldInfo = ftype.GetFields(BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public)
-                bw.Write(GetMarker(Markers.StructType)) 'write start structure marker
+                bw.Write(GetMarker(Markers.FieldObjectStart)) 'write start structure marker
                 bw.Write(f.Name)
                 Dim _aname As String = "" : If (Not ftype.Assembly.GetName.Name.Equals("mscorlib", StringComparison.OrdinalIgnoreCase)) Then _aname = "," & ftype.Assembly.GetName.Name
                 Dim tname As String = ftype.FullName & _aname
                 Dim six As Integer = GetStrIndex(tname, sref) 'need for string values as well!
                 If six = -1 Then
-                    bw.Write(GetMarker(Markers.TypeDefined))
+                    bw.Write(GetMarker(Markers.ObjectTypeName))
                     bw.Write(tname)
                     sref.Add(tname)
-                Else : bw.Write(GetMarker(Markers.SharedTypeReference)) : bw.Write(six) 'write shared type marker and type name
+                Else : bw.Write(GetMarker(Markers.ObjectTypeNameRef)) : bw.Write(six) 'write shared type marker and type name
                 End If
                 bw.Write(CByte(0)) 'no base type needed
                 For Each ff As FieldInfo In _fields 'enumerate all non-reference type members
@@ -300,15 +299,15 @@ Partial Public Class FZ
                     Dim _bfields() As FieldInfo = _ptype.GetFields(BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public)
                     Dim _efields As IEnumerable(Of FieldInfo) = _bfields.Where(Function(ff As FieldInfo) [Enum].GetUnderlyingType(ff.FieldType).BaseType Is GetType(ValueType))
                     If Not _efields.Count = 0 Then
-                        bw.Write(GetMarker(Markers.BaseType)) 'base type marker
+                        bw.Write(GetMarker(Markers.BaseTypeStart)) 'base type marker
                         Dim _baname As String = "," & _ptype.Assembly.GetName.Name : If (_ptype.Assembly.GetName.Name.Equals("mscorlib", System.StringComparison.OrdinalIgnoreCase)) Then _baname = ""
                         Dim btname As String = _ptype.FullName & _baname
                         Dim _six As Integer = GetStrIndex(btname, sref) 'need for string values as well!
                         If _six = -1 Then
-                            bw.Write(GetMarker(Markers.TypeDefined))
+                            bw.Write(GetMarker(Markers.ObjectTypeName))
                             bw.Write(btname)
                             sref.Add(btname)
-                        Else : bw.Write(GetMarker(Markers.SharedTypeReference)) : bw.Write(_six) 'write shared type marker and type name
+                        Else : bw.Write(GetMarker(Markers.ObjectTypeNameRef)) : bw.Write(_six) 'write shared type marker and type name
                         End If
                         For Each ff As FieldInfo In _efields 'enumerate all non-reference type members
                             Dim _fdt2 As String = ff.Name
@@ -318,7 +317,7 @@ Partial Public Class FZ
                     _ptype = _ptype.BaseType
                 Loop
 
-                bw.Write(GetMarker(Markers.EndOfStructType)) 'write end structure marker
+                bw.Write(GetMarker(Markers.FieldObjectEnd)) 'write end structure marker
         End Select
         Return (bw.BaseStream.Position - _start)
     End Function
@@ -328,17 +327,17 @@ Partial Public Class FZ
         rix = GetRefIndex(fobj, oref) 'look for referenced types
         If rix = -1 Then oref.Add(fobj)
         If (rix <> -1) Then
-            bw.Write(GetMarker(Markers.ReferenceType)) 'write other reference type marker
+            bw.Write(GetMarker(Markers.FieldIsLinkedRef)) 'write other reference type marker
             bw.Write(f.Name)
             bw.Write(rix)
-            bw.Write(GetMarker(Markers.DataEnd))
+            bw.Write(GetMarker(Markers.FieldEnd))
             Return (bw.BaseStream.Position - _start)
         End If
-        bw.Write(GetMarker(Markers.ByteA))
+        bw.Write(GetMarker(Markers.FieldIsByteArray))
         bw.Write(f.Name)
         bw.Write(fobj.Length)
         bw.Write(fobj)
-        bw.Write(GetMarker(Markers.DataEnd))
+        bw.Write(GetMarker(Markers.FieldEnd))
         Return (bw.BaseStream.Position - _start)
     End Function
     Private Shared Function FreezeFieldArray(ByVal fobj As System.Array, ByVal f As FieldInfo, ByVal oref As objRefs, ByVal sref As strRefs, ByVal bw As BinaryWriter, ByVal IgnoreUnsupportedTypes As Boolean) As Integer
@@ -346,17 +345,17 @@ Partial Public Class FZ
         Dim rix As Integer = -1
         rix = GetRefIndex(fobj, oref) 'look for referenced types
         If (rix <> -1) Then
-            bw.Write(GetMarker(Markers.ReferenceType)) 'write other reference type marker
+            bw.Write(GetMarker(Markers.FieldIsLinkedRef)) 'write other reference type marker
             bw.Write(f.Name)
             bw.Write(rix)
-            bw.Write(GetMarker(Markers.DataEnd))
+            bw.Write(GetMarker(Markers.FieldEnd))
             Return (bw.BaseStream.Position - _start)
         End If
         If fobj Is Nothing Then Return 0
-        bw.Write(GetMarker(Markers.ARRAY))
+        bw.Write(GetMarker(Markers.FieldIsArray))
         bw.Write(f.Name)
         FreezeArray(fobj, oref, sref, bw, IgnoreUnsupportedTypes)
-        bw.Write(GetMarker(Markers.ARRAYEND))
+        bw.Write(GetMarker(Markers.FieldArrayEnd))
         Return (bw.BaseStream.Position - _start)
     End Function
     Private Shared Function FreezeFieldType(ByVal fobj As Type, ByVal f As FieldInfo, ByVal oref As objRefs, ByVal sref As strRefs, ByVal bw As BinaryWriter) As Integer
@@ -365,24 +364,24 @@ Partial Public Class FZ
         rix = GetRefIndex(fobj, oref) 'look for referenced types
         If rix = -1 Then oref.Add(fobj)
         If (rix <> -1) Then
-            bw.Write(GetMarker(Markers.ReferenceType)) 'write other reference type marker
+            bw.Write(GetMarker(Markers.FieldIsLinkedRef)) 'write other reference type marker
             bw.Write(f.Name)
             bw.Write(rix)
-            bw.Write(GetMarker(Markers.DataEnd))
+            bw.Write(GetMarker(Markers.FieldEnd))
             Return (bw.BaseStream.Position - _start)
         End If
         Dim _aname As String = "" : If (Not fobj.Assembly.GetName.Name.Equals("mscorlib", StringComparison.OrdinalIgnoreCase)) Then _aname = "," & fobj.Assembly.GetName.Name
-        bw.Write(GetMarker(Markers.TypeType))
+        bw.Write(GetMarker(Markers.FieldIsType))
         bw.Write(f.Name)
         Dim tname As String = fobj.FullName & _aname
         Dim six As Integer = GetStrIndex(tname, sref) 'need for string values as well!
         If six = -1 Then
-            bw.Write(GetMarker(Markers.TypeDefined))
+            bw.Write(GetMarker(Markers.ObjectTypeName))
             bw.Write(tname)
             sref.Add(tname)
-        Else : bw.Write(GetMarker(Markers.SharedTypeReference)) : bw.Write(six) 'write shared type marker and type name
+        Else : bw.Write(GetMarker(Markers.ObjectTypeNameRef)) : bw.Write(six) 'write shared type marker and type name
         End If
-        bw.Write(GetMarker(Markers.DataEnd))
+        bw.Write(GetMarker(Markers.FieldEnd))
         Return (bw.BaseStream.Position - _start)
     End Function
     Private Shared Function GetRefIndex(ByVal o As Object, ByVal oRef As objRefs) As Integer 'in the depth of objRefs

@@ -33,10 +33,10 @@ Partial Public Class FZ
                         typeString = sref(data.ReadInt32)
                     End If
                     Dim arr As Array = Array.CreateInstance(GetTypeFromTypeString(typeString), data.ReadInt32)
+                    oref.Add(arr)
                     For i As Integer = 0 To arr.Length - 1
                         arr(i) = ThawArrayElement(data, oref, sref)
                     Next
-                    oref.Add(arr)
                     Return arr
                 Case Markers.ElementIsBoolean
                     Return data.ReadBoolean
@@ -59,6 +59,7 @@ Partial Public Class FZ
                     For i As Integer = 0 To b.Length - 1
                         ba(i) = b(i)
                     Next
+                    oref.Add(ba)
                     Return ba
                 Case Markers.ElementIsByteArray
                     Dim b() As Byte = data.ReadBytes(data.ReadInt32)
@@ -195,13 +196,22 @@ Partial Public Class FZ
                     Return _s
                 Case Markers.ElementIsStringArray
                     Dim arr As String() = DirectCast(Array.CreateInstance(GetType(String), data.ReadInt32), String())
-                    For i As Integer = 0 To arr.Length - 1
-                        arr(i) = data.ReadString
-                    Next
                     oref.Add(arr)
+                    For i As Integer = 0 To arr.Length - 1
+                        arr(i) = CStr(ThawObject(data, oref, sref))
+                    Next
                     Return arr
                 Case Markers.ElementIsType
-                    Return System.Type.GetType(data.ReadString)
+                    Dim typeName As String
+                    If GetMarker(data) = Markers.ObjectTypeName Then
+                        typeName = data.ReadString
+                        sref.Add(typeName)
+                    Else
+                        typeName = sref(data.ReadInt32)
+                    End If
+                    Dim elementType As Type = GetTypeFromTypeString(typeName)
+                    oref.Add(elementType)
+                    Return elementType
                 Case Markers.ElementIsTypeArray
                     Dim arr As Type() = DirectCast(Array.CreateInstance(GetType(Type), data.ReadInt32), Type())
                     Dim s As String

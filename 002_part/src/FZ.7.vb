@@ -280,10 +280,10 @@ Partial Public Class FZ
 
             Case Markers.ObjectIsStringArray
                 Dim strArr As String() = CType(System.Array.CreateInstance(GetType(String), data.ReadInt32), String())
-                For i As Integer = 0 To strArr.Length - 1
-                    strArr(i) = data.ReadString
-                Next
                 oref.Add(strArr)
+                For i As Integer = 0 To strArr.Length - 1
+                    strArr(i) = CStr(ThawObject(data, oref, sref))
+                Next
                 Return strArr
 
             Case Markers.ObjectIsType
@@ -410,6 +410,7 @@ Partial Public Class FZ
             oref.Add(obj)
         End If
 
+        Dim boxedValue As ValueType = TryCast(obj, ValueType)
         marker = GetMarker(data)
         Do While marker <> Markers.ObjectEnd
             If marker = Markers.BaseTypeStart Then
@@ -425,7 +426,7 @@ Partial Public Class FZ
                 ot = GetTypeFromTypeString(baseTypeName)
                 marker = GetMarker(data)
             End If
-            ThawField(data, oref, sref, obj, ot, Nothing, marker)
+            ThawField(data, oref, sref, obj, ot, boxedValue, marker)
             marker = GetMarker(data)
         Loop
         data.BaseStream.Position -= 2

@@ -254,9 +254,9 @@ Partial Public Class FZ
                         ' A repeat costs only the ReferenceObject marker, an Int32 index and
                         ' EndObject. No type name, constructor kind or fields follow it.
                         If existingRefIndex <> -1 Then
-                            bw.Write(GetMarker(Markers.ReferenceObject))
+                            bw.Write(GetMarker(Markers.ObjectIsLinkedRef))
                             bw.Write(existingRefIndex)
-                            bw.Write(GetMarker(Markers.EndObject))
+                            bw.Write(GetMarker(Markers.ObjectEnd))
                             Return CType(bw.BaseStream.Position - startPos, Integer)
                         End If
                         ' Get the list of constructors.
@@ -439,13 +439,13 @@ Partial Public Class FZ
                                         ' marker reaches bw, and the Catch falls through to the
                                         ' unsupported handling with the stream unchanged.
                                         fmt.Serialize(ms1, obj)
-                                        bw.Write(GetMarker(Markers.SerializableObject))
+                                        bw.Write(GetMarker(Markers.ObjectIsSerialized))
                                         Dim ms2 As New MemoryStream
                                         fmt.Serialize(ms2, obj)
                                         ' The formatter bytes are written raw, with no length
                                         ' prefix, between SerializableObject and EndObject.
                                         bw.Write(ms2.ToArray)
-                                        bw.Write(GetMarker(Markers.EndObject))
+                                        bw.Write(GetMarker(Markers.ObjectEnd))
                                         Return CType(bw.BaseStream.Position - startPos, Integer)
                                     Catch
                                     End Try
@@ -465,7 +465,7 @@ Partial Public Class FZ
 ' Int32 index; one constructor-kind byte; an optional member name; the fields of t; one ChainBegin
 ' block per base class that declares fields; then EndObject.
 WriteObject:
-                        bw.Write(GetMarker(Markers.ObjectBegin))
+                        bw.Write(GetMarker(Markers.ObjectStart))
                         ' Types from mscorlib are named by FullName alone. Others get "," and the
                         ' assembly's simple name with no version, e.g. "Ns.Widget,WidgetLib". The
                         ' base-class walk below uses the same rule.
@@ -477,20 +477,20 @@ WriteObject:
                             Dim existingStrIndex1 As Integer = GetStrIndex(t.FullName, sref)
                             If existingStrIndex1 = -1 Then
                                 sref.Add(t.FullName)
-                                bw.Write(GetMarker(Markers.StringBegin))
+                                bw.Write(GetMarker(Markers.ObjectTypeName))
                                 bw.Write(t.FullName)
                             Else
-                                bw.Write(GetMarker(Markers.StringReference))
+                                bw.Write(GetMarker(Markers.ObjectTypeNameRef))
                                 bw.Write(existingStrIndex1)
                             End If
                         Else
                             Dim existingStrIndex2 As Integer = GetStrIndex(t.FullName & "," & t.Assembly.GetName.Name, sref)
                             If existingStrIndex2 = -1 Then
                                 sref.Add(t.FullName & "," & t.Assembly.GetName.Name)
-                                bw.Write(GetMarker(Markers.StringBegin))
+                                bw.Write(GetMarker(Markers.ObjectTypeName))
                                 bw.Write((t.FullName & "," & t.Assembly.GetName.Name))
                             Else
-                                bw.Write(GetMarker(Markers.StringReference))
+                                bw.Write(GetMarker(Markers.ObjectTypeNameRef))
                                 bw.Write(existingStrIndex2)
                             End If
                         End If
@@ -526,7 +526,7 @@ WriteObject:
                             ' A base level that declares no instance fields writes nothing at all,
                             ' not even ChainBegin.
                             If l2.Count <> 0 Then
-                                bw.Write(GetMarker(Markers.ChainBegin))
+                                bw.Write(GetMarker(Markers.BaseTypeStart))
                                 ' Write the class definition to the stream.
                                 Dim tn As String = "," & objT.Assembly.GetName.Name
                                 If objT.Assembly.GetName.Name.Equals("mscorlib", StringComparison.OrdinalIgnoreCase) Then tn = ""
@@ -535,10 +535,10 @@ WriteObject:
                                 ' Add the string reference to the stream if it isnt already there.
                                 If existingStrIndex = -1 Then
                                     sref.Add(assyfld)
-                                    bw.Write(GetMarker(Markers.StringBegin))
+                                    bw.Write(GetMarker(Markers.ObjectTypeName))
                                     bw.Write(assyfld)
                                 Else
-                                    bw.Write(GetMarker(Markers.StringReference))
+                                    bw.Write(GetMarker(Markers.ObjectTypeNameRef))
                                     bw.Write(existingStrIndex)
                                 End If
                                 For Each f As FieldInfo In l2
@@ -548,7 +548,7 @@ WriteObject:
                             End If
                             objT = objT.BaseType
                         End While
-                        bw.Write(GetMarker(Markers.EndObject))
+                        bw.Write(GetMarker(Markers.ObjectEnd))
                         ' The length counts everything written since startPos, including nested
                         ' fields frozen inline.
                         Return CType(bw.BaseStream.Position - startPos, Integer)
@@ -579,11 +579,11 @@ WriteObject:
         ' If the object already exists in the reference then handle things a little different.
         If existingRefIndex <> -1 Then
             ' Reference object marker.
-            bw.Write(GetMarker(Markers.ReferenceObject))
+            bw.Write(GetMarker(Markers.ObjectIsLinkedRef))
             ' Write the reference index.
             bw.Write(existingRefIndex)
             ' Write an endobject marker.
-            bw.Write(GetMarker(Markers.EndObject))
+            bw.Write(GetMarker(Markers.ObjectEnd))
             ' Calculate the length of the object.
             Return CType(bw.BaseStream.Position - startPos, Integer)
         End If
@@ -591,7 +591,7 @@ WriteObject:
         ' Save the object's type.
         Dim t As Type = obj.GetType()
         ' Array marker.
-        bw.Write(GetMarker(Markers.TypeArray))
+        bw.Write(GetMarker(Markers.ObjectIsTypeArray))
         ' Number of elements in the Array.
         bw.Write(obj.Length)
         ' Array elements.
@@ -613,7 +613,7 @@ WriteObject:
 
         Next
         ' End of object marker.
-        bw.Write(GetMarker(Markers.EndObject))
+        bw.Write(GetMarker(Markers.ObjectEnd))
         ' Calculate the length of the object and return.
         Return CType(bw.BaseStream.Position - startPos, Integer)
 
@@ -638,11 +638,11 @@ WriteObject:
         ' If the object already exists in the reference then handle things a little different.
         If existingRefIndex <> -1 Then
             ' Reference object marker.
-            bw.Write(GetMarker(Markers.ReferenceObject))
+            bw.Write(GetMarker(Markers.ObjectIsLinkedRef))
             ' Write the reference index.
             bw.Write(existingRefIndex)
             ' Write an endobject marker.
-            bw.Write(GetMarker(Markers.EndObject))
+            bw.Write(GetMarker(Markers.ObjectEnd))
             ' Calculate the length of the object.
             Return CType(bw.BaseStream.Position - startPos, Integer)
         End If
@@ -650,7 +650,7 @@ WriteObject:
         ' Save the object's type.
         Dim t As Type = obj.GetType()
         ' Array marker.
-        bw.Write(GetMarker(Markers.GuidArray))
+        bw.Write(GetMarker(Markers.ObjectIsGuidArray))
         ' Number of elements in the Array.
         bw.Write(obj.Length)
         ' Array elements.
@@ -658,7 +658,7 @@ WriteObject:
             bw.Write(val.ToByteArray)
         Next
         ' End of object marker.
-        bw.Write(GetMarker(Markers.EndObject))
+        bw.Write(GetMarker(Markers.ObjectEnd))
         ' Calculate the length of the object and return.
         Return CType(bw.BaseStream.Position - startPos, Integer)
 
@@ -682,11 +682,11 @@ WriteObject:
         ' If the object already exists in the reference then handle things a little different.
         If existingRefIndex <> -1 Then
             ' Reference object marker.
-            bw.Write(GetMarker(Markers.ReferenceObject))
+            bw.Write(GetMarker(Markers.ObjectIsLinkedRef))
             ' Write the reference index.
             bw.Write(existingRefIndex)
             ' Write an endobject marker.
-            bw.Write(GetMarker(Markers.EndObject))
+            bw.Write(GetMarker(Markers.ObjectEnd))
             ' Calculate the length of the object.
             Return CType(bw.BaseStream.Position - startPos, Integer)
         End If
@@ -694,7 +694,7 @@ WriteObject:
         ' Save the object's type.
         Dim t As Type = obj.GetType()
         ' Array marker.
-        bw.Write(GetMarker(Markers.DateArray))
+        bw.Write(GetMarker(Markers.ObjectIsDateArray))
         ' Number of elements in the Array.
         bw.Write(obj.Length)
         ' Array elements.
@@ -702,7 +702,7 @@ WriteObject:
             bw.Write(val.Ticks)
         Next
         ' End of object marker.
-        bw.Write(GetMarker(Markers.EndObject))
+        bw.Write(GetMarker(Markers.ObjectEnd))
         ' Calculate the length of the object and return.
         Return CType(bw.BaseStream.Position - startPos, Integer)
 
@@ -724,11 +724,11 @@ WriteObject:
         ' If the object already exists in the reference then handle things a little different.
         If existingRefIndex <> -1 Then
             ' Reference object marker.
-            bw.Write(GetMarker(Markers.ReferenceObject))
+            bw.Write(GetMarker(Markers.ObjectIsLinkedRef))
             ' Write the reference index.
             bw.Write(existingRefIndex)
             ' Write an endobject marker.
-            bw.Write(GetMarker(Markers.EndObject))
+            bw.Write(GetMarker(Markers.ObjectEnd))
             ' Calculate the length of the object.
             Return CType(bw.BaseStream.Position - startPos, Integer)
         End If
@@ -736,7 +736,7 @@ WriteObject:
         ' Save the object's type.
         Dim t As Type = obj.GetType()
         ' Array marker.
-        bw.Write(GetMarker(Markers.DecimalArray))
+        bw.Write(GetMarker(Markers.ObjectIsDecimalArray))
         ' Number of elements in the Array.
         bw.Write(obj.Length)
         ' Array elements.
@@ -744,7 +744,7 @@ WriteObject:
             bw.Write(val)
         Next
         ' End of object marker.
-        bw.Write(GetMarker(Markers.EndObject))
+        bw.Write(GetMarker(Markers.ObjectEnd))
         ' Calculate the length of the object and return.
         Return CType(bw.BaseStream.Position - startPos, Integer)
 
@@ -766,11 +766,11 @@ WriteObject:
         ' If the object already exists in the reference then handle things a little different.
         If existingRefIndex <> -1 Then
             ' Reference object marker.
-            bw.Write(GetMarker(Markers.ReferenceObject))
+            bw.Write(GetMarker(Markers.ObjectIsLinkedRef))
             ' Write the reference index.
             bw.Write(existingRefIndex)
             ' Write an endobject marker.
-            bw.Write(GetMarker(Markers.EndObject))
+            bw.Write(GetMarker(Markers.ObjectEnd))
             ' Calculate the length of the object.
             Return CType(bw.BaseStream.Position - startPos, Integer)
         End If
@@ -778,7 +778,7 @@ WriteObject:
         ' Save the object's type.
         Dim t As Type = obj.GetType()
         ' Array marker.
-        bw.Write(GetMarker(Markers.DoubleArray))
+        bw.Write(GetMarker(Markers.ObjectIsDoubleArray))
         ' Number of elements in the Array.
         bw.Write(obj.Length)
         ' Array elements.
@@ -786,7 +786,7 @@ WriteObject:
             bw.Write(CDbl(val))
         Next
         ' End of object marker.
-        bw.Write(GetMarker(Markers.EndObject))
+        bw.Write(GetMarker(Markers.ObjectEnd))
         ' Calculate the length of the object and return.
         Return CType(bw.BaseStream.Position - startPos, Integer)
 
@@ -808,11 +808,11 @@ WriteObject:
         ' If the object already exists in the reference then handle things a little different.
         If existingRefIndex <> -1 Then
             ' Reference object marker.
-            bw.Write(GetMarker(Markers.ReferenceObject))
+            bw.Write(GetMarker(Markers.ObjectIsLinkedRef))
             ' Write the reference index.
             bw.Write(existingRefIndex)
             ' Write an endobject marker.
-            bw.Write(GetMarker(Markers.EndObject))
+            bw.Write(GetMarker(Markers.ObjectEnd))
             ' Calculate the length of the object.
             Return CType(bw.BaseStream.Position - startPos, Integer)
         End If
@@ -820,7 +820,7 @@ WriteObject:
         ' Save the object's type.
         Dim t As Type = obj.GetType()
         ' Array marker.
-        bw.Write(GetMarker(Markers.SingleArray))
+        bw.Write(GetMarker(Markers.ObjectIsSingleArray))
         ' Number of elements in the Array.
         bw.Write(obj.Length)
         ' Array elements.
@@ -828,7 +828,7 @@ WriteObject:
             bw.Write(CSng(val))
         Next
         ' End of object marker.
-        bw.Write(GetMarker(Markers.EndObject))
+        bw.Write(GetMarker(Markers.ObjectEnd))
         ' Calculate the length of the object and return.
         Return CType(bw.BaseStream.Position - startPos, Integer)
 
@@ -851,11 +851,11 @@ WriteObject:
         ' If the object already exists in the reference then handle things a little different.
         If existingRefIndex <> -1 Then
             ' Reference object marker.
-            bw.Write(GetMarker(Markers.ReferenceObject))
+            bw.Write(GetMarker(Markers.ObjectIsLinkedRef))
             ' Write the reference index.
             bw.Write(existingRefIndex)
             ' Write an endobject marker.
-            bw.Write(GetMarker(Markers.EndObject))
+            bw.Write(GetMarker(Markers.ObjectEnd))
             ' Calculate the length of the object.
             Return CType(bw.BaseStream.Position - startPos, Integer)
         End If
@@ -863,7 +863,7 @@ WriteObject:
         ' Save the object's type.
         Dim t As Type = obj.GetType()
         ' Array marker.
-        bw.Write(GetMarker(Markers.UInt64Array))
+        bw.Write(GetMarker(Markers.ObjectIsUInt64Array))
         ' Number of elements in the Array.
         bw.Write(obj.Length)
         ' Array elements.
@@ -871,7 +871,7 @@ WriteObject:
             bw.Write(CULng(val))
         Next
         ' End of object marker.
-        bw.Write(GetMarker(Markers.EndObject))
+        bw.Write(GetMarker(Markers.ObjectEnd))
         ' Calculate the length of the object and return.
         Return CType(bw.BaseStream.Position - startPos, Integer)
 

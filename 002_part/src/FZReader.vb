@@ -17,106 +17,106 @@ Partial Public Class FZ
         Dim CurrentPos As Long
         CurrentPos = bw.BaseStream.Position
         If TypeOf (e) Is Boolean Then
-            bw.Write(GetMarker(Markers.Boolean))
+            bw.Write(GetMarker(Markers.ElementIsBoolean))
             bw.Write(CBool(e))
-            bw.Write(GetMarker(Markers.Null))
+            bw.Write(GetMarker(Markers.ElementEnd))
             Return bw.BaseStream.Position - CurrentPos
         End If
         If TypeOf (e) Is Char Then
-            bw.Write(GetMarker(Markers.Character))
+            bw.Write(GetMarker(Markers.ElementIsChar))
             bw.Write(CChar(e))
-            bw.Write(GetMarker(Markers.Null))
+            bw.Write(GetMarker(Markers.ElementEnd))
             Return bw.BaseStream.Position - CurrentPos
         End If
 
         If TypeOf (e) Is Byte Then
-            bw.Write(GetMarker(Markers.[Byte]))
+            bw.Write(GetMarker(Markers.ElementIsByte))
             bw.Write(CByte(e))
-            bw.Write(GetMarker(Markers.Null))
+            bw.Write(GetMarker(Markers.ElementEnd))
             Return bw.BaseStream.Position - CurrentPos
         End If
 
         If TypeOf (e) Is Int16 Then
-            bw.Write(GetMarker(Markers.Int16))
+            bw.Write(GetMarker(Markers.ElementIsInt16))
             bw.Write(CShort(e))
-            bw.Write(GetMarker(Markers.Null))
+            bw.Write(GetMarker(Markers.ElementEnd))
             Return bw.BaseStream.Position - CurrentPos
         End If
 
         If TypeOf (e) Is Int32 Then
-            bw.Write(GetMarker(Markers.Int32))
+            bw.Write(GetMarker(Markers.ElementIsInt32))
             bw.Write(CInt(e))
-            bw.Write(GetMarker(Markers.Null))
+            bw.Write(GetMarker(Markers.ElementEnd))
             Return bw.BaseStream.Position - CurrentPos
         End If
 
         If TypeOf (e) Is Int64 Then
-            bw.Write(GetMarker(Markers.Int64))
+            bw.Write(GetMarker(Markers.ElementIsInt64))
             bw.Write(CLng(e))
-            bw.Write(GetMarker(Markers.Null))
+            bw.Write(GetMarker(Markers.ElementEnd))
             Return bw.BaseStream.Position - CurrentPos
         End If
         If TypeOf (e) Is UInt16 Then
-            bw.Write(GetMarker(Markers.UInt16))
+            bw.Write(GetMarker(Markers.ElementIsUInt16))
             bw.Write(CUShort(e))
-            bw.Write(GetMarker(Markers.Null))
+            bw.Write(GetMarker(Markers.ElementEnd))
             Return bw.BaseStream.Position - CurrentPos
         End If
 
         If TypeOf (e) Is UInt32 Then
-            bw.Write(GetMarker(Markers.UInt32))
+            bw.Write(GetMarker(Markers.ElementIsUInt32))
             bw.Write(CUInt(e))
-            bw.Write(GetMarker(Markers.Null))
+            bw.Write(GetMarker(Markers.ElementEnd))
             Return bw.BaseStream.Position - CurrentPos
         End If
         If TypeOf (e) Is UInt64 Then
-            bw.Write(GetMarker(Markers.UInt64))
+            bw.Write(GetMarker(Markers.ElementIsUInt64))
             bw.Write(CULng(e))
-            bw.Write(GetMarker(Markers.Null))
+            bw.Write(GetMarker(Markers.ElementEnd))
             Return bw.BaseStream.Position - CurrentPos
         End If
         If TypeOf (e) Is Single Then
-            bw.Write(GetMarker(Markers.[Single]))
+            bw.Write(GetMarker(Markers.ElementIsSingle))
             bw.Write(CSng(e))
-            bw.Write(GetMarker(Markers.Null))
+            bw.Write(GetMarker(Markers.ElementEnd))
             Return bw.BaseStream.Position - CurrentPos
         End If
 
         If TypeOf (e) Is Double Then
-            bw.Write(GetMarker(Markers.[Double]))
+            bw.Write(GetMarker(Markers.ElementIsDouble))
             bw.Write(CDbl(e))
-            bw.Write(GetMarker(Markers.Null))
+            bw.Write(GetMarker(Markers.ElementEnd))
             Return bw.BaseStream.Position - CurrentPos
         End If
 
         If TypeOf (e) Is Decimal Then
-            bw.Write(GetMarker(Markers.Decimal))
+            bw.Write(GetMarker(Markers.ElementIsDecimal))
             bw.Write(CDec(e))
-            bw.Write(GetMarker(Markers.Null))
+            bw.Write(GetMarker(Markers.ElementEnd))
             Return bw.BaseStream.Position - CurrentPos
         End If
         If TypeOf (e) Is DateTime Then
-            bw.Write(GetMarker(Markers.DateTime))
+            bw.Write(GetMarker(Markers.ElementIsDate))
             ' Only the 8-byte tick count is written, so the reader rebuilds the value from ticks
             ' alone; Kind is not part of the stream.
             bw.Write(CDate(e).Ticks)
-            bw.Write(GetMarker(Markers.Null))
+            bw.Write(GetMarker(Markers.ElementEnd))
             Return bw.BaseStream.Position - CurrentPos
         End If
 
         If TypeOf (e) Is SByte Then
-            bw.Write(GetMarker(Markers.SByte))
+            bw.Write(GetMarker(Markers.ElementIsSByte))
             bw.Write(CSByte(e))
-            bw.Write(GetMarker(Markers.Null))
+            bw.Write(GetMarker(Markers.ElementEnd))
             Return bw.BaseStream.Position - CurrentPos
         End If
 
         'GUID
         If TypeOf (e) Is Guid Then
-            bw.Write(GetMarker(Markers.Guid))
+            bw.Write(GetMarker(Markers.ElementIsGuid))
             ' ToByteArray always gives 16 bytes, so no length prefix is written.
             bw.Write(CType(e, Guid).ToByteArray())
-            bw.Write(GetMarker(Markers.Null))
+            bw.Write(GetMarker(Markers.ElementEnd))
             Return bw.BaseStream.Position - CurrentPos
         End If
 
@@ -128,7 +128,7 @@ Partial Public Class FZ
         Dim typename As String
         ot = e.[GetType]()
         oFields = ot.GetFields(BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance)
-        bw.Write(GetMarker(Markers.ObjectInstance))
+        bw.Write(GetMarker(Markers.ElementObjectStart))
         assemblyName = ""
         ' mscorlib types get no assembly suffix, as in "System.Int32", while others get
         ' ",AssemblyName", as in "System.Drawing.Point,System.Drawing". Every method here uses
@@ -142,12 +142,12 @@ Partial Public Class FZ
         iStrIndex = GetStrIndex(strObj, sref)
 
         If iStrIndex = -1 Then
-            bw.Write(GetMarker(Markers.[String]))
+            bw.Write(GetMarker(Markers.ObjectTypeName))
             bw.Write(strObj)
             sref.Add(strObj)
         Else
             'If the object type has already been written, just write a reference to the type
-            bw.Write(GetMarker(Markers.StringReference))
+            bw.Write(GetMarker(Markers.ObjectTypeNameRef))
             bw.Write(iStrIndex)
         End If
         ' A zero byte always follows the type name, and the reader must consume it before the
@@ -168,7 +168,7 @@ Partial Public Class FZ
             ' fields left writes no BaseObjectInstance section at all.
             Dim pubClasses = From baseField In classFields Where baseField.GetCustomAttributes(GetType(IgnoreAttribute), False).Count() <> 1
             If pubClasses.Count <> 0 Then
-                bw.Write(GetMarker(Markers.BaseObjectInstance))
+                bw.Write(GetMarker(Markers.BaseTypeStart))
                 assemblyName = "," + tb.Assembly.[GetName]().Name
                 If tb.Assembly.[GetName]().Name.Equals("mscorlib", StringComparison.OrdinalIgnoreCase) Then
                     assemblyName = ""
@@ -176,12 +176,12 @@ Partial Public Class FZ
                 typename = tb.FullName + assemblyName
                 iStrIndex = GetStrIndex(typename, sref)
                 If iStrIndex = -1 Then
-                    bw.Write(GetMarker(Markers.[String]))
+                    bw.Write(GetMarker(Markers.ObjectTypeName))
                     bw.Write(typename)
                     sref.Add(typename)
                 Else
                     'If the object type has already been written, just write a reference to the type
-                    bw.Write(GetMarker(Markers.StringReference))
+                    bw.Write(GetMarker(Markers.ObjectTypeNameRef))
                     bw.Write(iStrIndex)
                 End If
                 For Each f As FieldInfo In pubClasses
@@ -193,7 +193,7 @@ Partial Public Class FZ
         End While
         ' ObjectEnd closes the instance after all base sections, so the reader must read sections
         ' until it meets this marker.
-        bw.Write(GetMarker(Markers.ObjectEnd))
+        bw.Write(GetMarker(Markers.ElementObjectEnd))
         Return bw.BaseStream.Position - CurrentPos
     End Function
 
@@ -218,9 +218,9 @@ Partial Public Class FZ
         If iObjIdx <> -1 Then
 
             'This object has already been written, so just write a reference to it.
-            bw.Write(GetMarker(Markers.TypeObjectReference))
+            bw.Write(GetMarker(Markers.ElementIsLinkedRef))
             bw.Write(iObjIdx)
-            bw.Write(GetMarker(Markers.Null))
+            bw.Write(GetMarker(Markers.ElementEnd))
             Return bw.BaseStream.Position - CurrentPos
         End If
 
@@ -231,20 +231,20 @@ Partial Public Class FZ
         End If
 
         typename = e.FullName + assemblyName
-        bw.Write(GetMarker(Markers.Type))
+        bw.Write(GetMarker(Markers.ElementIsType))
 
         iStrIndex = GetStrIndex(typename, sref)
 
         If iStrIndex = -1 Then
-            bw.Write(GetMarker(Markers.[String]))
+            bw.Write(GetMarker(Markers.ObjectTypeName))
             bw.Write(typename)
             sref.Add(typename)
         Else
             'If the object type has already been written, just write a reference to the type
-            bw.Write(GetMarker(Markers.StringReference))
+            bw.Write(GetMarker(Markers.ObjectTypeNameRef))
             bw.Write(iStrIndex)
         End If
-        bw.Write(GetMarker(Markers.Null))
+        bw.Write(GetMarker(Markers.ElementEnd))
         Return bw.BaseStream.Position - CurrentPos
 
     End Function
@@ -260,7 +260,7 @@ Partial Public Class FZ
         ' The attribute is checked before GetValue, so an ignored field's value is never read.
         ' Exactly one IgnoreAttribute is required to skip it.
         If f.GetCustomAttributes(GetType(IgnoreAttribute), False).Count() = 1 Then
-            bw.Write(GetMarker(Markers.[Nothing]))
+            bw.Write(GetMarker(Markers.FieldIsEmpty))
             ' 2 is reported as the size of a lone Nothing marker. It must stay in step with what
             ' GetMarker writes, since every return here is a byte count.
             Return 2
@@ -268,32 +268,32 @@ Partial Public Class FZ
         Dim o As Object = f.GetValue(parentObj)
         CurrentPos = bw.BaseStream.Position
         If o Is Nothing Then
-            bw.Write(GetMarker(Markers.[Nothing]))
+            bw.Write(GetMarker(Markers.FieldIsEmpty))
             Return 2
         End If
         Dim tf As Type = o.[GetType]()
         'If field type is marked as ignore, then write a Nothing marker
         If tf.GetCustomAttributes(GetType(IgnoreAttribute), False).Length = 1 Then
-            bw.Write(GetMarker(Markers.[Nothing]))
+            bw.Write(GetMarker(Markers.FieldIsEmpty))
             Return 2
         End If
 
         'Don't try to save handle object references 
         If TypeIsAHandleType(tf) Then
-            bw.Write(GetMarker(Markers.[Nothing]))
+            bw.Write(GetMarker(Markers.FieldIsEmpty))
             Return 2
         End If
 
         'Don't  save COM CCW objects, may be handle object references 
         If tf.IsCOMObject Then
-            bw.Write(GetMarker(Markers.[Nothing]))
+            bw.Write(GetMarker(Markers.FieldIsEmpty))
             Return 2
         End If
 
         ' Native-sized integers and boxed pointers hold process-specific addresses, so they are
         ' written as Nothing rather than as numbers.
         If tf.IsInterface OrElse tf Is GetType(System.IntPtr) OrElse tf Is GetType(UIntPtr) OrElse tf Is GetType(Pointer) Then
-            bw.Write(GetMarker(Markers.[Nothing]))
+            bw.Write(GetMarker(Markers.FieldIsEmpty))
             Return 2
         End If
 
@@ -407,7 +407,7 @@ Partial Public Class FZ
         ' An object already in oref is written only as the field name plus its Int32 index, so an
         ' object reached again through another field is stored once.
         If iObjIdx <> -1 Then
-            bw.Write(GetMarker(Markers.FieldReference))
+            bw.Write(GetMarker(Markers.FieldIsLinkedRef))
             bw.Write(f.Name)
             bw.Write(iObjIdx)
             bw.Write(GetMarker(Markers.FieldEnd))
@@ -415,14 +415,14 @@ Partial Public Class FZ
         End If
 
         If Not (o Is Nothing) Then
-            bw.Write(GetMarker(Markers.Field))
+            bw.Write(GetMarker(Markers.FieldIsObject))
             bw.Write(f.Name)
             If FreezeObject(o, oref, sref, bw, IgnoreUnsupportedTypes) <> 0 Then
                 bw.Write(GetMarker(Markers.FieldObjectEnd))
             Else
                 'This type is not freezable, so just write a blank value
                 bw.BaseStream.Position = CurrentPos
-                bw.Write(GetMarker(Markers.[Nothing]))
+                bw.Write(GetMarker(Markers.FieldIsEmpty))
                 Return 2
             End If
         End If
@@ -450,20 +450,20 @@ Partial Public Class FZ
             oref.Add(fobj)
         End If
         If iObjIdx <> -1 Then
-            bw.Write(GetMarker(Markers.FieldReference))
+            bw.Write(GetMarker(Markers.FieldIsLinkedRef))
             bw.Write(f.Name)
             bw.Write(iObjIdx)
             bw.Write(GetMarker(Markers.FieldEnd))
             Return bw.BaseStream.Position - CurrentPos
         End If
-        bw.Write(GetMarker(Markers.FieldTypeArray))
+        bw.Write(GetMarker(Markers.FieldIsTypeArray))
         ' BinaryWriter writes the name length-prefixed; for example, "abc" takes 1 prefix byte
         ' plus 3 bytes.
         bw.Write(f.Name)
         bw.Write(fobj.Length)
         For Each tp In fobj
             If tp Is Nothing Then
-                bw.Write(GetMarker(Markers.Empty))
+                bw.Write(GetMarker(Markers.ElementIsEmpty))
             Else
                 st = ""
                 If Not tp.Assembly.GetName().Name.Equals("mscorlib", StringComparison.OrdinalIgnoreCase) Then
@@ -472,11 +472,11 @@ Partial Public Class FZ
                 Dim typename As String = tp.FullName + st
                 iStrIdx = GetStrIndex(typename, sref)
                 If iStrIdx = -1 Then
-                    bw.Write(GetMarker(Markers.[String]))
+                    bw.Write(GetMarker(Markers.ObjectTypeName))
                     bw.Write(typename)
                     sref.Add(typename)
                 Else
-                    bw.Write(GetMarker(Markers.StringReference))
+                    bw.Write(GetMarker(Markers.ObjectTypeNameRef))
                     bw.Write(iStrIdx)
                 End If
             End If
@@ -500,13 +500,13 @@ Partial Public Class FZ
             oref.Add(fobj)
         End If
         If iObjIdx <> -1 Then
-            bw.Write(GetMarker(Markers.FieldReference))
+            bw.Write(GetMarker(Markers.FieldIsLinkedRef))
             bw.Write(f.Name)
             bw.Write(iObjIdx)
             bw.Write(GetMarker(Markers.FieldEnd))
             Return bw.BaseStream.Position - CurrentPos
         End If
-        bw.Write(GetMarker(Markers.FieldGuid))
+        bw.Write(GetMarker(Markers.FieldIsGuidArray))
         bw.Write(f.Name)
         bw.Write(fobj.Length)
         For Each t As Guid In fobj
@@ -530,13 +530,13 @@ Partial Public Class FZ
             oref.Add(fobj)
         End If
         If iObjIdx <> -1 Then
-            bw.Write(GetMarker(Markers.FieldReference))
+            bw.Write(GetMarker(Markers.FieldIsLinkedRef))
             bw.Write(f.Name)
             bw.Write(iObjIdx)
             bw.Write(GetMarker(Markers.FieldEnd))
             Return bw.BaseStream.Position - CurrentPos
         End If
-        bw.Write(GetMarker(Markers.FieldDateTime))
+        bw.Write(GetMarker(Markers.FieldIsDateArray))
         bw.Write(f.Name)
         bw.Write(fobj.Length)
         For Each t As DateTime In fobj
@@ -561,13 +561,13 @@ Partial Public Class FZ
             oref.Add(fobj)
         End If
         If iObjIdx <> -1 Then
-            bw.Write(GetMarker(Markers.FieldReference))
+            bw.Write(GetMarker(Markers.FieldIsLinkedRef))
             bw.Write(f.Name)
             bw.Write(iObjIdx)
             bw.Write(GetMarker(Markers.FieldEnd))
             Return bw.BaseStream.Position - CurrentPos
         End If
-        bw.Write(GetMarker(Markers.FieldDecimal))
+        bw.Write(GetMarker(Markers.FieldIsDecimalArray))
         bw.Write(f.Name)
         bw.Write(fobj.Length)
         For Each t As Decimal In fobj
@@ -591,13 +591,13 @@ Partial Public Class FZ
             oref.Add(fobj)
         End If
         If iObjIdx <> -1 Then
-            bw.Write(GetMarker(Markers.FieldReference))
+            bw.Write(GetMarker(Markers.FieldIsLinkedRef))
             bw.Write(f.Name)
             bw.Write(iObjIdx)
             bw.Write(GetMarker(Markers.FieldEnd))
             Return bw.BaseStream.Position - CurrentPos
         End If
-        bw.Write(GetMarker(Markers.FieldDouble))
+        bw.Write(GetMarker(Markers.FieldIsDoubleArray))
         bw.Write(f.Name)
         bw.Write(fobj.Length)
         For Each t As Double In fobj
@@ -620,13 +620,13 @@ Partial Public Class FZ
             oref.Add(fobj)
         End If
         If iObjIdx <> -1 Then
-            bw.Write(GetMarker(Markers.FieldReference))
+            bw.Write(GetMarker(Markers.FieldIsLinkedRef))
             bw.Write(f.Name)
             bw.Write(iObjIdx)
             bw.Write(GetMarker(Markers.FieldEnd))
             Return bw.BaseStream.Position - CurrentPos
         End If
-        bw.Write(GetMarker(Markers.FieldSingle))
+        bw.Write(GetMarker(Markers.FieldIsSingleArray))
         bw.Write(f.Name)
         bw.Write(fobj.Length)
         For Each t As Single In fobj
@@ -650,13 +650,13 @@ Partial Public Class FZ
             oref.Add(fobj)
         End If
         If iObjIdx <> -1 Then
-            bw.Write(GetMarker(Markers.FieldReference))
+            bw.Write(GetMarker(Markers.FieldIsLinkedRef))
             bw.Write(f.Name)
             bw.Write(iObjIdx)
             bw.Write(GetMarker(Markers.FieldEnd))
             Return bw.BaseStream.Position - CurrentPos
         End If
-        bw.Write(GetMarker(Markers.FieldUInt64))
+        bw.Write(GetMarker(Markers.FieldIsUInt64Array))
         bw.Write(f.Name)
         bw.Write(fobj.Length)
         For Each t As UInt64 In fobj
@@ -679,13 +679,13 @@ Partial Public Class FZ
             oref.Add(fobj)
         End If
         If iObjIdx <> -1 Then
-            bw.Write(GetMarker(Markers.FieldReference))
+            bw.Write(GetMarker(Markers.FieldIsLinkedRef))
             bw.Write(f.Name)
             bw.Write(iObjIdx)
             bw.Write(GetMarker(Markers.FieldEnd))
             Return bw.BaseStream.Position - CurrentPos
         End If
-        bw.Write(GetMarker(Markers.FieldUInt32))
+        bw.Write(GetMarker(Markers.FieldIsUInt32Array))
         bw.Write(f.Name)
         bw.Write(fobj.Length)
         For Each t As UInt32 In fobj
@@ -708,13 +708,13 @@ Partial Public Class FZ
             oref.Add(fobj)
         End If
         If iObjIdx <> -1 Then
-            bw.Write(GetMarker(Markers.FieldReference))
+            bw.Write(GetMarker(Markers.FieldIsLinkedRef))
             bw.Write(f.Name)
             bw.Write(iObjIdx)
             bw.Write(GetMarker(Markers.FieldEnd))
             Return bw.BaseStream.Position - CurrentPos
         End If
-        bw.Write(GetMarker(Markers.FieldUInt16))
+        bw.Write(GetMarker(Markers.FieldIsUInt16Array))
         bw.Write(f.Name)
         bw.Write(fobj.Length)
         For Each t As UInt16 In fobj
@@ -738,13 +738,13 @@ Partial Public Class FZ
             oref.Add(fobj)
         End If
         If iObjIdx <> -1 Then
-            bw.Write(GetMarker(Markers.FieldReference))
+            bw.Write(GetMarker(Markers.FieldIsLinkedRef))
             bw.Write(f.Name)
             bw.Write(iObjIdx)
             bw.Write(GetMarker(Markers.FieldEnd))
             Return bw.BaseStream.Position - CurrentPos
         End If
-        bw.Write(GetMarker(Markers.FieldInt64))
+        bw.Write(GetMarker(Markers.FieldIsInt64Array))
         bw.Write(f.Name)
         bw.Write(fobj.Length)
         For Each t As Int64 In fobj
@@ -767,13 +767,13 @@ Partial Public Class FZ
             oref.Add(fobj)
         End If
         If iObjIdx <> -1 Then
-            bw.Write(GetMarker(Markers.FieldReference))
+            bw.Write(GetMarker(Markers.FieldIsLinkedRef))
             bw.Write(f.Name)
             bw.Write(iObjIdx)
             bw.Write(GetMarker(Markers.FieldEnd))
             Return bw.BaseStream.Position - CurrentPos
         End If
-        bw.Write(GetMarker(Markers.FieldInt32))
+        bw.Write(GetMarker(Markers.FieldIsInt32Array))
         bw.Write(f.Name)
         bw.Write(fobj.Length)
         For Each t As Int32 In fobj
@@ -796,13 +796,13 @@ Partial Public Class FZ
             oref.Add(fobj)
         End If
         If iObjIdx <> -1 Then
-            bw.Write(GetMarker(Markers.FieldReference))
+            bw.Write(GetMarker(Markers.FieldIsLinkedRef))
             bw.Write(f.Name)
             bw.Write(iObjIdx)
             bw.Write(GetMarker(Markers.FieldEnd))
             Return bw.BaseStream.Position - CurrentPos
         End If
-        bw.Write(GetMarker(Markers.FieldInt16))
+        bw.Write(GetMarker(Markers.FieldIsInt16Array))
         bw.Write(f.Name)
         bw.Write(fobj.Length)
         For Each t As Int16 In fobj
