@@ -89,7 +89,7 @@ Namespace PureComponents.EntrySet.Controls
         Inherits TaskPanelItem
 
         Friend Overrides Function Views() As Control()
-            Return New Control() {New Label With {.Height = 1, .Width = 300, .BackColor = SystemColors.ControlDark, .Margin = New Padding(3, 6, 3, 6), .AutoSize = False}}
+            Return New Control() {New Label With {.Height = 1, .Width = 10, .Anchor = AnchorStyles.Left Or AnchorStyles.Right, .BackColor = SystemColors.ControlDark, .Margin = New Padding(3, 6, 3, 6), .AutoSize = False}}
         End Function
     End Class
 
