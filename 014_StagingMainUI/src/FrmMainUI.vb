@@ -70,8 +70,8 @@ Public Class FrmMainUI
                     ' A folder counts as an agreement only if it holds options.dat plus props.dat
                     ' or Props.dat. Contains on the string array is an exact, case-sensitive match
                     ' of full paths, so other spellings are skipped silently.
-                    If (dirfiles.Contains(agreementdir & "\options.dat") AndAlso dirfiles.Contains(agreementdir & "\props.dat")) OrElse
-                    (dirfiles.Contains(agreementdir & "\options.dat") AndAlso dirfiles.Contains(agreementdir & "\Props.dat")) Then
+                    If (dirfiles.Contains(IO.Path.Combine(agreementdir, "options.dat")) AndAlso dirfiles.Contains(IO.Path.Combine(agreementdir, "props.dat"))) OrElse
+                    (dirfiles.Contains(IO.Path.Combine(agreementdir, "options.dat")) AndAlso dirfiles.Contains(IO.Path.Combine(agreementdir, "Props.dat"))) Then
                         ' The folder name serves both as the dictionary key and as CAGuid. Windows
                         ' paths are case-insensitive by default, so "\Props.dat" also opens a file
                         ' saved as props.dat.
@@ -231,13 +231,13 @@ Public Class FrmMainUI
                     ' A search type not listed in this Select gets no tree node, but it still has
                     ' an inventory row.
                     Select Case AgreementInfo.AgreementType
-                        Case iBase.FilterSearchType.CustomLDAPQuery
+                        Case iBase.FilterSearchType.Custom
                             addNode(CA.Value, CA.Value.CAGuid, CA.Value.CAGuid, AgreementNode_Custom, CA.Value, CA.Value.CArEanme)
-                        Case iBase.FilterSearchType.IUser
+                        Case iBase.FilterSearchType.MailboxEnabledUser
                             addNode(CA.Value, CA.Value.CAGuid, CA.Value.CAGuid, AgreementNode_MailboxEnabledUsers, CA.Value, CA.Value.CArEanme)
-                        Case iBase.FilterSearchType.IContact
+                        Case iBase.FilterSearchType.MailEnabledContact
                             addNode(CA.Value, CA.Value.CAGuid, CA.Value.CAGuid, AgreementNode_MailboxEnabledContact, CA.Value, CA.Value.CArEanme)
-                        Case iBase.FilterSearchType.Group
+                        Case iBase.FilterSearchType.MailEnabledGroup
                             addNode(CA.Value, CA.Value.CAGuid, CA.Value.CAGuid, AgreementNode_group, CA.Value, CA.Value.CArEanme)
                         Case iBase.FilterSearchType.MailEnabledUser
                             addNode(CA.Value, CA.Value.CAGuid, CA.Value.CAGuid, AgreementNode_MailEnabledUser, CA.Value, CA.Value.CArEanme)
@@ -285,7 +285,7 @@ Public Class FrmMainUI
         End If
 
         If DirectCast(Nodetag, ConnectionAgreement).HasRun Then
-            If DirectCast(Nodetag, ConnectionAgreement).AgreementType = iBase.FilterSearchType.Group Then
+            If DirectCast(Nodetag, ConnectionAgreement).AgreementType = iBase.FilterSearchType.MailEnabledGroup Then
                 If DirectCast(Nodetag, ConnectionAgreement).NumberFailed = 0 Then
                     If DirectCast(Nodetag, ConnectionAgreement).HasIncompleteMembers Then
                         AgreementNode.ImageIndex = 2
@@ -1151,7 +1151,7 @@ Public Class FrmMainUI
                 Else
                     TsUsnTracking.Text = "Enable USN tracking"
                 End If
-                If DirectCast(TreeView.SelectedNode.Tag, ConnectionAgreement).AgreementType = iBase.FilterSearchType.Group Then
+                If DirectCast(TreeView.SelectedNode.Tag, ConnectionAgreement).AgreementType = iBase.FilterSearchType.MailEnabledGroup Then
                     'we can get more info about the objects if this is a group report
                     If DirectCast(TreeView.SelectedNode.Tag, ConnectionAgreement).HasGroupResultData Then
                         GroupReportsToolStripMenuItem.Enabled = True
@@ -1199,16 +1199,16 @@ Public Class FrmMainUI
                     Case _Copy.AgreementClass
                         PasteAgreementSchemaToolStripMenuItem.Enabled = True
                         Exit Sub
-                    Case iBase.FilterSearchType.CustomLDAPQuery
+                    Case iBase.FilterSearchType.Custom
                         PasteAgreementSchemaToolStripMenuItem.Enabled = False
-                    Case iBase.FilterSearchType.IUser, iBase.FilterSearchType.IContact, iBase.FilterSearchType.MailEnabledUser
-                        If Not _Copy.AgreementClass = iBase.FilterSearchType.Group Then
+                    Case iBase.FilterSearchType.MailboxEnabledUser, iBase.FilterSearchType.MailEnabledContact, iBase.FilterSearchType.MailEnabledUser
+                        If Not _Copy.AgreementClass = iBase.FilterSearchType.MailEnabledGroup Then
                             PasteAgreementSchemaToolStripMenuItem.Enabled = True
                         Else
                             PasteAgreementSchemaToolStripMenuItem.Enabled = False
                         End If
-                    Case iBase.FilterSearchType.Group
-                        If _Copy.AgreementClass = iBase.FilterSearchType.Group Then
+                    Case iBase.FilterSearchType.MailEnabledGroup
+                        If _Copy.AgreementClass = iBase.FilterSearchType.MailEnabledGroup Then
                             PasteAgreementSchemaToolStripMenuItem.Enabled = True
                         Else
                             PasteAgreementSchemaToolStripMenuItem.Enabled = False
@@ -1415,7 +1415,7 @@ Public Class FrmMainUI
     ''' </summary>
     Private Sub CheckForUpdates(Bgw As System.ComponentModel.BackgroundWorker)
         Try
-            Dim result As Hashtable = Ellerix.Migration.Staging.Logic.CheckForUpdates("http://download.vendor.example/products/updates/CurrentCSVersion.txt")
+            Dim result As Hashtable = Ellerix.Migration.Staging.Logic.CheckForUpdates(New Uri(New Uri(My.Application.Info.DirectoryPath & "/"), My.Settings.UpdateCheckURL).AbsoluteUri)
             If Not result Is Nothing AndAlso result.ContainsKey("Version") Then
                 ' ProgressChanged acts only when the value is 12 and ignores any other value.
                 Bgw.ReportProgress(12, result)

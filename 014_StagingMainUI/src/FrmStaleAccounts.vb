@@ -180,9 +180,9 @@ Public Class FrmStaleAccounts
                         Try
                             ' Column index 0 is the source GUID by its place in the column
                             ' collection. User reordering changes only the display order, not this
-                            ' index. The link attribute is the custom name for LinkOther,
+                            ' index. The link attribute is the custom name for Custom,
                             ' otherwise the enum member's name.
-                            Using userMoveFrom As DirectoryServices.DirectoryEntry = Staging.Logic.FindMatchBasedOnGUID(GC, row.Cells(0).Value.ToString, IIf(op.LinkAttribute = Staging.iBase.LinkAttrib.LinkOther, op.CustomLinkAttribute, [Enum].GetName(GetType(Staging.iBase.LinkAttrib), op.LinkAttribute)), op.TargetCreds)
+                            Using userMoveFrom As DirectoryServices.DirectoryEntry = Staging.Logic.FindMatchBasedOnGUID(GC, row.Cells(0).Value.ToString, IIf(op.LinkAttribute = Staging.iBase.LinkAttrib.Custom, op.CustomLinkAttribute, [Enum].GetName(GetType(Staging.iBase.LinkAttrib), op.LinkAttribute)), op.TargetCreds)
 
                                 If Not userMoveFrom Is Nothing Then
                                     'we have found the account in the target, let's delete it

@@ -42,6 +42,19 @@ Namespace My
                 Return defaultInstance
             End Get
         End Property
+
+        ''' <summary>
+        ''' Where the update check reads CurrentCSVersion.txt; a relative address names a file in the
+        ''' program folder.
+        ''' </summary>
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(), _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("http://download.vendor.example/products/updates/CurrentCSVersion.txt")> _
+        Public ReadOnly Property UpdateCheckURL() As String
+            Get
+                Return CType(Me("UpdateCheckURL"), String)
+            End Get
+        End Property
     End Class
 End Namespace
 
