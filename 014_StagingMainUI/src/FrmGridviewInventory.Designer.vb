@@ -224,8 +224,8 @@ Partial Class FrmGridviewInventory
         '
         'TblAgreementsBindingSource
         '
-        Me.TblAgreementsBindingSource.DataMember = "Tbl_Agreements"
         Me.TblAgreementsBindingSource.DataSource = Me.DSAgreementsBindingSource
+        Me.TblAgreementsBindingSource.DataMember = "Tbl_Agreements"
         '
         'DSAgreementsBindingSource
         '

@@ -86,7 +86,7 @@ Partial Class FrmGroupMembersReport
         'TSGroupMemberStatusBindingSource
         '
         Me.TSGroupMemberStatusBindingSource.DataMember = "TS_GroupMemberStatus"
-        Me.TSGroupMemberStatusBindingSource.DataSource = GetType(Ellerix.Migration.Staging.DS_JobResults)
+        Me.TSGroupMemberStatusBindingSource.DataSource = New Ellerix.Migration.Staging.DS_JobResults
         '
         'ToolStrip1
         '

@@ -160,7 +160,7 @@ Partial Class FrmGroupStatusReport
         'TSGroupResultsBindingSource
         '
         Me.TSGroupResultsBindingSource.DataMember = "TS_GroupResults"
-        Me.TSGroupResultsBindingSource.DataSource = GetType(Ellerix.Migration.Staging.DS_JobResults)
+        Me.TSGroupResultsBindingSource.DataSource = New Ellerix.Migration.Staging.DS_JobResults
         '
         'KryptonHeaderGroup1
         '

@@ -72,10 +72,10 @@ Public Class FrmMainUI
                     ' of full paths, so other spellings are skipped silently.
                     If (dirfiles.Contains(IO.Path.Combine(agreementdir, "options.dat")) AndAlso dirfiles.Contains(IO.Path.Combine(agreementdir, "props.dat"))) OrElse
                     (dirfiles.Contains(IO.Path.Combine(agreementdir, "options.dat")) AndAlso dirfiles.Contains(IO.Path.Combine(agreementdir, "Props.dat"))) Then
-                        ' The folder name serves both as the dictionary key and as CAGuid. Windows
-                        ' paths are case-insensitive by default, so "\Props.dat" also opens a file
-                        ' saved as props.dat.
-                        Dim CA As ConnectionAgreement = New ConnectionAgreement(String.Empty, agreementdir, IO.Path.GetFileName(agreementdir), agreementdir & "\options.dat", agreementdir & "\Props.dat", agreementdir & "\Logs")
+                        ' The folder name serves both as the dictionary key and as CAGuid. The props
+                        ' file is named props.dat, as the schema editor and the engine name it, so a
+                        ' paste writes the file they read also where paths are case-sensitive.
+                        Dim CA As ConnectionAgreement = New ConnectionAgreement(String.Empty, agreementdir, IO.Path.GetFileName(agreementdir), agreementdir & "\options.dat", agreementdir & "\props.dat", agreementdir & "\Logs")
                         Try
                             If IO.File.Exists(agreementdir & "\name.dat") Then
                                 CA.CArEanme = IO.File.ReadAllText(agreementdir & "\name.dat")
@@ -933,7 +933,7 @@ Public Class FrmMainUI
                 'copy the options.dat
                 IO.File.Copy(DirectCast(TreeView.SelectedNode.Tag, ConnectionAgreement).FullPath & "\options.dat", newAgreementDir.FullName & "\options.dat")
                 'Copy the Props.dat
-                IO.File.Copy(DirectCast(TreeView.SelectedNode.Tag, ConnectionAgreement).FullPath & "\props.dat", newAgreementDir.FullName & "\Props.dat")
+                IO.File.Copy(DirectCast(TreeView.SelectedNode.Tag, ConnectionAgreement).FullPath & "\props.dat", newAgreementDir.FullName & "\props.dat")
 
                 ' The shortcut result is not checked, so a clone is still created when the
                 ' shortcut cannot be written.

@@ -90,7 +90,7 @@ Partial Class FrmStaleAccounts
         'TsSynchDatabaseBindingSource
         '
         Me.TsSynchDatabaseBindingSource.DataMember = "Ts_SynchDatabase"
-        Me.TsSynchDatabaseBindingSource.DataSource = GetType(DS_SynchObjectDataBase)
+        Me.TsSynchDatabaseBindingSource.DataSource = New DS_SynchObjectDataBase
         '
         'KryptonHeaderGroup1
         '
