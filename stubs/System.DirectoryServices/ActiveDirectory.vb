@@ -380,6 +380,8 @@ Namespace System.DirectoryServices.ActiveDirectory
     End Class
 
     Public Class ActiveDirectorySchema
+        Implements IDisposable
+
         Private ReadOnly _context As DirectoryContext
         Private ReadOnly _name As String
 
@@ -404,9 +406,14 @@ Namespace System.DirectoryServices.ActiveDirectory
                     Return New ActiveDirectorySchemaClass(f, ldapDisplayName)
                 End Function)
         End Function
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+        End Sub
     End Class
 
     Public Class ActiveDirectorySchemaClass
+        Implements IDisposable
+
         Private ReadOnly _optional As New ActiveDirectorySchemaPropertyCollection
 
         ''' <summary>Reads mayContain and systemMayContain of the class, its superclasses and its auxiliary classes.</summary>
@@ -440,6 +447,9 @@ Namespace System.DirectoryServices.ActiveDirectory
                 Return _optional
             End Get
         End Property
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+        End Sub
     End Class
 
     Public Class ActiveDirectorySchemaPropertyCollection
