@@ -1,9 +1,9 @@
 Imports System.IO.File
 Imports System.Collections.Generic
-Imports Ellerix.migration.staging.logic.OptionsBase
+Imports ErrStatus = Ellerix.Migration.Staging.iBase.ErrStatus
 Imports Ellerix.Migration.Staging.Logic
 Imports System.DirectoryServices
-Imports Ellerix.Migration.Staging.Logic.objectbase.iBase
+Imports Status = Ellerix.Migration.Staging.iBase.Status
 Imports System.IO
 
 
@@ -108,11 +108,11 @@ Module Module1
     ''' </summary>
     Private Sub DoLoadNotifySettings()
         Try
-            _SendNotifications = CBool(Common.ObtainAppSetting("SendNotifications", Common.AppSettingType.reg_type_boolean, "Control", False, ""))
-            _SendLogASAttachment = CBool(Common.ObtainAppSetting("SendNotificationsWithLOG", Common.AppSettingType.reg_type_boolean, "Control", False, ""))
+            _SendNotifications = CBool(Common.ObtainAppSetting("SendNotifications", Common.AppSettingType.LOGICALTYPE, "Control", False, ""))
+            _SendLogASAttachment = CBool(Common.ObtainAppSetting("SendNotificationsWithLOG", Common.AppSettingType.LOGICALTYPE, "Control", False, ""))
             ' Cleared first so a repeated call does not duplicate addresses.
             _listOfEmailAddressesToSendTo.Clear()
-            _listOfEmailAddressesToSendTo.AddRange(Common.ObtainAppSetting("NotificationEmailList", Common.AppSettingType.reg_type_stringArray, "Control", False, ""))
+            _listOfEmailAddressesToSendTo.AddRange(Common.ObtainAppSetting("NotificationEmailList", Common.AppSettingType.STRINGARRAYTYPE, "Control", False, ""))
 
             'in production this is static nothing should be able to change this.
             _SendLogASAttachment = False
@@ -478,7 +478,7 @@ Module Module1
                         Dim EndMessage As String = My.Resources.Strings.Processed0ObjectsWith1Completed2FailedAnd3SkippedAs
                         ' Counts only objects that landed in one of the three lists. Example: 10
                         ' completed, 2 failed and 3 skipped give 15. In What If mode objects
-                        ' returning SR_err_AR are held in NewObjects only and appear in no total.
+                        ' returning Provisioned are held in NewObjects only and appear in no total.
                         Dim TotalObjectscount As Integer = (_CompletedUsers.Count + _FailedUsers.Count + _SkippedUsers.Count)
 
 
@@ -658,7 +658,7 @@ Module Module1
 
             HtMLStringbody = String.Format(HtMLStringbody, ReplaceTextList)
             Try
-                Using Metrics As New WsMetrics.WSMigrationClient
+                Using Metrics As New WsAzure.WSMigrationClient
                     ' The log is zipped in memory as a single entry named after the log file and
                     ' sent as "<log name>.zip".
                     If _SendLogASAttachment = True Then
@@ -770,14 +770,14 @@ Module Module1
     Private Sub DoTask()
         'insure that there are no enabled propeties to be synchronised that use the link attribute on the target object.
         If CaOptions.IsWhatIfMode = False Then
-            ' The link attribute name is the custom name for LA_TYPE_EXISTINGCUSTOM, otherwise the
+            ' The link attribute name is the custom name for Custom, otherwise the
             ' enum member name. The same expression is repeated further down and must stay in step
             ' with this one.
-            Dim TargetProp As Synch_Property = Props.findPropByName(IIf(CaOptions.LinkAttribute = iBase.LinkAttrib.LA_TYPE_EXISTINGCUSTOM, CaOptions.CustomLinkAttribute, IIf(CaOptions.LinkAttribute = iBase.LinkAttrib.LA_TYPE_EXISTINGCUSTOM, CaOptions.CustomLinkAttribute, [Enum].GetName(GetType(iBase.LinkAttrib), CaOptions.LinkAttribute))))
+            Dim TargetProp As Synch_Property = Props.findPropByName(IIf(CaOptions.LinkAttribute = iBase.LinkAttrib.Custom, CaOptions.CustomLinkAttribute, IIf(CaOptions.LinkAttribute = iBase.LinkAttrib.Custom, CaOptions.CustomLinkAttribute, [Enum].GetName(GetType(iBase.LinkAttrib), CaOptions.LinkAttribute))))
             ' The run refuses to start when the link attribute is also an enabled property that is
             ' not overridden.
             If Not TargetProp Is Nothing AndAlso TargetProp.IsEnabled = True AndAlso TargetProp.IsOverRidden = False Then
-                WriteConsole("The connection agreement link attribute '" & IIf(CaOptions.LinkAttribute = iBase.LinkAttrib.LA_TYPE_EXISTINGCUSTOM, CaOptions.CustomLinkAttribute, IIf(CaOptions.LinkAttribute = iBase.LinkAttrib.LA_TYPE_EXISTINGCUSTOM, CaOptions.CustomLinkAttribute, [Enum].GetName(GetType(iBase.LinkAttrib), CaOptions.LinkAttribute))) & "' is an enabled property to be synchronized to the target object. This is not supported. You must either disable this property in the schema prop editor or change the connection agreement to use another custom attribute as the link attribute.", True)
+                WriteConsole("The connection agreement link attribute '" & IIf(CaOptions.LinkAttribute = iBase.LinkAttrib.Custom, CaOptions.CustomLinkAttribute, IIf(CaOptions.LinkAttribute = iBase.LinkAttrib.Custom, CaOptions.CustomLinkAttribute, [Enum].GetName(GetType(iBase.LinkAttrib), CaOptions.LinkAttribute))) & "' is an enabled property to be synchronized to the target object. This is not supported. You must either disable this property in the schema prop editor or change the connection agreement to use another custom attribute as the link attribute.", True)
 
 
                 Exit Sub
@@ -790,8 +790,8 @@ Module Module1
             WriteConsole(My.Resources.Strings.BindingToAGCInTheSourceDomain)
 
             Dim GcError As Exception = Nothing
-            If Common.ObtainAppSetting("ForceSourceGC", Common.AppSettingType.reg_type_string, "Control", False, "") <> "" Then
-                SourceGc = LDAP.Common.GetAdObject("GC://" & Common.ObtainAppSetting("ForceSourceGC", Common.AppSettingType.reg_type_string, "Control", False, ""), CaOptions.SourceCreds.NetworkCreds.Domain, CaOptions.SourceCreds.NetworkCreds.UserName, CaOptions.SourceCreds.NetworkCreds.Password, False, False, GcError)
+            If Common.ObtainAppSetting("ForceSourceGC", Common.AppSettingType.STRINGTYPE, "Control", False, "") <> "" Then
+                SourceGc = LDAP.Common.GetAdObject("GC://" & Common.ObtainAppSetting("ForceSourceGC", Common.AppSettingType.STRINGTYPE, "Control", False, ""), CaOptions.SourceCreds.NetworkCreds.Domain, CaOptions.SourceCreds.NetworkCreds.UserName, CaOptions.SourceCreds.NetworkCreds.Password, False, False, GcError)
             Else
                 ' Discovery reports problems through LogMessage. GcError is filled only by the
                 ' forced bind above.
@@ -899,8 +899,8 @@ Module Module1
                 End If
                 ' OverrideTargetVersionString replaces the detected Exchange version. That value
                 ' selects the PowerShell branch below and the RUS notice in the second passes.
-                If Common.ObtainAppSetting("OverrideTargetVersionString", Common.AppSettingType.reg_type_string, "Control", False, "") <> String.Empty Then
-                    TargetExchangeOrg.ExchangeVersionString(False) = CStr(Common.ObtainAppSetting("OverrideTargetVersionString", Common.AppSettingType.reg_type_string, "Control", False, ""))
+                If Common.ObtainAppSetting("OverrideTargetVersionString", Common.AppSettingType.STRINGTYPE, "Control", False, "") <> String.Empty Then
+                    TargetExchangeOrg.ExchangeVersionString(False) = CStr(Common.ObtainAppSetting("OverrideTargetVersionString", Common.AppSettingType.STRINGTYPE, "Control", False, ""))
                 End If
 
 
@@ -930,23 +930,23 @@ Module Module1
                     If TargetAppSettings.ContainsKey("LinkAttribute") = True Then
                         PreviousUsedLinkAttribute = TargetAppSettings.Item("LinkAttribute")
                     Else
-                        TargetAppSettings.Add("LinkAttribute", IIf(CaOptions.LinkAttribute = iBase.LinkAttrib.LA_TYPE_EXISTINGCUSTOM, CaOptions.CustomLinkAttribute, IIf(CaOptions.LinkAttribute = iBase.LinkAttrib.LA_TYPE_EXISTINGCUSTOM, CaOptions.CustomLinkAttribute, [Enum].GetName(GetType(iBase.LinkAttrib), CaOptions.LinkAttribute))))
+                        TargetAppSettings.Add("LinkAttribute", IIf(CaOptions.LinkAttribute = iBase.LinkAttrib.Custom, CaOptions.CustomLinkAttribute, IIf(CaOptions.LinkAttribute = iBase.LinkAttrib.Custom, CaOptions.CustomLinkAttribute, [Enum].GetName(GetType(iBase.LinkAttrib), CaOptions.LinkAttribute))))
                         settings.SaveSettings(Common.ApplicatioName, TargetAppSettings)
-                        PreviousUsedLinkAttribute = IIf(CaOptions.LinkAttribute = iBase.LinkAttrib.LA_TYPE_EXISTINGCUSTOM, CaOptions.CustomLinkAttribute, [Enum].GetName(GetType(iBase.LinkAttrib), CaOptions.LinkAttribute))
+                        PreviousUsedLinkAttribute = IIf(CaOptions.LinkAttribute = iBase.LinkAttrib.Custom, CaOptions.CustomLinkAttribute, [Enum].GetName(GetType(iBase.LinkAttrib), CaOptions.LinkAttribute))
                     End If
                 End Using
 
             Catch ex As Exception
                 ' If the settings cannot be read or saved, this agreement's own attribute is used,
                 ' so the comparison below passes.
-                PreviousUsedLinkAttribute = IIf(CaOptions.LinkAttribute = iBase.LinkAttrib.LA_TYPE_EXISTINGCUSTOM, CaOptions.CustomLinkAttribute, [Enum].GetName(GetType(iBase.LinkAttrib), CaOptions.LinkAttribute))
+                PreviousUsedLinkAttribute = IIf(CaOptions.LinkAttribute = iBase.LinkAttrib.Custom, CaOptions.CustomLinkAttribute, [Enum].GetName(GetType(iBase.LinkAttrib), CaOptions.LinkAttribute))
             End Try
         End If
 
         'now we check to see if we have a match.
-        If IIf(CaOptions.LinkAttribute = iBase.LinkAttrib.LA_TYPE_EXISTINGCUSTOM, CaOptions.CustomLinkAttribute, IIf(CaOptions.LinkAttribute = iBase.LinkAttrib.LA_TYPE_EXISTINGCUSTOM, CaOptions.CustomLinkAttribute, [Enum].GetName(GetType(iBase.LinkAttrib), CaOptions.LinkAttribute))) <> PreviousUsedLinkAttribute Then
+        If IIf(CaOptions.LinkAttribute = iBase.LinkAttrib.Custom, CaOptions.CustomLinkAttribute, IIf(CaOptions.LinkAttribute = iBase.LinkAttrib.Custom, CaOptions.CustomLinkAttribute, [Enum].GetName(GetType(iBase.LinkAttrib), CaOptions.LinkAttribute))) <> PreviousUsedLinkAttribute Then
             ' A mismatch stops the run before any source object is read.
-            WriteConsole("The connection agreement link attribute '" & IIf(CaOptions.LinkAttribute = iBase.LinkAttrib.LA_TYPE_EXISTINGCUSTOM, CaOptions.CustomLinkAttribute, IIf(CaOptions.LinkAttribute = iBase.LinkAttrib.LA_TYPE_EXISTINGCUSTOM, CaOptions.CustomLinkAttribute, [Enum].GetName(GetType(iBase.LinkAttrib), CaOptions.LinkAttribute))) & "' is not the same as the previously used global link attribute '" & PreviousUsedLinkAttribute & "'. All agreements to this target Exchange forest must use the same link attribute. Please edit the agreement and use the global link attribute " & PreviousUsedLinkAttribute, True)
+            WriteConsole("The connection agreement link attribute '" & IIf(CaOptions.LinkAttribute = iBase.LinkAttrib.Custom, CaOptions.CustomLinkAttribute, IIf(CaOptions.LinkAttribute = iBase.LinkAttrib.Custom, CaOptions.CustomLinkAttribute, [Enum].GetName(GetType(iBase.LinkAttrib), CaOptions.LinkAttribute))) & "' is not the same as the previously used global link attribute '" & PreviousUsedLinkAttribute & "'. All agreements to this target Exchange forest must use the same link attribute. Please edit the agreement and use the global link attribute " & PreviousUsedLinkAttribute, True)
 
             Exit Sub
         End If
@@ -1038,7 +1038,7 @@ Module Module1
             ' logged and does not change the totals.
             Try
                 Logic.LogEvent("Attempting to Start Post Job-script.", CaOptions.LogInfo, False, False, ConsoleColor.Yellow)
-                Logic.RunScript(New Logic.ScriptDirectoryObejcts(Nothing, Nothing), CaOptions, Logic.ScriptMode.Mode_JobFinalization)
+                Logic.RunScript(New Logic.ScriptDirectoryObejcts(Nothing, Nothing), CaOptions, Logic.ScriptMode.PostjobScript)
                 Logic.LogEvent("Completed Post Job-script.", CaOptions.LogInfo, False, False, ConsoleColor.Yellow)
             Catch ex As Exception
                 Logic.LogEvent("Error running Post Job-script.. The error was:" + ex.ToString, CaOptions.LogInfo, False, True, ConsoleColor.Green)
@@ -1060,7 +1060,7 @@ Module Module1
         WriteConsole("Searching for source users with the following search filter: " & SearchFilter, , ConsoleColor.White)
 
         'make sure that the noreputy attribute is a part of the search results
-        Dim NoRepattrib As String = CStr(Common.ObtainAppSetting("NOREPAttributeName", Common.AppSettingType.reg_type_string, "Control", True, ""))
+        Dim NoRepattrib As String = CStr(Common.ObtainAppSetting("NOREPAttributeName", Common.AppSettingType.STRINGTYPE, "Control", True, ""))
         ' The NOREP attribute name comes from the registry. It is added to the properties to load
         ' so the skip test below can read it from the search result.
         If NoRepattrib <> String.Empty Then
@@ -1148,7 +1148,7 @@ Module Module1
                 noreptest = LDAP.Common.GetSRStringProp(resROW, NoRepattrib, vbCr, False)
 
                 If Not String.IsNullOrEmpty(noreptest) Then 'user has had the value ser since this is the only value being injected into NOREP
-                    Dim NoRepAttributeValue As String = CStr(Common.ObtainAppSetting("NoRepAttributeValue", Common.AppSettingType.reg_type_string, "Control", True, ""))
+                    Dim NoRepAttributeValue As String = CStr(Common.ObtainAppSetting("NoRepAttributeValue", Common.AppSettingType.STRINGTYPE, "Control", True, ""))
                     ' Comparing both the upper-cased and lower-cased forms makes the match
                     ' case-insensitive. The expected value is read from the registry again for
                     ' each object.
@@ -1166,7 +1166,7 @@ Module Module1
             If Not IsLinked Then
                 'here we get the Dir entry for the current source object.
                 Dim CurrentSourceUser As DirectoryEntry = LDAP.Common.GetAdObject(resROW.Path, CaOptions.SourceCreds.Domain, CaOptions.SourceCreds.Username, CaOptions.SourceCreds.Password, False, False, Nothing)
-                ' A source object that cannot be bound gets a made-up SR_err_AW status, so it
+                ' A source object that cannot be bound gets a made-up Failed status, so it
                 ' counts as failed.
                 Dim Status As Status = Nothing
                 'here we need to create the current object class form the source object data we just read.
@@ -1179,39 +1179,39 @@ Module Module1
                     ProcessUser.Dispose()
                 Else
                     'fabricate a status for the current no work item.
-                    Status = New Status(ErrStatus.SR_err_AW, "Could not bind to source object " & resROW.Path & ". The object may have been moved or deleted.", "")
+                    Status = New Status(ErrStatus.Failed, "Could not bind to source object " & resROW.Path & ". The object may have been moved or deleted.", "")
                 End If
 
                 'set syncronization status 
                 Select Case Status.ReasonCode
-                    ' SR_err_AS and SR_err_AE count as completed; SR_err_AF, AW, AZ and AD count
+                    ' Completed and MigratingSkip count as completed; CompletedWithErrors, Failed, FailedDupeCheck and None count
                     ' as failed. Any code not listed here is recorded nowhere.
-                    Case iBase.ErrStatus.SR_err_AS
+                    Case iBase.ErrStatus.Completed
                         WriteConsole(My.Resources.Strings.ProcessForUser & UserDn & My.Resources.Strings.Completed, , ConsoleColor.White)
                         Status.SourceDN = UserDn
                         _CompletedUsers.Add(Status)
 
-                    Case iBase.ErrStatus.SR_err_AF
+                    Case iBase.ErrStatus.CompletedWithErrors
                         WriteConsole(My.Resources.Strings.ProcessForUser & UserDn & My.Resources.Strings.CompletedWithErrors, True)
                         Status.SourceDN = UserDn
                         _FailedUsers.Add(Status)
 
-                    Case iBase.ErrStatus.SR_err_AW, iBase.ErrStatus.SR_err_AZ
+                    Case iBase.ErrStatus.Failed, iBase.ErrStatus.FailedDupeCheck
                         WriteConsole(My.Resources.Strings.ProcessForUser & UserDn & My.Resources.Strings.Failed, True)
                         Status.SourceDN = UserDn
                         _FailedUsers.Add(Status)
 
-                    Case iBase.ErrStatus.SR_err_AD
+                    Case iBase.ErrStatus.None
                         WriteConsole(My.Resources.Strings.ProcessForUser & UserDn & My.Resources.Strings.ReturnedWithNoStatusPleaseVerifyObject, True)
                         Status.SourceDN = UserDn
                         _FailedUsers.Add(Status)
 
-                    Case iBase.ErrStatus.SR_err_AE
+                    Case iBase.ErrStatus.MigratingSkip
                         WriteConsole(My.Resources.Strings.ProcessForUser & UserDn & " has resulted in this object being skipped as its currently marked as activity migrating.", , ConsoleColor.White)
                         Status.SourceDN = UserDn
                         _CompletedUsers.Add(Status)
 
-                    Case iBase.ErrStatus.SR_err_AR
+                    Case iBase.ErrStatus.Provisioned
                         WriteConsole(My.Resources.Strings.ProcessForUser & UserDn & " object creation completed. Object is new and will automatically be processed in a second pass to set Exchange attributes.", , ConsoleColor.White)
                         ' No second pass follows in What If mode, so objects listed here appear in
                         ' no total.
@@ -1226,13 +1226,13 @@ Module Module1
             ElseIf NORepSet = True AndAlso IsLinked = True Then
                 WriteConsole("User " & UserDn & " has been skipped due to NOREP being present in " & NoRepattrib & ".", , ConsoleColor.Green)
 
-                Dim ObjStatus As Status = New Status(ErrStatus.SR_err_SKIP_ALREADY_MIGRATED, "User " & UserDn & " has been skipped due to NOREP being present in " & NoRepattrib & ".", "")
+                Dim ObjStatus As Status = New Status(ErrStatus.Skipped, "User " & UserDn & " has been skipped due to NOREP being present in " & NoRepattrib & ".", "")
                 ObjStatus.SourceDN = UserDn
                 _SkippedUsers.Add(ObjStatus)
             Else 'then the users were not processed as they are link by part of a previous run.
                 ' Objects linked by an earlier run are skipped. In What If mode no database row is
                 ' removed.
-                Dim ObjStatus As Status = New Status(ErrStatus.SR_err_SKIP_ALREADY_MIGRATED, "User " & UserDn & My.Resources.Strings.IsBeingSkippedAsItHasAlreadyBeenMigratedFromTheSource, "")
+                Dim ObjStatus As Status = New Status(ErrStatus.Skipped, "User " & UserDn & My.Resources.Strings.IsBeingSkippedAsItHasAlreadyBeenMigratedFromTheSource, "")
                 WriteConsole("User " & UserDn & My.Resources.Strings.IsBeingSkippedAsItHasAlreadyBeenMigratedFromTheSource, , ConsoleColor.Green)
                 ObjStatus.SourceDN = UserDn
                 _SkippedUsers.Add(ObjStatus)
@@ -1278,7 +1278,7 @@ Module Module1
         Dim SearchFilter As String = CaOptions.SourceFilter.ResolvedProductionFilter(False)
         WriteConsole("Searching for source groups with the following search filter: " & SearchFilter, , ConsoleColor.White)
         'make sure that the noreputy attribute is a part of the search results
-        Dim NoRepattrib As String = CStr(Common.ObtainAppSetting("NOREPAttributeName", Common.AppSettingType.reg_type_string, "Control", True, ""))
+        Dim NoRepattrib As String = CStr(Common.ObtainAppSetting("NOREPAttributeName", Common.AppSettingType.STRINGTYPE, "Control", True, ""))
         If NoRepattrib <> String.Empty Then
             If CaOptions.SourceFilter.PropertiesToLoad.Contains(NoRepattrib) = False Then
                 CaOptions.SourceFilter.PropertiesToLoad.Add(NoRepattrib)
@@ -1301,7 +1301,7 @@ Module Module1
 
 
         'here we get a list of the active objects in the targt environment based on the link attribute for the CA.
-        WriteConsole("Building list of target objects to use for member resolution based on link attribute " & IIf(CaOptions.LinkAttribute = iBase.LinkAttrib.LA_TYPE_EXISTINGCUSTOM, CaOptions.CustomLinkAttribute, IIf(CaOptions.LinkAttribute = iBase.LinkAttrib.LA_TYPE_EXISTINGCUSTOM, CaOptions.CustomLinkAttribute, [Enum].GetName(GetType(iBase.LinkAttrib), CaOptions.LinkAttribute))))
+        WriteConsole("Building list of target objects to use for member resolution based on link attribute " & IIf(CaOptions.LinkAttribute = iBase.LinkAttrib.Custom, CaOptions.CustomLinkAttribute, IIf(CaOptions.LinkAttribute = iBase.LinkAttrib.Custom, CaOptions.CustomLinkAttribute, [Enum].GetName(GetType(iBase.LinkAttrib), CaOptions.LinkAttribute))))
         ' Built once before the loop and shared by every group for member resolution. A Nothing
         ' result is replaced by an empty dictionary.
         Dim SynchObject As Dictionary(Of String, String) = DoFindSynchObjectsInTarget(CaOptions.UseLinkAttribute, CaOptions.LinkAttribute, targetGc, CaOptions)
@@ -1362,7 +1362,7 @@ Module Module1
                 noreptest = LDAP.Common.GetSRStringProp(resROW, NoRepattrib, vbCr, False)
 
                 If Not String.IsNullOrEmpty(noreptest) Then 'user has had the value ser since this is the only value being injected into NOREP
-                    Dim NoRepAttributeValue As String = CStr(Common.ObtainAppSetting("NoRepAttributeValue", Common.AppSettingType.reg_type_string, "Control", True, ""))
+                    Dim NoRepAttributeValue As String = CStr(Common.ObtainAppSetting("NoRepAttributeValue", Common.AppSettingType.STRINGTYPE, "Control", True, ""))
                     If noreptest.ToUpper.Contains(NoRepAttributeValue.ToUpper) OrElse noreptest.ToLower.Contains(NoRepAttributeValue.ToLower) Then
                         IsLinked = True 'we set to islinked this way the existing checking code will handle this
                         NORepSet = True
@@ -1385,32 +1385,32 @@ Module Module1
                     processGroup.Dispose()
                 Else
                     'fabricate a status for the current no work item.
-                    Status = New Status(ErrStatus.SR_err_AW, "Could not bind to source object " & resROW.Path & ". The object may have been moved or deleted.", "")
+                    Status = New Status(ErrStatus.Failed, "Could not bind to source object " & resROW.Path & ". The object may have been moved or deleted.", "")
                 End If
 
                 'set syncronization status 
                 Select Case Status.ReasonCode
-                    Case iBase.ErrStatus.SR_err_AS
+                    Case iBase.ErrStatus.Completed
                         WriteConsole("Process for group " & UserDn & My.Resources.Strings.Completed, , ConsoleColor.White)
                         Status.SourceDN = UserDn
                         _CompletedUsers.Add(Status)
                         NewObjectsForRelinking.Add(New NewObject(resROW.Path, UserDn, Now))
-                    Case iBase.ErrStatus.SR_err_AF
+                    Case iBase.ErrStatus.CompletedWithErrors
                         WriteConsole("Process for group " & UserDn & My.Resources.Strings.CompletedWithErrors, True)
                         Status.SourceDN = UserDn
                         _FailedUsers.Add(Status)
 
-                    Case iBase.ErrStatus.SR_err_AW, iBase.ErrStatus.SR_err_AZ
+                    Case iBase.ErrStatus.Failed, iBase.ErrStatus.FailedDupeCheck
                         WriteConsole("Process for group " & UserDn & My.Resources.Strings.Failed, True)
                         Status.SourceDN = UserDn
                         _FailedUsers.Add(Status)
 
-                    Case iBase.ErrStatus.SR_err_AD
+                    Case iBase.ErrStatus.None
                         WriteConsole("Process for group " & UserDn & My.Resources.Strings.ReturnedWithNoStatusPleaseVerifyObject, True)
                         Status.SourceDN = UserDn
                         _FailedUsers.Add(Status)
 
-                    Case iBase.ErrStatus.SR_err_AR
+                    Case iBase.ErrStatus.Provisioned
                         WriteConsole("Process for group " & UserDn & " object creation completed. Object is new and will automatically be processed in a second pass to set Exchange attributes.", , ConsoleColor.White)
                         NewObjects.Add(New NewObject(resROW.Path, UserDn, Now))
                 End Select
@@ -1422,12 +1422,12 @@ Module Module1
             ElseIf NORepSet = True AndAlso IsLinked = True Then
                 WriteConsole("Object " & UserDn & " has been skipped due to NOREP being present in " & NoRepattrib & ".", , ConsoleColor.Green)
 
-                Dim ObjStatus As Status = New Status(ErrStatus.SR_err_SKIP_ALREADY_MIGRATED, "Object " & UserDn & " has been skipped due to NOREP being present in " & NoRepattrib & ".", "")
+                Dim ObjStatus As Status = New Status(ErrStatus.Skipped, "Object " & UserDn & " has been skipped due to NOREP being present in " & NoRepattrib & ".", "")
                 ObjStatus.SourceDN = UserDn
                 _SkippedUsers.Add(ObjStatus)
             Else 'then the users were not processed as they are link by part of a previous run.
                 WriteConsole("Object " & UserDn & My.Resources.Strings.IsBeingSkippedAsItHasAlreadyBeenMigratedFromTheSource, , ConsoleColor.Green)
-                Dim ObjStatus As Status = New Status(ErrStatus.SR_err_SKIP_ALREADY_MIGRATED, "Object " & UserDn & My.Resources.Strings.IsBeingSkippedAsItHasAlreadyBeenMigratedFromTheSource, "")
+                Dim ObjStatus As Status = New Status(ErrStatus.Skipped, "Object " & UserDn & My.Resources.Strings.IsBeingSkippedAsItHasAlreadyBeenMigratedFromTheSource, "")
                 ObjStatus.SourceDN = UserDn
 
                 _SkippedUsers.Add(ObjStatus)
@@ -1486,8 +1486,8 @@ Module Module1
             DsRow.SourceDisplayName = items.Key.DisplayName
             ' Example: 5 successful and 2 failed members give TotalMembers 7 and
             ' HasIncompleteMembers True. Members with any other status are in neither count.
-            DsRow.TotalCompletedMembers = GetMemberCountbyStatus(items.Value, MemberResultStatus.result_Success)
-            DsRow.TotalIncompleteMembers = GetMemberCountbyStatus(items.Value, MemberResultStatus.result_Failed)
+            DsRow.TotalCompletedMembers = GetMemberCountbyStatus(items.Value, MemberResultStatus.Completed)
+            DsRow.TotalIncompleteMembers = GetMemberCountbyStatus(items.Value, MemberResultStatus.Failed)
             DsRow.TotalMembers = DsRow.TotalIncompleteMembers + DsRow.TotalCompletedMembers
             If DsRow.TotalIncompleteMembers <> 0 Then
                 DsRow.HasIncompleteMembers = True
@@ -1529,7 +1529,7 @@ Module Module1
         WriteConsole("Searching for source groups with the following search filter: " & SearchFilter, , ConsoleColor.White)
 
         'make sure that the noreputy attribute is a part of the search results
-        Dim NoRepattrib As String = CStr(Common.ObtainAppSetting("NOREPAttributeName", Common.AppSettingType.reg_type_string, "Control", True, ""))
+        Dim NoRepattrib As String = CStr(Common.ObtainAppSetting("NOREPAttributeName", Common.AppSettingType.STRINGTYPE, "Control", True, ""))
         If NoRepattrib <> String.Empty Then
             If CaOptions.SourceFilter.PropertiesToLoad.Contains(NoRepattrib) = False Then
                 CaOptions.SourceFilter.PropertiesToLoad.Add(NoRepattrib)
@@ -1565,7 +1565,7 @@ Module Module1
 
 
         'here we get a list of the active objects in the targt environment based on the link attribute for the CA.
-        WriteConsole("Building list of target objects to use for member resolution based on link attribute " & IIf(CaOptions.LinkAttribute = iBase.LinkAttrib.LA_TYPE_EXISTINGCUSTOM, CaOptions.CustomLinkAttribute, IIf(CaOptions.LinkAttribute = iBase.LinkAttrib.LA_TYPE_EXISTINGCUSTOM, CaOptions.CustomLinkAttribute, [Enum].GetName(GetType(iBase.LinkAttrib), CaOptions.LinkAttribute))))
+        WriteConsole("Building list of target objects to use for member resolution based on link attribute " & IIf(CaOptions.LinkAttribute = iBase.LinkAttrib.Custom, CaOptions.CustomLinkAttribute, IIf(CaOptions.LinkAttribute = iBase.LinkAttrib.Custom, CaOptions.CustomLinkAttribute, [Enum].GetName(GetType(iBase.LinkAttrib), CaOptions.LinkAttribute))))
         Dim SynchObject As Dictionary(Of String, String) = DoFindSynchObjectsInTarget(CaOptions.UseLinkAttribute, CaOptions.LinkAttribute, targetGc, CaOptions)
 
         If SynchObject Is Nothing Then
@@ -1631,7 +1631,7 @@ Module Module1
                 noreptest = LDAP.Common.GetSRStringProp(resROW, NoRepattrib, vbCr, False)
 
                 If Not String.IsNullOrEmpty(noreptest) Then 'user has had the value ser since this is the only value being injected into NOREP
-                    Dim NoRepAttributeValue As String = CStr(Common.ObtainAppSetting("NoRepAttributeValue", Common.AppSettingType.reg_type_string, "Control", True, ""))
+                    Dim NoRepAttributeValue As String = CStr(Common.ObtainAppSetting("NoRepAttributeValue", Common.AppSettingType.STRINGTYPE, "Control", True, ""))
                     If noreptest.ToUpper.Contains(NoRepAttributeValue.ToUpper) OrElse noreptest.ToLower.Contains(NoRepAttributeValue.ToLower) Then
                         IsLinked = True 'we set to islinked this way the existing checking code will handle this
                         NORepSet = True
@@ -1641,7 +1641,7 @@ Module Module1
             End If
 
             'here we check to see if we are using USN based onject tracking before we even try to see if we cab search the database.
-            If CBool(Common.ObtainAppSetting("USNBasedSynchEnabled", Common.AppSettingType.reg_type_boolean, "Control", False, "")) = True Then
+            If CBool(Common.ObtainAppSetting("USNBasedSynchEnabled", Common.AppSettingType.LOGICALTYPE, "Control", False, "")) = True Then
                 ' USN skipping needs all of these: registry USNBasedSynchEnabled on, the agreement
                 ' option on, the same source DC as last run, DeleteAndRecreate off, exactly one
                 ' database row for the objectGUID, and a non-zero stored uSNChanged. Otherwise the
@@ -1731,7 +1731,7 @@ Module Module1
                     ' instance is created. Its failure is logged and processing continues.
                     Try
                         WriteConsole("Attempting to Start Pre-script for object " & LDAP.Common.GetStringProp(CurrentSourceUser, "distinguishedName", vbCr), , ConsoleColor.Yellow)
-                        Logic.RunScript(New Logic.ScriptDirectoryObejcts(CurrentSourceUser, Nothing), CaOptions, Logic.ScriptMode.Mode_PreSynch)
+                        Logic.RunScript(New Logic.ScriptDirectoryObejcts(CurrentSourceUser, Nothing), CaOptions, Logic.ScriptMode.Precript)
                         WriteConsole("Completed Pre-script for object " & LDAP.Common.GetStringProp(CurrentSourceUser, "distinguishedName", vbCr), , ConsoleColor.Yellow)
                     Catch ex As Exception
                         WriteConsole("Error running Pre-Script for object " & LDAP.Common.GetStringProp(CurrentSourceUser, "distinguishedName", vbCr) & ". The error was:" + ex.ToString, True)
@@ -1753,33 +1753,33 @@ Module Module1
 
                 Else
                     'fabricate a status for the current no work item.
-                    Status = New Status(ErrStatus.SR_err_AW, "Could not bind to source object " & resROW.Path & ". The object may have been moved or deleted.", "")
+                    Status = New Status(ErrStatus.Failed, "Could not bind to source object " & resROW.Path & ". The object may have been moved or deleted.", "")
                 End If
 
                 'set syncronization status 
                 Select Case Status.ReasonCode
-                    Case iBase.ErrStatus.SR_err_AS
+                    Case iBase.ErrStatus.Completed
                         WriteConsole("Process for group " & UserDn & My.Resources.Strings.Completed, , ConsoleColor.White)
                         Status.SourceDN = UserDn
                         _CompletedUsers.Add(Status)
                         ' Groups that completed are queued for the re-nesting pass at the end.
                         NewObjectsForRelinking.Add(New NewObject(resROW.Path, UserDn, Now))
-                    Case iBase.ErrStatus.SR_err_AF
+                    Case iBase.ErrStatus.CompletedWithErrors
                         WriteConsole("Process for group " & UserDn & My.Resources.Strings.CompletedWithErrors, True)
                         Status.SourceDN = UserDn
                         _FailedUsers.Add(Status)
 
-                    Case iBase.ErrStatus.SR_err_AW, iBase.ErrStatus.SR_err_AZ
+                    Case iBase.ErrStatus.Failed, iBase.ErrStatus.FailedDupeCheck
                         WriteConsole("Process for group " & UserDn & My.Resources.Strings.Failed, True)
                         Status.SourceDN = UserDn
                         _FailedUsers.Add(Status)
 
-                    Case iBase.ErrStatus.SR_err_AD
+                    Case iBase.ErrStatus.None
                         WriteConsole("Process for group " & UserDn & My.Resources.Strings.ReturnedWithNoStatusPleaseVerifyObject, True)
                         Status.SourceDN = UserDn
                         _FailedUsers.Add(Status)
 
-                    Case iBase.ErrStatus.SR_err_AR
+                    Case iBase.ErrStatus.Provisioned
                         WriteConsole("Process for group " & UserDn & " object creation completed. Object is new and will automatically be processed in a second pass to set Exchange attributes.", , ConsoleColor.White)
                         NewObjects.Add(New NewObject(resROW.Path, UserDn, Now))
                 End Select
@@ -1791,7 +1791,7 @@ Module Module1
             ElseIf NORepSet = True AndAlso IsLinked = True Then
                 WriteConsole("Object " & UserDn & " has been skipped due to NOREP being present in " & NoRepattrib & ".", , ConsoleColor.Green)
 
-                Dim ObjStatus As Status = New Status(ErrStatus.SR_err_SKIP_ALREADY_MIGRATED, "Object " & UserDn & " has been skipped due to NOREP being present in " & NoRepattrib & ".", "")
+                Dim ObjStatus As Status = New Status(ErrStatus.Skipped, "Object " & UserDn & " has been skipped due to NOREP being present in " & NoRepattrib & ".", "")
                 ObjStatus.SourceDN = UserDn
                 _SkippedUsers.Add(ObjStatus)
                 ' Objects skipped as already linked or NOREP lose their users.data row.
@@ -1799,14 +1799,14 @@ Module Module1
                 RemoveUserDataRow(UserDn)
 
             ElseIf IsLinkedByUSN = True Then
-                Dim ObjStatus As Status = New Status(ErrStatus.SR_err_SKIP_ALREADY_MIGRATED, "Object " & LDAP.Common.GetSRProp(resROW, "distinguishedName", False) & " has been skipped due to USN has not changed since last processed.", "")
+                Dim ObjStatus As Status = New Status(ErrStatus.Skipped, "Object " & LDAP.Common.GetSRProp(resROW, "distinguishedName", False) & " has been skipped due to USN has not changed since last processed.", "")
 
                 ObjStatus.SourceDN = UserDn
 
                 _SkippedUsers.Add(ObjStatus)
             Else 'then the users were not processed as they are link by part of a previous run.
                 WriteConsole("Object " & UserDn & My.Resources.Strings.IsBeingSkippedAsItHasAlreadyBeenMigratedFromTheSource, , ConsoleColor.Green)
-                Dim ObjStatus As Status = New Status(ErrStatus.SR_err_SKIP_ALREADY_MIGRATED, "Object " & UserDn & My.Resources.Strings.IsBeingSkippedAsItHasAlreadyBeenMigratedFromTheSource, "")
+                Dim ObjStatus As Status = New Status(ErrStatus.Skipped, "Object " & UserDn & My.Resources.Strings.IsBeingSkippedAsItHasAlreadyBeenMigratedFromTheSource, "")
                 ObjStatus.SourceDN = UserDn
                 _SkippedUsers.Add(ObjStatus)
                 RemoveUserDataRow(UserDn)
@@ -1834,7 +1834,7 @@ Module Module1
             For Each nobj As NewObject In NewObjects
                 Console.Title = Common.ApplicatioName & " : Processing " & CurrentObject.ToString & " of " & NewObjects.Count.ToString & " new objects." & " - " & Path.GetFileNameWithoutExtension(CaOptions.AgreementFileSystemLocation)
                 'insure that the new objects have aged at least the number of seconds desired to allow for Eg, DC, GG replication
-                Dim waittimesec As Integer = CInt(Common.ObtainAppSetting("NewObjectWaitTimeInTotalSec", Common.AppSettingType.reg_type_int, "Control", True, ""))
+                Dim waittimesec As Integer = CInt(Common.ObtainAppSetting("NewObjectWaitTimeInTotalSec", Common.AppSettingType.NUMERICTYPE, "Control", True, ""))
 
                 ' Example: a wait time of 120 s and an object queued 45.6 s ago give CInt(74.4) =
                 ' 74, so the pass sleeps 74000 ms.
@@ -1861,29 +1861,29 @@ Module Module1
                     processGroup.Dispose()
                 Else
                     'fabricate a status for the current no work item.
-                    Status = New Status(ErrStatus.SR_err_AW, "Could not bind to source object " & nobj.AdsPath & ". The object may have been moved or deleted.", "")
+                    Status = New Status(ErrStatus.Failed, "Could not bind to source object " & nobj.AdsPath & ". The object may have been moved or deleted.", "")
                 End If
 
                 'set syncronization status 
                 Select Case Status.ReasonCode
-                    ' This pass records only AS, AF, AW and AD. Any other code leaves the object
+                    ' This pass records only Completed, CompletedWithErrors, Failed and None. Any other code leaves the object
                     ' out of every total.
-                    Case iBase.ErrStatus.SR_err_AS
+                    Case iBase.ErrStatus.Completed
                         WriteConsole(My.Resources.Strings.ProcessForUser & nobj.DN & My.Resources.Strings.Completed, , ConsoleColor.White)
                         Status.SourceDN = nobj.DN
                         _CompletedUsers.Add(Status)
                         NewObjectsForRelinking.Add(New NewObject(nobj.AdsPath, nobj.DN, Now))
-                    Case iBase.ErrStatus.SR_err_AF
+                    Case iBase.ErrStatus.CompletedWithErrors
                         WriteConsole(My.Resources.Strings.ProcessForUser & nobj.DN & My.Resources.Strings.CompletedWithErrors, True)
                         Status.SourceDN = nobj.DN
                         _FailedUsers.Add(Status)
 
-                    Case iBase.ErrStatus.SR_err_AW
+                    Case iBase.ErrStatus.Failed
                         WriteConsole(My.Resources.Strings.ProcessForUser & nobj.DN & My.Resources.Strings.Failed, True)
                         Status.SourceDN = nobj.DN
                         _FailedUsers.Add(Status)
 
-                    Case iBase.ErrStatus.SR_err_AD
+                    Case iBase.ErrStatus.None
                         WriteConsole(My.Resources.Strings.ProcessForUser & nobj.DN & My.Resources.Strings.ReturnedWithNoStatusPleaseVerifyObject, True)
                         Status.SourceDN = nobj.DN
                         _FailedUsers.Add(Status)
@@ -2060,7 +2060,7 @@ Module Module1
                 ' upper-cased form. Example: "CN=Sales,OU=x" gives "CN=Sales {<hex>}.Incomplete".
                 ' Both parts come from the same component, so two groups with the same first
                 ' component get the same name, and the later write replaces the earlier file.
-                If GetMemberCountbyStatus(items.Value, MemberResultStatus.result_Failed) > 0 Then
+                If GetMemberCountbyStatus(items.Value, MemberResultStatus.Failed) > 0 Then
                     'then we save the incomplete file to disk
                     FileName = items.Key.SourceDN.Split(",")(0) & " {" & items.Key.SourceDN.Split(",")(0).ToUpper.GetHashCode.ToString("X") & "}" & ".Incomplete"
                     FileName = CleanFileName(FileName)
@@ -2070,7 +2070,7 @@ Module Module1
                     incompletefile.AppendLine(vbCrLf)
                     incompletefile.AppendLine("MemberDN" + vbTab + "MemberType" + vbTab + "DisplayName" + vbTab + "Mail" + vbTab + "SamAccountName" + vbTab + "Status" + vbTab + "Reason")
                     For Each Member As MemberResult In items.Value
-                        If Member.Status = MemberResultStatus.result_Failed Then
+                        If Member.Status = MemberResultStatus.Failed Then
                             incompletefile.AppendLine(Member.Member + vbTab + [Enum].GetName(GetType(Membertype), Member.MemberType) + vbTab + Member.DisplayName + vbTab + Member.Mail + vbTab + Member.SamAccountName + vbTab + [Enum].GetName(GetType(MemberResultStatus), Member.Status) + vbTab + Member.FailedReason)
                         End If
                     Next
@@ -2103,17 +2103,17 @@ Module Module1
                 writer.WriteStartElement("GroupMemberResults")
                 writer.WriteAttributeString("Total", items.Value.Count.ToString)
                 writer.WriteStartElement("FailedMembers")
-                writer.WriteAttributeString("Total", GetMemberCountbyStatus(items.Value, MemberResultStatus.result_Failed).ToString)
+                writer.WriteAttributeString("Total", GetMemberCountbyStatus(items.Value, MemberResultStatus.Failed).ToString)
                 For Each Member As MemberResult In items.Value
-                    If Member.Status = MemberResultStatus.result_Failed Then
+                    If Member.Status = MemberResultStatus.Failed Then
                         createNode(Member, writer)
                     End If
                 Next
                 writer.WriteEndElement()
                 writer.WriteStartElement("CompletedMembers")
-                writer.WriteAttributeString("Total", GetMemberCountbyStatus(items.Value, MemberResultStatus.result_Success).ToString)
+                writer.WriteAttributeString("Total", GetMemberCountbyStatus(items.Value, MemberResultStatus.Completed).ToString)
                 For Each Member As MemberResult In items.Value
-                    If Member.Status = MemberResultStatus.result_Success Then
+                    If Member.Status = MemberResultStatus.Completed Then
                         createNode(Member, writer)
                     End If
                 Next
@@ -2190,7 +2190,7 @@ Module Module1
         WriteConsole("Searching for source users with the following search filter: " & SearchFilter, , ConsoleColor.White)
 
         'make sure that the noreputy attribute is a part of the search results
-        Dim NoRepattrib As String = CStr(Common.ObtainAppSetting("NOREPAttributeName", Common.AppSettingType.reg_type_string, "Control", True, ""))
+        Dim NoRepattrib As String = CStr(Common.ObtainAppSetting("NOREPAttributeName", Common.AppSettingType.STRINGTYPE, "Control", True, ""))
         If NoRepattrib <> String.Empty Then
             If CaOptions.SourceFilter.PropertiesToLoad.Contains(NoRepattrib) = False Then
                 CaOptions.SourceFilter.PropertiesToLoad.Add(NoRepattrib)
@@ -2283,7 +2283,7 @@ Module Module1
                 noreptest = LDAP.Common.GetSRStringProp(resROW, NoRepattrib, vbCr, False)
 
                 If Not String.IsNullOrEmpty(noreptest) Then 'user has had the value ser since this is the only value being injected into NOREP
-                    Dim NoRepAttributeValue As String = CStr(Common.ObtainAppSetting("NoRepAttributeValue", Common.AppSettingType.reg_type_string, "Control", True, ""))
+                    Dim NoRepAttributeValue As String = CStr(Common.ObtainAppSetting("NoRepAttributeValue", Common.AppSettingType.STRINGTYPE, "Control", True, ""))
                     If noreptest.ToUpper.Contains(NoRepAttributeValue.ToUpper) OrElse noreptest.ToLower.Contains(NoRepAttributeValue.ToLower) Then
                         IsLinked = True 'we set to islinked this way the existing checking code will handle this
                         NORepSet = True
@@ -2293,7 +2293,7 @@ Module Module1
             End If
 
             'here we check to see if we are using USN based onject tracking before we even try to see if we cab search the database.
-            If CBool(Common.ObtainAppSetting("USNBasedSynchEnabled", Common.AppSettingType.reg_type_boolean, "Control", False, "")) = True Then
+            If CBool(Common.ObtainAppSetting("USNBasedSynchEnabled", Common.AppSettingType.LOGICALTYPE, "Control", False, "")) = True Then
                 Try
                     'determin if USN based object tracking is enabled (the agreent suports it, and the DC suports it)
                     If CaOptions.UseUSNBasedObjectTracking = True Then
@@ -2356,7 +2356,7 @@ Module Module1
 
                     Try
                         WriteConsole("Attempting to Start Pre-script for object " & LDAP.Common.GetStringProp(CurrentSourceUser, "distinguishedName", vbCr), , ConsoleColor.Yellow)
-                        Logic.RunScript(New Logic.ScriptDirectoryObejcts(CurrentSourceUser, Nothing), CaOptions, Logic.ScriptMode.Mode_PreSynch)
+                        Logic.RunScript(New Logic.ScriptDirectoryObejcts(CurrentSourceUser, Nothing), CaOptions, Logic.ScriptMode.Precript)
                         WriteConsole("Completed Pre-script for object " & LDAP.Common.GetStringProp(CurrentSourceUser, "distinguishedName", vbCr), , ConsoleColor.Yellow)
                     Catch ex As Exception
                         WriteConsole("Error running Pre-Script for object " & LDAP.Common.GetStringProp(CurrentSourceUser, "distinguishedName", vbCr) & ". The error was:" + ex.ToString, True)
@@ -2364,7 +2364,7 @@ Module Module1
                 End If
 
                 'here we get a list of the active objects in the targt environment based on the link attribute for the CA.
-                WriteConsole("Building list of target objects to use for member resolution based on link attribute " & IIf(CaOptions.LinkAttribute = iBase.LinkAttrib.LA_TYPE_EXISTINGCUSTOM, CaOptions.CustomLinkAttribute, IIf(CaOptions.LinkAttribute = iBase.LinkAttrib.LA_TYPE_EXISTINGCUSTOM, CaOptions.CustomLinkAttribute, [Enum].GetName(GetType(iBase.LinkAttrib), CaOptions.LinkAttribute))))
+                WriteConsole("Building list of target objects to use for member resolution based on link attribute " & IIf(CaOptions.LinkAttribute = iBase.LinkAttrib.Custom, CaOptions.CustomLinkAttribute, IIf(CaOptions.LinkAttribute = iBase.LinkAttrib.Custom, CaOptions.CustomLinkAttribute, [Enum].GetName(GetType(iBase.LinkAttrib), CaOptions.LinkAttribute))))
                 ' This target search runs again for every user that is processed, whereas the
                 ' group pass builds it once before its loop.
                 Dim SynchObject As Dictionary(Of String, String) = DoFindSynchObjectsInTarget(CaOptions.UseLinkAttribute, CaOptions.LinkAttribute, targetGc, CaOptions)
@@ -2385,37 +2385,37 @@ Module Module1
                     processUser.Dispose()
                 Else
                     'fabricate a status for the current no work item.
-                    Status = New Status(ErrStatus.SR_err_AW, "Could not bind to source object " & resROW.Path & ". The object may have been moved or deleted.", "")
+                    Status = New Status(ErrStatus.Failed, "Could not bind to source object " & resROW.Path & ". The object may have been moved or deleted.", "")
                 End If
 
                 'set syncronization status 
                 Select Case Status.ReasonCode
-                    Case iBase.ErrStatus.SR_err_AS
+                    Case iBase.ErrStatus.Completed
                         WriteConsole(My.Resources.Strings.ProcessForUser & UserDn & My.Resources.Strings.Completed, , ConsoleColor.White)
                         Status.SourceDN = UserDn
                         _CompletedUsers.Add(Status)
 
-                    Case iBase.ErrStatus.SR_err_AF
+                    Case iBase.ErrStatus.CompletedWithErrors
                         WriteConsole(My.Resources.Strings.ProcessForUser & UserDn & My.Resources.Strings.CompletedWithErrors, True)
                         Status.SourceDN = UserDn
                         _FailedUsers.Add(Status)
 
-                    Case iBase.ErrStatus.SR_err_AW, iBase.ErrStatus.SR_err_AZ
+                    Case iBase.ErrStatus.Failed, iBase.ErrStatus.FailedDupeCheck
                         WriteConsole(My.Resources.Strings.ProcessForUser & UserDn & My.Resources.Strings.Failed, True)
                         Status.SourceDN = UserDn
                         _FailedUsers.Add(Status)
 
-                    Case iBase.ErrStatus.SR_err_AD
+                    Case iBase.ErrStatus.None
                         WriteConsole(My.Resources.Strings.ProcessForUser & UserDn & My.Resources.Strings.ReturnedWithNoStatusPleaseVerifyObject, True)
                         Status.SourceDN = UserDn
                         _FailedUsers.Add(Status)
 
-                    Case iBase.ErrStatus.SR_err_AE
+                    Case iBase.ErrStatus.MigratingSkip
                         WriteConsole(My.Resources.Strings.ProcessForUser & UserDn & " has resulted in this object being skipped as its currently marked as activity migrating.", , ConsoleColor.White)
                         Status.SourceDN = UserDn
                         _CompletedUsers.Add(Status)
 
-                    Case iBase.ErrStatus.SR_err_AR
+                    Case iBase.ErrStatus.Provisioned
                         WriteConsole(My.Resources.Strings.ProcessForUser & UserDn & " object creation completed. Object is new and will automatically be processed in a second pass to set Exchange attributes.", , ConsoleColor.White)
                         NewObjects.Add(New NewObject(resROW.Path, UserDn, Now))
                 End Select
@@ -2425,18 +2425,18 @@ Module Module1
             ElseIf NORepSet = True AndAlso IsLinked = True Then
                 WriteConsole("User " & UserDn & " has been skipped due to NOREP being present in " & NoRepattrib & ".", , ConsoleColor.Green)
 
-                Dim ObjStatus As Status = New Status(ErrStatus.SR_err_SKIP_ALREADY_MIGRATED, "User " & UserDn & " has been skipped due to NOREP being present in " & NoRepattrib & ".", "")
+                Dim ObjStatus As Status = New Status(ErrStatus.Skipped, "User " & UserDn & " has been skipped due to NOREP being present in " & NoRepattrib & ".", "")
                 ObjStatus.SourceDN = UserDn
                 _SkippedUsers.Add(ObjStatus)
                 RemoveUserDataRow(UserDn)
             ElseIf IsLinkedByUSN = True Then
-                Dim ObjStatus As Status = New Status(ErrStatus.SR_err_SKIP_ALREADY_MIGRATED, "User " & LDAP.Common.GetSRProp(resROW, "distinguishedName", False) & " has been skipped due to USN has not changed since last processed.", "")
+                Dim ObjStatus As Status = New Status(ErrStatus.Skipped, "User " & LDAP.Common.GetSRProp(resROW, "distinguishedName", False) & " has been skipped due to USN has not changed since last processed.", "")
 
                 ObjStatus.SourceDN = UserDn
 
                 _SkippedUsers.Add(ObjStatus)
             Else 'then the users were not processed as they are link by part of a previous run.
-                Dim ObjStatus As Status = New Status(ErrStatus.SR_err_SKIP_ALREADY_MIGRATED, "User " & UserDn & My.Resources.Strings.IsBeingSkippedAsItHasAlreadyBeenMigratedFromTheSource, "")
+                Dim ObjStatus As Status = New Status(ErrStatus.Skipped, "User " & UserDn & My.Resources.Strings.IsBeingSkippedAsItHasAlreadyBeenMigratedFromTheSource, "")
                 WriteConsole("User " & UserDn & My.Resources.Strings.IsBeingSkippedAsItHasAlreadyBeenMigratedFromTheSource, , ConsoleColor.Green)
                 ObjStatus.SourceDN = UserDn
                 _SkippedUsers.Add(ObjStatus)
@@ -2462,7 +2462,7 @@ Module Module1
             For Each nobj As NewObject In NewObjects
                 Console.Title = Common.ApplicatioName & " : Processing " & CurrentUser.ToString & " of " & NewObjects.Count.ToString & " new objects." & " - " & Path.GetFileNameWithoutExtension(CaOptions.AgreementFileSystemLocation)
                 'insure that the new objects have aged at least the number of seconds desired to allow for Eg, DC, GG replication
-                Dim waittimesec As Integer = CInt(Common.ObtainAppSetting("NewObjectWaitTimeInTotalSec", Common.AppSettingType.reg_type_int, "Control", True, ""))
+                Dim waittimesec As Integer = CInt(Common.ObtainAppSetting("NewObjectWaitTimeInTotalSec", Common.AppSettingType.NUMERICTYPE, "Control", True, ""))
 
                 If (Date.Now.Subtract(nobj.WhenCreated).TotalSeconds) < waittimesec Then
                     'then we put the application to sleep until just after the object ages to the point where we hope it has replicated to the necessary DC and GC level or hope for the best.
@@ -2485,29 +2485,29 @@ Module Module1
                     processUser.Dispose()
                 Else
                     'fabricate a status for the current no work item.
-                    Status = New Status(ErrStatus.SR_err_AW, "Could not bind to source object " & nobj.AdsPath & ". The object may have been moved or deleted.", "")
+                    Status = New Status(ErrStatus.Failed, "Could not bind to source object " & nobj.AdsPath & ". The object may have been moved or deleted.", "")
                 End If
 
                 'set syncronization status 
                 Select Case Status.ReasonCode
-                    ' This pass records only AS, AF, AW and AD. Any other code leaves the object
+                    ' This pass records only Completed, CompletedWithErrors, Failed and None. Any other code leaves the object
                     ' out of every total.
-                    Case iBase.ErrStatus.SR_err_AS
+                    Case iBase.ErrStatus.Completed
                         WriteConsole(My.Resources.Strings.ProcessForUser & nobj.DN & My.Resources.Strings.Completed, , ConsoleColor.White)
                         Status.SourceDN = nobj.DN
                         _CompletedUsers.Add(Status)
 
-                    Case iBase.ErrStatus.SR_err_AF
+                    Case iBase.ErrStatus.CompletedWithErrors
                         WriteConsole(My.Resources.Strings.ProcessForUser & nobj.DN & My.Resources.Strings.CompletedWithErrors, True)
                         Status.SourceDN = nobj.DN
                         _FailedUsers.Add(Status)
 
-                    Case iBase.ErrStatus.SR_err_AW
+                    Case iBase.ErrStatus.Failed
                         WriteConsole(My.Resources.Strings.ProcessForUser & nobj.DN & My.Resources.Strings.Failed, True)
                         Status.SourceDN = nobj.DN
                         _FailedUsers.Add(Status)
 
-                    Case iBase.ErrStatus.SR_err_AD
+                    Case iBase.ErrStatus.None
                         WriteConsole(My.Resources.Strings.ProcessForUser & nobj.DN & My.Resources.Strings.ReturnedWithNoStatusPleaseVerifyObject, True)
                         Status.SourceDN = nobj.DN
                         _FailedUsers.Add(Status)
@@ -2708,7 +2708,7 @@ Module Module1
     ''' </summary>
     Private Function DoGetExchange2010PowerShell(ByVal TempDc As NetCredential, ByVal Exinfo As EXOrgInfo) As Object
 
-        If Common.ObtainAppSetting("PowerShellHostOverride", Common.AppSettingType.reg_type_string, "Control", False, "") <> String.Empty Then
+        If Common.ObtainAppSetting("PowerShellHostOverride", Common.AppSettingType.STRINGTYPE, "Control", False, "") <> String.Empty Then
             'then we just replace the hostname being used here to redirect the powershell connection to the 
             'user specified hostname supplied by the registry override.
             Try
@@ -2718,11 +2718,11 @@ Module Module1
                 Dim ExAssembly As Reflection.Assembly = Reflection.Assembly.LoadFrom(My.Application.Info.DirectoryPath & "\Ellerix.Staging.Ex2010PowerShell.dll")
 
                 'now we create a reference of the type that we wish to use as declared in the dll we just loaded.
-                Dim Exserv As Object = ExAssembly.CreateInstance("Ellerix.Migration.Staging.Exchange2010.Exchange2010Administration", True, (Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.CreateInstance), Nothing, New Object() {String.Format("http://{0}/PowerShell/?serializationLevel=Full", Common.ObtainAppSetting("PowerShellHostOverride", Common.AppSettingType.reg_type_string, "Control", False, "")), TempDc}, Nothing, Nothing)
+                Dim Exserv As Object = ExAssembly.CreateInstance("Ellerix.Migration.Staging.Exchange2010.Exchange2010Administration", True, (Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.CreateInstance), Nothing, New Object() {String.Format("http://{0}/PowerShell/?serializationLevel=Full", Common.ObtainAppSetting("PowerShellHostOverride", Common.AppSettingType.STRINGTYPE, "Control", False, "")), TempDc}, Nothing, Nothing)
                 If Not Exserv Is Nothing Then
                     Return Exserv
                 Else
-                    Throw New NotSupportedException("The 'PowerShellHostOverride' host name " & Common.ObtainAppSetting("PowerShellHostOverride", Common.AppSettingType.reg_type_string, "Control", False, "") & " is not a valid Exchange PowersShell host.")
+                    Throw New NotSupportedException("The 'PowerShellHostOverride' host name " & Common.ObtainAppSetting("PowerShellHostOverride", Common.AppSettingType.STRINGTYPE, "Control", False, "") & " is not a valid Exchange PowersShell host.")
                 End If
             Catch ex As Exception
                 Throw ex

@@ -525,10 +525,10 @@ Namespace WsAzure
         ''' The typed MigrationUsersDataTable is returned by reference on every read. Rows changed
         ''' by one handler are seen by any other code that reads Result from the same event args.
         ''' </summary>
-        Public ReadOnly Property Result() As StagingMainUI.DsMigrationDB.MigrationUsersDataTable
+        Public ReadOnly Property Result() As StagingMainUI.WsAzure.DsMigrationDB.MigrationUsersDataTable
             Get
                 Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(0),StagingMainUI.DsMigrationDB.MigrationUsersDataTable)
+                Return CType(Me.results(0),StagingMainUI.WsAzure.DsMigrationDB.MigrationUsersDataTable)
             End Get
         End Property
     End Class

@@ -84,7 +84,7 @@ Namespace WsAzure
         ''' raised here as an exception. When called from the UI thread, the form stops responding
         ''' until then.
         ''' </summary>
-        Public Function GetAllMigrationUsers(ByVal SharedKey As String) As StagingMainUI.DsMigrationDB.MigrationUsersDataTable
+        Public Function GetAllMigrationUsers(ByVal SharedKey As String) As StagingMainUI.WsAzure.DsMigrationDB.MigrationUsersDataTable
             Dim inValue As StagingMainUI.WsAzure.GetAllMigrationUsersRequest = New StagingMainUI.WsAzure.GetAllMigrationUsersRequest()
             inValue.SharedKey = SharedKey
             ' Casting Me to the interface sends the call through the explicit implementation
@@ -120,7 +120,7 @@ Namespace WsAzure
         ''' the call is thrown here, not from Begin.
         ''' </summary>
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
-        Public Function EndGetAllMigrationUsers(ByVal result As System.IAsyncResult) As StagingMainUI.DsMigrationDB.MigrationUsersDataTable
+        Public Function EndGetAllMigrationUsers(ByVal result As System.IAsyncResult) As StagingMainUI.WsAzure.DsMigrationDB.MigrationUsersDataTable
             Dim retVal As StagingMainUI.WsAzure.GetAllMigrationUsersResponse = CType(Me,StagingMainUI.WsAzure.IWSMigration).EndGetAllMigrationUsers(result)
             Return retVal.GetAllMigrationUsersResult
         End Function
@@ -139,7 +139,7 @@ Namespace WsAzure
         ''' GetAllMigrationUsersCompletedEventArgs receives.
         ''' </summary>
         Private Function OnEndGetAllMigrationUsers(ByVal result As System.IAsyncResult) As Object()
-            Dim retVal As StagingMainUI.DsMigrationDB.MigrationUsersDataTable = Me.EndGetAllMigrationUsers(result)
+            Dim retVal As StagingMainUI.WsAzure.DsMigrationDB.MigrationUsersDataTable = Me.EndGetAllMigrationUsers(result)
             Return New Object() {retVal}
         End Function
         

@@ -6,7 +6,7 @@ Imports System.ComponentModel
 Imports System.Diagnostics
 Imports System.Xml.Serialization
 
-Namespace WsMetrics
+Namespace WsAzure
     
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "4.0.30319.34230"),  _
      System.SerializableAttribute(),  _
