@@ -88,16 +88,18 @@ Label1:
             resp = ex.Response 'This way it will get to the cleanup area and dispose of it which closes it and possible releases a connection they have an open pool.  I hope...
             If resp IsNot Nothing AndAlso resp.ContentLength <> 0 Then
                 If resp.ContentType = "object/exception" Then
+                    Dim remoteException As Exception = Nothing
                     Try
                         Using rs As Stream = resp.GetResponseStream
                             Using ms As New MemoryStream(CInt(resp.ContentLength))
                                 StreamHelper.CopyTo(rs, ms)
                                 ms.Position = 0
-                                Throw FZ.Thaw(CType(ms, Stream))
+                                remoteException = CType(FZ.Thaw(CType(ms, Stream)), Exception)
                             End Using
                         End Using
                     Catch ex2 As Exception
                     End Try
+                    If remoteException IsNot Nothing AndAlso ThrowExceptions Then Throw remoteException
                     Return False
                 ElseIf resp.ContentType = "authentication/tokenexpired" Then
                     'Special status returned from the client server - should have been caught earlier but wasn't for some reason, like the client lost power and just restarted but it's prior token identifiers where lost...
@@ -164,16 +166,18 @@ Label1:
                             End If
                         End Using
                     ElseIf r2.ContentType = "object/exception" Then
+                        Dim remoteException As Exception = Nothing
                         Try
                             Using ris As Stream = r2.GetResponseStream
                                 Using ms As New MemoryStream(CInt(resp.ContentLength))
                                     StreamHelper.CopyTo(ris, ms)
                                     ms.Position = 0
-                                    Throw FZ.Thaw(CType(ms, Stream))
+                                    remoteException = CType(FZ.Thaw(CType(ms, Stream)), Exception)
                                 End Using
                             End Using
                         Catch ex As Exception
                         End Try
+                        If remoteException IsNot Nothing AndAlso ThrowExceptions Then Throw remoteException
                         Return False
                     Else
                         Throw New WebException("Server responded with a content of: '" & resp.ContentType & "'.", WebExceptionStatus.UnknownError)
@@ -235,7 +239,7 @@ Label1:
         Next
         Return r
     End Function
-    Public Function CreateParametersObject(ParamArray args() As Object()) As Dictionary(Of String, Object)
+    Public Function CreateParametersObject(ParamArray args As Object()()) As Dictionary(Of String, Object)
         Dim r As Dictionary(Of String, Object) = New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
         For Each arr As Object() In args
             If arr IsNot Nothing Then
@@ -286,16 +290,18 @@ Label1:
                 Using ers As WebResponse = ex.Response 'Close it
                     If ers IsNot Nothing AndAlso ers.ContentLength <> 0 Then
                         If ers.ContentType = "object/exception" Then
+                            Dim remoteException As Exception = Nothing
                             Try
                                 Using ris As Stream = ers.GetResponseStream
                                     Using ms As New MemoryStream(CInt(ers.ContentLength))
                                         StreamHelper.CopyTo(ris, ms)
                                         ms.Position = 0
-                                        Throw FZ.Thaw(CType(ms, Stream))
+                                        remoteException = CType(FZ.Thaw(CType(ms, Stream)), Exception)
                                     End Using
                                 End Using
                             Catch ex2 As Exception
                             End Try
+                            If remoteException IsNot Nothing Then Throw remoteException
                             Return False
                         Else
                             Throw New WebException(ex.Status.ToString & "+" & CType(ers, HttpWebResponse).StatusCode.ToString & ". Server responded with a content of: '" & ers.ContentType & "'.", WebExceptionStatus.UnknownError)
@@ -358,16 +364,18 @@ Label1:
             Using ers As WebResponse = ex1.Response 'Close it
                 If ers IsNot Nothing AndAlso ers.ContentLength <> 0 Then
                     If ers.ContentType = "object/exception" Then
+                        Dim remoteException As Exception = Nothing
                         Try
                             Using ris As Stream = ers.GetResponseStream
                                 Using ms As New MemoryStream(CInt(ers.ContentLength))
                                     StreamHelper.CopyTo(ris, ms)
                                     ms.Position = 0
-                                    Throw FZ.Thaw(CType(ms, Stream))
+                                    remoteException = CType(FZ.Thaw(CType(ms, Stream)), Exception)
                                 End Using
                             End Using
                         Catch ex As Exception
                         End Try
+                        If remoteException IsNot Nothing Then Throw remoteException
                         Return False
                     ElseIf ers.ContentType = "authentication/tokenexpired" Then
                         'Special status returned from the client server - should have been caught earlier but wasn't for some reason, like the client lost power and just restarted but it's prior token identifiers where lost...
@@ -439,16 +447,18 @@ Label1:
                 Using ers As WebResponse = ex.Response 'Close it
                     If ers IsNot Nothing AndAlso ers.ContentLength <> 0 Then
                         If ers.ContentType = "object/exception" Then
+                            Dim remoteException As Exception = Nothing
                             Try
                                 Using ris As Stream = ers.GetResponseStream
                                     Using ms As New MemoryStream(CInt(ers.ContentLength))
                                         StreamHelper.CopyTo(ris, ms)
                                         ms.Position = 0
-                                        Throw FZ.Thaw(CType(ms, Stream))
+                                        remoteException = CType(FZ.Thaw(CType(ms, Stream)), Exception)
                                     End Using
                                 End Using
                             Catch ex2 As Exception
                             End Try
+                            If remoteException IsNot Nothing Then Throw remoteException
                         Else
                             If ers.ContentType = "authentication/tokenexpired" Then
                                 'Special status returned from the client server - should have been caught earlier but wasn't for some reason, like the client lost power and just restarted but it's prior token identifiers where lost...
@@ -539,16 +549,18 @@ Label1:
             Using ers As WebResponse = ex1.Response 'Close it
                 If ers IsNot Nothing AndAlso ers.ContentLength <> 0 Then
                     If ers.ContentType = "object/exception" Then
+                        Dim remoteException As Exception = Nothing
                         Try
                             Using ris As Stream = ers.GetResponseStream
                                 Using ms As New MemoryStream(CInt(ers.ContentLength))
                                     StreamHelper.CopyTo(ris, ms)
                                     ms.Position = 0
-                                    Throw FZ.Thaw(CType(ms, Stream))
+                                    remoteException = CType(FZ.Thaw(CType(ms, Stream)), Exception)
                                 End Using
                             End Using
                         Catch ex As Exception
                         End Try
+                        If remoteException IsNot Nothing Then Throw remoteException
                     ElseIf ers.ContentType = "authentication/tokenexpired" Then
                         'Special status returned from the client server - should have been caught earlier but wasn't for some reason, like the client lost power and just restarted but it's prior token identifiers where lost...
                         Dim suppress As Boolean, retry As Boolean
@@ -586,7 +598,7 @@ Label1:
     End Function
 
     Public Function GetTime() As DateTime?
-        Dim x As Object = [Get]("Time", Nothing)
+        Dim x As Object = [Get]("Time", CType(Nothing, Dictionary(Of String, Object)))
         If TypeOf x Is DateTime Then Return DirectCast(x, DateTime?)
         Return Nothing
     End Function
@@ -596,15 +608,15 @@ Label1:
         For cnt = 0 To parameters.Length - 1
             dict("value" & cnt & "") = parameters(cnt)
         Next
-        Return [Set](objectName, CObj(dict))
+        Return [Set](objectName, value, dict)
     End Function
 
     Protected Overridable Function [Set](objectName As String, value As Object, Optional parameters As Dictionary(Of String, Object) = Nothing) As Boolean
 Label1:
         Dim req As HttpWebRequest = GetRequest("SET", objectName)
-        If parameters IsNot Nothing Then
+        If parameters IsNot Nothing OrElse value IsNot Nothing Then
 
-            Dim bin As MemoryStream = FZ.Freeze({parameters}, True, Nothing)
+            Dim bin As MemoryStream = FZ.Freeze({parameters, value}, True, Nothing)
             req.ContentLength = bin.Length
             Try
                 Using reqstr As Stream = req.GetRequestStream
@@ -626,16 +638,18 @@ Label1:
                 Using ers As WebResponse = ex.Response 'Close it
                     If ers IsNot Nothing AndAlso ers.ContentLength <> 0 Then
                         If ers.ContentType = "object/exception" Then
+                            Dim remoteException As Exception = Nothing
                             Try
                                 Using ris As Stream = ers.GetResponseStream
                                     Using ms As New MemoryStream(CInt(ers.ContentLength))
                                         StreamHelper.CopyTo(ris, ms)
                                         ms.Position = 0
-                                        Throw FZ.Thaw(CType(ms, Stream))
+                                        remoteException = CType(FZ.Thaw(CType(ms, Stream)), Exception)
                                     End Using
                                 End Using
                             Catch ex2 As Exception
                             End Try
+                            If remoteException IsNot Nothing Then Throw remoteException
                             Return False
                         Else
                             Throw New WebException(ex.Status.ToString & "+" & CType(ers, HttpWebResponse).StatusCode.ToString & ". Server responded with a content of: '" & ers.ContentType & "'.", WebExceptionStatus.UnknownError)
@@ -699,16 +713,18 @@ Label1:
             Using ers As WebResponse = ex1.Response 'Close it
                 If ers IsNot Nothing AndAlso ers.ContentLength <> 0 Then
                     If ers.ContentType = "object/exception" Then
+                        Dim remoteException As Exception = Nothing
                         Try
                             Using ris As Stream = ers.GetResponseStream
                                 Using ms As New MemoryStream(CInt(ers.ContentLength))
                                     StreamHelper.CopyTo(ris, ms)
                                     ms.Position = 0
-                                    Throw FZ.Thaw(CType(ms, Stream))
+                                    remoteException = CType(FZ.Thaw(CType(ms, Stream)), Exception)
                                 End Using
                             End Using
                         Catch ex As Exception
                         End Try
+                        If remoteException IsNot Nothing Then Throw remoteException
                         Return False
                     ElseIf ers.ContentType = "authentication/tokenexpired" Then
                         'Special status returned from the client server - should have been caught earlier but wasn't for some reason, like the client lost power and just restarted but it's prior token identifiers where lost...
