@@ -1,0 +1,70 @@
+Imports Xunit
+
+Public Class HttpRpcTests
+
+    Private Class Client
+        Inherits HttpRPC.HttpRpcClient
+        Public Sub New(ByVal port As UShort)
+            MyBase.New(".", port, "Tests")
+        End Sub
+        Public Function CallGet(ByVal name As String, ByVal ParamArray parameters As Object()) As Object
+            Return MyBase.Get(name, parameters)
+        End Function
+        Public Function CallSet(ByVal name As String, ByVal value As Object) As Boolean
+            Return MyBase.Set(name, value, CreateParametersObject(New Object()() {New Object() {"slot", 1}}))
+        End Function
+    End Class
+
+    Private Shared Function StartServer(ByVal values As Dictionary(Of String, Object)) As HttpRPC.HttpRpc
+        Dim server As New HttpRPC.HttpRpc("Tests", True, True, 0)
+        AddHandler server.ConnectionRequest,
+            Sub(offset As Single, caller As Net.IPAddress, authID As String, ByRef accept As Boolean, ByRef exception As Exception)
+                accept = (authID = "tester")
+            End Sub
+        AddHandler server.GetDataRequest,
+            Sub(offset As Single, name As String, parameters As Dictionary(Of String, Object), ByRef success As Boolean, ByRef exception As Exception, ByRef returnData As Object)
+                success = values.ContainsKey(name)
+                If success Then
+                    returnData = New Object() {values(name), parameters("value0")}
+                Else
+                    exception = New KeyNotFoundException("No value named " & name)
+                End If
+            End Sub
+        AddHandler server.SetDataRequest,
+            Sub(offset As Single, name As String, parameters As Dictionary(Of String, Object), value As Object, ByRef success As Boolean, ByRef exception As Exception)
+                values(name & parameters("slot")) = value
+                success = True
+            End Sub
+        server.Start()
+        Return server
+    End Function
+
+    <Fact>
+    Public Sub ClientSetsAndGetsValuesOnTheServer()
+        Dim values As New Dictionary(Of String, Object)
+        Using server = StartServer(values)
+            Dim c As New Client(server.Port)
+            Assert.False(c.Connect("stranger"))
+            Assert.True(c.Connect("tester", True))
+            Assert.True(c.TestConnection())
+            Assert.True(c.CallSet("Greeting", New String() {"hello", "world"}))
+            Assert.Equal(New String() {"hello", "world"}, values("Greeting1"))
+            Dim reply = DirectCast(c.CallGet("Greeting1", 42), Object())
+            Assert.Equal(New String() {"hello", "world"}, reply(0))
+            Assert.Equal(42, reply(1))
+            Assert.True(c.GetTime().HasValue)
+            Assert.True(c.Disconnect())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ServerExceptionIsThrownAtTheClient()
+        Using server = StartServer(New Dictionary(Of String, Object))
+            Dim c As New Client(server.Port)
+            Assert.True(c.Connect("tester", True))
+            Dim ex = Assert.Throws(Of KeyNotFoundException)(Sub() c.CallGet("Missing", 1))
+            Assert.Equal("No value named Missing", ex.Message)
+        End Using
+    End Sub
+
+End Class
