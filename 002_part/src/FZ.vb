@@ -251,8 +251,8 @@ Partial Public Class FZ
                             ' of recursing forever.
                             oref.Add(obj)
                         End If
-                        ' A repeat costs only the ReferenceObject marker, an Int32 index and
-                        ' EndObject. No type name, constructor kind or fields follow it.
+                        ' A repeat costs only the ObjectIsLinkedRef marker, an Int32 index and
+                        ' ObjectEnd. No type name, constructor kind or fields follow it.
                         If existingRefIndex <> -1 Then
                             bw.Write(GetMarker(Markers.ObjectIsLinkedRef))
                             bw.Write(existingRefIndex)
@@ -443,7 +443,7 @@ Partial Public Class FZ
                                         Dim ms2 As New MemoryStream
                                         fmt.Serialize(ms2, obj)
                                         ' The formatter bytes are written raw, with no length
-                                        ' prefix, between SerializableObject and EndObject.
+                                        ' prefix, between ObjectIsSerialized and ObjectEnd.
                                         bw.Write(ms2.ToArray)
                                         bw.Write(GetMarker(Markers.ObjectEnd))
                                         Return CType(bw.BaseStream.Position - startPos, Integer)
@@ -461,9 +461,9 @@ Partial Public Class FZ
                             End If
                         End If
 
-' Object layout: ObjectBegin; the type name, as StringBegin plus text or StringReference plus
-' Int32 index; one constructor-kind byte; an optional member name; the fields of t; one ChainBegin
-' block per base class that declares fields; then EndObject.
+' Object layout: ObjectStart; the type name, as ObjectTypeName plus text or ObjectTypeNameRef plus
+' Int32 index; one constructor-kind byte; an optional member name; the fields of t; one BaseTypeStart
+' block per base class that declares fields; then ObjectEnd.
 WriteObject:
                         bw.Write(GetMarker(Markers.ObjectStart))
                         ' Types from mscorlib are named by FullName alone. Others get "," and the
@@ -524,7 +524,7 @@ WriteObject:
                             ' declares it.
                             Dim l2 = From f In fields Where f.DeclaringType Is objT
                             ' A base level that declares no instance fields writes nothing at all,
-                            ' not even ChainBegin.
+                            ' not even BaseTypeStart.
                             If l2.Count <> 0 Then
                                 bw.Write(GetMarker(Markers.BaseTypeStart))
                                 ' Write the class definition to the stream.
@@ -620,9 +620,9 @@ WriteObject:
     End Function
 
     ''' <summary>
-    ''' Layout: the GuidArray marker, an Int32 count, 16 bytes per element from ToByteArray, then
-    ''' EndObject. Three Guids give 48 element bytes, and an empty array writes a count of 0
-    ''' followed straight by EndObject.
+    ''' Layout: the ObjectIsGuidArray marker, an Int32 count, 16 bytes per element from ToByteArray, then
+    ''' ObjectEnd. Three Guids give 48 element bytes, and an empty array writes a count of 0
+    ''' followed straight by ObjectEnd.
     ''' </summary>
     Private Shared Function FreezeGuidArray(ByVal obj() As Guid, ByVal oref As objRefs, ByVal bw As BinaryWriter) As Integer
         ' Save the current position in case the length needs to be calculated.

@@ -8,7 +8,7 @@ Partial Public Class FZ
 
     ''' <summary>
     ''' Writes one boxed value-type array element and returns the bytes written. The value is framed
-    ''' as marker, value and a trailing Null marker. Primitives, Decimal, DateTime and Guid use
+    ''' as marker, value and a trailing ElementEnd marker. Primitives, Decimal, DateTime and Guid use
     ''' fixed layouts; any other struct is written field by field as an object instance.
     ''' BaseStream.Position is read, so the stream must be seekable.
     ''' </summary>
@@ -165,7 +165,7 @@ Partial Public Class FZ
         While tb IsNot Nothing AndAlso tb IsNot GetType(Object) AndAlso tb IsNot GetType(ValueType)
             classFields = tb.GetFields(BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance)
             ' Fields carrying exactly one IgnoreAttribute are dropped here. A base type with no
-            ' fields left writes no BaseObjectInstance section at all.
+            ' fields left writes no BaseTypeStart section at all.
             Dim pubClasses = From baseField In classFields Where baseField.GetCustomAttributes(GetType(IgnoreAttribute), False).Count() <> 1
             If pubClasses.Count <> 0 Then
                 bw.Write(GetMarker(Markers.BaseTypeStart))
@@ -191,8 +191,8 @@ Partial Public Class FZ
             End If
             tb = tb.BaseType
         End While
-        ' ObjectEnd closes the instance after all base sections, so the reader must read sections
-        ' until it meets this marker.
+        ' ElementObjectEnd closes the instance after all base sections, so the reader must read
+        ' sections until it meets this marker.
         bw.Write(GetMarker(Markers.ElementObjectEnd))
         Return bw.BaseStream.Position - CurrentPos
     End Function
@@ -200,8 +200,8 @@ Partial Public Class FZ
 
     ''' <summary>
     ''' Writes a Type element as its type name, using the same mscorlib rule as above. The Type is
-    ''' added to oref on first sight, so later occurrences write TypeObjectReference and an Int32
-    ''' index instead. Both forms end with a Null marker, as value elements do.
+    ''' added to oref on first sight, so later occurrences write ElementIsLinkedRef and an Int32
+    ''' index instead. Both forms end with an ElementEnd marker, as value elements do.
     ''' </summary>
     Private Shared Function FreezeArrayElementType(e As [Type], oref As objRefs, sref As strRefs, bw As BinaryWriter) As Integer
         Dim assemblyName As String
@@ -252,7 +252,7 @@ Partial Public Class FZ
     'Freeze a field of an object.
     Private Shared Function FreezeField(parentObj As Object, f As FieldInfo, ot As Type, oref As objRefs, sref As strRefs, bw As BinaryWriter, IgnoreUnsupportedTypes As Boolean) As Integer
         ' Returns the bytes written. A field that is ignored by field or type, null, a handle, a
-        ' COM object or a pointer becomes a single Nothing marker, so the reader still finds one
+        ' COM object or a pointer becomes a single FieldIsEmpty marker, so the reader still finds one
         ' entry per field.
         Dim CurrentPos As Long
         Dim iObjIdx As Integer
@@ -261,7 +261,7 @@ Partial Public Class FZ
         ' Exactly one IgnoreAttribute is required to skip it.
         If f.GetCustomAttributes(GetType(IgnoreAttribute), False).Count() = 1 Then
             bw.Write(GetMarker(Markers.FieldIsEmpty))
-            ' 2 is reported as the size of a lone Nothing marker. It must stay in step with what
+            ' 2 is reported as the size of a lone FieldIsEmpty marker. It must stay in step with what
             ' GetMarker writes, since every return here is a byte count.
             Return 2
         End If
@@ -272,7 +272,7 @@ Partial Public Class FZ
             Return 2
         End If
         Dim tf As Type = o.[GetType]()
-        'If field type is marked as ignore, then write a Nothing marker
+        'If field type is marked as ignore, then write a FieldIsEmpty marker
         If tf.GetCustomAttributes(GetType(IgnoreAttribute), False).Length = 1 Then
             bw.Write(GetMarker(Markers.FieldIsEmpty))
             Return 2
@@ -431,8 +431,8 @@ Partial Public Class FZ
     End Function
 
     ''' <summary>
-    ''' The layout is a FieldTypeArray marker, the field name, an Int32 length, one entry per
-    ''' element, then FieldEnd. A null element writes Empty, so the number of entries always equals
+    ''' The layout is a FieldIsTypeArray marker, the field name, an Int32 length, one entry per
+    ''' element, then FieldEnd. A null element writes ElementIsEmpty, so the number of entries always equals
     ''' the length.
     ''' </summary>
     Private Shared Function FreezeFieldTypeArray(fobj As [Type](), f As FieldInfo, oref As objRefs, sref As strRefs, bw As BinaryWriter) As Integer
@@ -445,7 +445,7 @@ Partial Public Class FZ
         iObjIdx = -1
         iObjIdx = GetRefIndex(fobj, oref)
         ' The array is added to oref before its elements are written, so another field holding
-        ' this same array writes only a FieldReference.
+        ' this same array writes only a FieldIsLinkedRef.
         If iObjIdx = -1 Then
             oref.Add(fobj)
         End If
