@@ -1,0 +1,145 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Xml.Linq
+Imports Ellerix.Migration.Staging
+Imports Xunit
+
+''' <summary>
+''' The engine's runs (017 Module1.DoTask, then what Main does with its results) on agreements saved
+''' by 019's classes, against a copy of the seed directory. Main itself stops at the licence check,
+''' which refuses here; these tests set up the run state Main sets up and go on from the check.
+''' </summary>
+<Collection("Directory")>
+Public Class DirectoryRunTests
+    Private ReadOnly _work As String
+    Private ReadOnly _directoryFile As String
+    Private Shared _runs As Integer
+
+    Public Sub New()
+        _work = Path.Combine(Path.GetTempPath(), "ellerix-run-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(_work)
+        _directoryFile = Path.Combine(_work, "directory.xml")
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "directory.xml"), _directoryFile)
+        Environment.SetEnvironmentVariable("ELLERIX_DIRECTORY", _directoryFile)
+        ' New target objects are enabled in the second pass once this many seconds old (default 30).
+        Common.PersistAppSetting("NewObjectWaitTimeInTotalSec", 0)
+    End Sub
+
+    Private Function NewAgreement(name As String, groupMode As Boolean, whatIf As Boolean, Optional targetPassword As String = "Target#Pass1") As String
+        Dim ca = Path.Combine(_work, name)
+        Directory.CreateDirectory(ca)
+        Dim o As New options With {.IsGroupMode = groupMode, .IsWhatIfMode = whatIf, .AgreementDescription = name,
+            .TargetLocation = "OU=Migrated,DC=target,DC=example",
+            .TargetObjectType = If(groupMode, iBase.ObjectType.MailEnabledGroup, iBase.ObjectType.MailEnabledUser),
+            .UserOptions = New UserProps, .GroupOptions = New GroupProps}
+        o.SourceCreds = New NetCredential With {.ServerName = "127.0.0.1", .LdapPort = 389, .Domain = "SOURCE", .Username = "Administrator", .Password = "Source#Pass1"}
+        o.TargetCreds = New NetCredential With {.ServerName = "127.0.0.2", .LdapPort = 389, .Domain = "TARGET", .Username = "Administrator", .Password = targetPassword}
+        o.SourceFilter.SearchType = If(groupMode, iBase.FilterSearchType.MailEnabledGroup, iBase.FilterSearchType.MailboxEnabledUser)
+        o.SourceFilter.SearchRootDN = If(groupMode, "OU=Groups", "OU=Staff") & ",DC=source,DC=example"
+        o.SourceFilter.SearchScope = DirectoryServices.SearchScope.Subtree
+        o.SerializeToFile(Path.Combine(ca, "options.dat"))
+        Dim props = Logic.GetSchemaAttributes(New NetCredential With {.ServerName = "127.0.0.2", .LdapPort = 389, .Domain = "TARGET", .Username = "Administrator", .Password = "Target#Pass1"}, If(groupMode, "group", "user"))
+        Logic.SetDefaultSynchProps(props, False)
+        props.SerializeToFile(Path.Combine(ca, "props.dat"))
+        Return ca
+    End Function
+
+    ''' <summary>Runs an agreement as Main does after the licence check; returns the run's log.</summary>
+    Private Shared Function RunEngine(ca As String) As String
+        Dim engine = Assembly.Load("Ellerix.Staging.Engine").GetType("Ellerix.Migration.Staging.Engine.Module1")
+        Dim flags = BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic
+        Dim setField = Sub(name As String, value As Object) engine.GetField(name, flags).SetValue(Nothing, value)
+        Dim invoke = Function(name As String, args As Object()) engine.GetMethod(name, flags).Invoke(Nothing, args)
+        ' The engine loads 018 from its own folder, where the build puts it beside the engine.
+        Dim exchange = Path.Combine(Path.GetDirectoryName(engine.Assembly.Location), "Ellerix.Staging.Ex2010PowerShell.dll")
+        If Not File.Exists(exchange) Then File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Ellerix.Staging.Ex2010PowerShell.dll"), exchange)
+        Dim o = options.DeSerializeFromFile(Path.Combine(ca, "options.dat"))
+        _runs += 1
+        o.LogInfo.LogFileName = "run" & _runs & If(o.IsWhatIfMode, ".Synch.WhatIf.log", ".Synch.log")
+        o.LogInfo.LogLocation = Path.Combine(ca, "logs") & Path.DirectorySeparatorChar
+        Directory.CreateDirectory(o.LogInfo.LogLocation)
+        o.AgreementFileSystemLocation = ca
+        Dim props As New PropsCollection
+        Dim users As New DS_SynchObjectDataBase
+        If Not o.IsWhatIfMode Then
+            props.DeSerializeFromFile(Path.Combine(ca, "props.dat"))
+            If File.Exists(Path.Combine(ca, "users.data")) Then users.ReadXml(Path.Combine(ca, "users.data"))
+        End If
+        setField("CA_Location", ca)
+        setField("CaOptions", o)
+        setField("Props", props)
+        setField("_userDataBase", users)
+        For Each list In {"_CompletedUsers", "_FailedUsers", "_SkippedUsers"}
+            setField(list, New List(Of iBase.Status))
+        Next
+        setField("_GroupGUIDSProcessedThisRUN", New List(Of Guid))
+        Dim started = Now
+        invoke("DoTask", Nothing)
+        For Each kind In {"Completed", "Failed", "Skipped"}
+            Dim list = CType(engine.GetField("_" & kind & "Users", flags).GetValue(Nothing), List(Of iBase.Status))
+            If list.Count <> 0 Then invoke("DumpObjectsToDIsk", New Object() {Path.Combine(o.LogInfo.LogLocation, Path.GetFileNameWithoutExtension(o.LogInfo.LogFileName) & "." & kind), list})
+        Next
+        If Not o.IsWhatIfMode Then
+            invoke("MarkDirtyObjects", New Object() {started})
+            users.WriteXml(Path.Combine(ca, "users.data"), Data.XmlWriteMode.WriteSchema)
+        End If
+        Return File.ReadAllText(Path.Combine(o.LogInfo.LogLocation, o.LogInfo.LogFileName))
+    End Function
+
+    ''' <summary>The objects of the directory file under a DN, with their attributes.</summary>
+    Private Function ObjectsUnder(dn As String) As Dictionary(Of String, ILookup(Of String, String))
+        Return XDocument.Load(_directoryFile).Descendants("object").Where(Function(x) x.Attribute("dn").Value.EndsWith("," & dn, StringComparison.OrdinalIgnoreCase)).ToDictionary(
+            Function(x) x.Attribute("dn").Value, Function(x) x.Elements("a").ToLookup(Function(a) a.Attribute("n").Value, Function(a) a.Value, StringComparer.OrdinalIgnoreCase))
+    End Function
+
+    Private Shared Function RunFile(ca As String, suffix As String) As String()
+        Return Directory.GetFiles(Path.Combine(ca, "logs"), "run*" & suffix).SelectMany(Function(f) File.ReadAllLines(f).Skip(1)).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub UserModeCreatesAndMailEnablesTargetUsersAndTheNextRunFindsThemLinked()
+        Dim ca = NewAgreement("Users", False, False)
+        RunEngine(ca)
+        Dim migrated = ObjectsUnder("OU=Migrated,DC=target,DC=example")
+        Dim alice = migrated("CN=Alice Adams,OU=Migrated,DC=target,DC=example")
+        Assert.Equal(3, migrated.Count)
+        Assert.Equal("aadams", alice("mailNickname").Single())
+        Assert.Equal("128", alice("msExchRecipientTypeDetails").Single())
+        Assert.Contains("SMTP:", alice("targetAddress").Single())
+        Assert.Equal(3, RunFile(ca, ".Completed").Length)
+        Assert.Contains(RunFile(ca, ".Skipped"), Function(l) l.Contains("CN=Dave Davis"))
+        Assert.True(File.Exists(Path.Combine(ca, "users.data")))
+
+        Dim second = RunEngine(ca)
+        Assert.Equal(3, ObjectsUnder("OU=Migrated,DC=target,DC=example").Count)
+        Assert.Equal(6, RunFile(ca, ".Completed").Length)
+        Assert.Contains("Found matching object based on", second)
+    End Sub
+
+    <Fact>
+    Public Sub WhatIfRunCreatesNothing()
+        Dim log = RunEngine(NewAgreement("WhatIf", False, True))
+        Assert.Empty(ObjectsUnder("OU=Migrated,DC=target,DC=example"))
+        Assert.Contains("CN=Alice Adams,OU=Staff,DC=source,DC=example", log)
+    End Sub
+
+    <Fact>
+    Public Sub GroupModeCreatesTheGroupsWithTheirMigratedMembersAndWritesTheReports()
+        RunEngine(NewAgreement("Users", False, False))
+        Dim ca = NewAgreement("Groups", True, False)
+        RunEngine(ca)
+        Dim team = ObjectsUnder("OU=Migrated,DC=target,DC=example")("CN=Sales Team,OU=Migrated,DC=target,DC=example")
+        Assert.Contains("CN=Alice Adams,OU=Migrated,DC=target,DC=example", team("member"))
+        Assert.Equal("salesteam", team("mailNickname").Single())
+        Assert.True(File.Exists(Path.Combine(ca, "Group Reports", "GroupMemberResults.Data.xml")))
+        Assert.True(File.Exists(Path.Combine(ca, "Group Reports", "GroupMemberResults.xml")))
+        Assert.Equal(2, Directory.GetFiles(ca, "*.GDF").Length)
+    End Sub
+
+    <Fact>
+    Public Sub AWrongTargetPasswordEndsTheRunWithTheDirectorysError()
+        Dim log = RunEngine(NewAgreement("BadPassword", False, False, "wrong"))
+        Assert.Contains("The user name or password is incorrect.", log)
+        Assert.Empty(ObjectsUnder("OU=Migrated,DC=target,DC=example"))
+    End Sub
+End Class
