@@ -195,8 +195,6 @@ Public Class MainWindowTests
         Dim Export As String = Path.GetTempFileName
         Run(Sub() Handler("TsRunAgreementReport_Click"),
             Sub(Report)
-                Dim bs = Member(Of BindingSource)(Report, "TblAgreementsBindingSource")
-                IO.File.WriteAllText("/tmp/gen/inv.txt", bs.Count & " " & Grid(Report).Rows.Count & " " & Grid(Report).Columns.Count & " " & CStr(bs.DataMember) & " " & bs.DataSource.GetType.Name & " " & CType(bs.DataSource, DataSet).Tables(0).Rows.Count)
                 Assert.Contains("Users", Column(Report, "NameDataGridViewTextBoxColumn"))
                 Handler("OnlyGroupAgreementsToolStripMenuItem_Click", Report)
                 Assert.Equal({"MailEnabledGroup"}, Column(Report, "AgreementTypeDataGridViewTextBoxColumn").Distinct)
@@ -246,24 +244,56 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
-    Public Sub StaleAndCompletedReportsSplitUsersData()
+    Public Sub StaleReportPurgesTheSelectedObjectFromTheTarget()
+        Dim DirectoryFile As String = Path.GetTempFileName
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "directory.xml"), DirectoryFile, True)
+        Environment.SetEnvironmentVariable("ELLERIX_DIRECTORY", DirectoryFile)
         Dim Folder As String = MakeAgreement("Users", iBase.FilterSearchType.MailboxEnabledUser, 0)
+        Dim Options As options = options.DeSerializeFromFile(Path.Combine(Folder, "options.dat"))
+        Options.TargetCreds = New NetCredential With {.ServerName = "127.0.0.2", .Domain = "TARGET", .Username = "Administrator", .Password = "Target#Pass1"}
+        Options.SerializeToFile(Path.Combine(Folder, "options.dat"))
         Dim Objects As New DS_SynchObjectDataBase
         For Each Name In {"Gone", "Kept"}
-            Objects.Ts_SynchDatabase.Rows.Add(Guid.NewGuid, Guid.NewGuid, Name, "CN=" & Name & ",OU=S", "CN=" & Name & ",OU=T", Now, Name = "Gone", 1)
+            Dim SourceGuid As Guid = Guid.NewGuid
+            Objects.Ts_SynchDatabase.Rows.Add(SourceGuid, Guid.NewGuid, Name, "CN=" & Name & ",OU=Staff", "CN=" & Name & ",OU=Migrated", Now, Name = "Gone", 1)
+            Using Migrated As New DirectoryServices.DirectoryEntry("LDAP://127.0.0.2/OU=Migrated,DC=target,DC=example", "TARGET\Administrator", "Target#Pass1")
+                Dim Contact As DirectoryServices.DirectoryEntry = Migrated.Children.Add("CN=" & Name, "contact")
+                Contact.Properties("extensionAttribute3").Value = SourceGuid.ToString
+                Contact.CommitChanges()
+            End Using
         Next
         Objects.WriteXml(Path.Combine(Folder, "users.data"), XmlWriteMode.WriteSchema)
         Open()
         SelectAgreement("Users")
         Dim Shown As New List(Of String)
+        Dim Purged() As String = Nothing
         For Each Report In {"StaleObjectReportToolStripMenuItem_Click", "CompleteObjectsReportToolStripMenuItem_Click"}
             Run(Sub() Handler(Report),
                 Sub(Dialog)
+                    If TypeOf Dialog Is FrmPurgeResults Then
+                        Purged = Member(Of ListView)(Dialog, "LvResults").Items.Cast(Of ListViewItem).Select(Function(i) i.Text & ": " & i.SubItems(1).Text).ToArray
+                        Dialog.Close()
+                        Return
+                    End If
                     Shown.AddRange(Column(Dialog, "DisplayNameDataGridViewTextBoxColumn"))
-                    Dialog.Close()
+                    If Shown.Count > 1 Then Dialog.Close() : Return
+                    Grid(Dialog).Rows(0).Selected = True
+                    Dialog.BeginInvoke(New MethodInvoker(Sub()
+                                                             Handler("PurgeTargetSelectedStaleObjects_Click", Dialog)
+                                                             Dialog.Close()
+                                                         End Sub))
                 End Sub)
         Next
+        Environment.SetEnvironmentVariable("ELLERIX_DIRECTORY", Nothing)
+        Dim Target As String = File.ReadAllText(DirectoryFile)
+        File.Delete(DirectoryFile)
         Assert.Equal({"Gone", "Kept"}, Shown)
+        Assert.Equal({"Gone: Completed"}, Purged)
+        Assert.DoesNotContain("CN=Gone,OU=Migrated", Target)
+        Assert.Contains("CN=Kept,OU=Migrated", Target)
+        Dim Left As New DS_SynchObjectDataBase
+        Left.ReadXml(Path.Combine(Folder, "users.data"))
+        Assert.Equal({"Kept"}, Left.Ts_SynchDatabase.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("DisplayName"))))
     End Sub
 
     <Fact>
@@ -344,6 +374,37 @@ Public Class MainWindowTests
                 Dialog.DialogResult = DialogResult.No
             End Sub)
         Assert.StartsWith("Version 1.0.1.0 is available.", Offer)
+    End Sub
+
+    <Fact>
+    Public Sub RunsBehindTheGateStartTheEngineWithTheAgreementFolder()
+        Dim Folder As String = MakeAgreement("Users", iBase.FilterSearchType.MailboxEnabledUser)
+        Open()
+        SelectAgreement("Users")
+        Licensed = True
+        Dim Workers As List(Of Process) = Member(Of List(Of Process))(Main, "Workers")
+        Dim Started As New List(Of String)
+        For Each Item In {"RunAgreementToolStripMenuItem_Click", "RunAgreementWMergeToolStripMenuItem_Click", "RunAgreementInWhatIfModeToolStripMenuItem_Click"}
+            Run(Sub() Handler(Item))
+            Started.AddRange(Workers.ToArray.Select(Function(p) Path.GetFileName(p.StartInfo.FileName.Replace("\", "/")) & " " & p.StartInfo.Arguments))
+            ' The engine stops at the licence check; on its exit the window refreshes the tree
+            ' under its named mutex and then re-enables itself.
+            Dim Until As Date = Now.AddSeconds(30)
+            Using Refreshed As New Threading.Mutex(False, "Ellerix.CA.WorkerComplete")
+                While (Workers.Count > 0 OrElse Not Refreshed.WaitOne(0)) AndAlso Now < Until
+                    Application.DoEvents()
+                End While
+                Refreshed.ReleaseMutex()
+            End Using
+            Until = Now.AddSeconds(1)
+            While Now < Until
+                Application.DoEvents()
+            End While
+        Next
+        Assert.Equal(Enumerable.Repeat("Ellerix.Staging.Engine.exe """ & Folder & """", 3), Started)
+        Assert.Empty(Workers)
+        Dim Saved As options = options.DeSerializeFromFile(Path.Combine(Folder, "options.dat"))
+        Assert.True(Saved.TreatMatchingObjectsAsMatch AndAlso Not Saved.FailObjectifTargetExists AndAlso Saved.IsWhatIfMode)
     End Sub
 
     <Fact>
