@@ -180,7 +180,7 @@ Public Class FrmStaleAccounts
                         Try
                             ' Column index 0 is the source GUID by its place in the column
                             ' collection. User reordering changes only the display order, not this
-                            ' index. The link attribute is the custom name for Custom,
+                            ' index. The link attribute is CustomLinkAttribute for Custom,
                             ' otherwise the enum member's name.
                             Using userMoveFrom As DirectoryServices.DirectoryEntry = Staging.Logic.FindMatchBasedOnGUID(GC, row.Cells(0).Value.ToString, IIf(op.LinkAttribute = Staging.iBase.LinkAttrib.Custom, op.CustomLinkAttribute, [Enum].GetName(GetType(Staging.iBase.LinkAttrib), op.LinkAttribute)), op.TargetCreds)
 
