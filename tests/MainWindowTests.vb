@@ -387,24 +387,37 @@ Public Class MainWindowTests
         For Each Item In {"RunAgreementToolStripMenuItem_Click", "RunAgreementWMergeToolStripMenuItem_Click", "RunAgreementInWhatIfModeToolStripMenuItem_Click"}
             Run(Sub() Handler(Item))
             Started.AddRange(Workers.ToArray.Select(Function(p) Path.GetFileName(p.StartInfo.FileName.Replace("\", "/")) & " " & p.StartInfo.Arguments))
-            ' The engine stops at the licence check; on its exit the window refreshes the tree
-            ' under its named mutex and then re-enables itself.
-            Dim Until As Date = Now.AddSeconds(30)
-            Using Refreshed As New Threading.Mutex(False, "Ellerix.CA.WorkerComplete")
-                While (Workers.Count > 0 OrElse Not Refreshed.WaitOne(0)) AndAlso Now < Until
-                    Application.DoEvents()
-                End While
-                Refreshed.ReleaseMutex()
-            End Using
-            Until = Now.AddSeconds(1)
-            While Now < Until
-                Application.DoEvents()
-            End While
+            EndWorkers()
         Next
         Assert.Equal(Enumerable.Repeat("Ellerix.Staging.Engine.exe """ & Folder & """", 3), Started)
         Assert.Empty(Workers)
         Dim Saved As options = options.DeSerializeFromFile(Path.Combine(Folder, "options.dat"))
         Assert.True(Saved.TreatMatchingObjectsAsMatch AndAlso Not Saved.FailObjectifTargetExists AndAlso Saved.IsWhatIfMode)
+    End Sub
+
+    ''' <summary>
+    ''' Ends what a launcher started (the wizards wait for their user), then lets the window handle
+    ''' the exits: it refreshes the tree under its named mutex, then re-enables itself.
+    ''' </summary>
+    Private Sub EndWorkers()
+        Dim Workers As List(Of Process) = Member(Of List(Of Process))(Main, "Workers")
+        For Each Worker In Workers.ToArray
+            Try
+                Worker.Kill()
+            Catch ex As InvalidOperationException
+            End Try
+        Next
+        Dim Until As Date = Now.AddSeconds(30)
+        Using Refreshed As New Threading.Mutex(False, "Ellerix.CA.WorkerComplete")
+            While (Workers.Count > 0 OrElse Not Refreshed.WaitOne(0)) AndAlso Now < Until
+                Application.DoEvents()
+            End While
+            Refreshed.ReleaseMutex()
+        End Using
+        Until = Now.AddSeconds(1)
+        While Now < Until
+            Application.DoEvents()
+        End While
     End Sub
 
     <Fact>
