@@ -265,7 +265,7 @@ Partial Public Class PowershellProxyInstance
                 Throw ret.Value.ToTyplessException().Exception
             End If
             If ret.ValueType Is GetType(Powershell.PowerShellException) Then
-                Throw ret.Value.Value
+                Throw CType(ret.Value.Value, Exception)
             End If
             If ret.ValueType Is GetType(Powershell.MultipleErrorsException) Then
                 Dim errMsg As New StringBuilder
@@ -279,7 +279,7 @@ Partial Public Class PowershellProxyInstance
                 Throw New Powershell.ProxyException(errMsg.ToString)
             End If
             If ret.ValueType Is GetType(Exception) Then
-                Throw ret.Value.Value
+                Throw CType(ret.Value.Value, Exception)
             End If
             ' The status appears as number and name, for example "[500] InternalServerError",
             ' followed by the script text.
@@ -299,7 +299,7 @@ Partial Public Class PowershellProxyInstance
                     Throw ret.Value.ToTyplessException().Exception
                 End If
                 If TypeOf ret.Value.Value Is Exception Then
-                    Throw ret.Value.Value
+                    Throw CType(ret.Value.Value, Exception)
                 End If
                 ' Reached when the value type is Exception but the value itself is not an
                 ' exception instance. The value's text is appended.
@@ -452,7 +452,7 @@ Partial Public Class PowershellProxyInstance
             If ReturnValue.ValueType Is GetType(Powershell.PowerShellException) Then
                 '-- if we have a single exception that is not 'AlreadyExists', rethrow it
                 If Not CType(CType(ReturnValue.Value, CoreType).Value, Powershell.PowerShellException).Reason.Contains("AlreadyExists") AndAlso Not CType(CType(ReturnValue.Value, CoreType).Value, Exception).Message.Contains("AlreadyExists") Then
-                    Throw ReturnValue.Value.Value
+                    Throw CType(ReturnValue.Value.Value, Exception)
                 End If
             ElseIf ReturnValue.ValueType Is GetType(Powershell.MultipleErrorsException) Then
                 '-- if we have multiple errors, check the exception for 'AlreadyExists'
@@ -477,7 +477,7 @@ Partial Public Class PowershellProxyInstance
                 '-- Expecting a straight exception type.  Look for 'AlreadyExists' in the message, otherwise fail.  An exception is NOT an org member.
                 If ReturnValue.ValueType Is GetType(Exception) Then
                     If Not CType(ReturnValue.Value.ToCoreType.Value, Exception).Message.Contains("AlreadyExists") Then
-                        Throw ReturnValue.Value.Value
+                        Throw CType(ReturnValue.Value.Value, Exception)
                     End If
                 Else
                     ' Reached for a non-OK status whose value is not an exception. The script text

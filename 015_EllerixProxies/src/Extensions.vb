@@ -63,7 +63,7 @@ Public Module Extensions
 
                         Dim l As New List(Of Guid)()
 
-                        If TypeOf val Is System.Collections.IEnumerable Then
+                        If TypeOf val Is System.Collections.IEnumerable AndAlso Not TypeOf val Is String Then
 
                             For Each n In DirectCast(val, System.Collections.IEnumerable)
 
@@ -97,7 +97,7 @@ Public Module Extensions
 
                         Dim l As New List(Of String)()
 
-                        If TypeOf val Is System.Collections.IEnumerable Then
+                        If TypeOf val Is System.Collections.IEnumerable AndAlso Not TypeOf val Is String Then
 
                             For Each n In DirectCast(val, System.Collections.IEnumerable)
 

@@ -87,6 +87,13 @@ Public MustInherit Class MailSlotBase
     Private _name As String
 
     ''' <summary>
+    ''' Closes this reader's or writer's handle; the instance cannot be used afterwards.
+    ''' </summary>
+    Public Sub CloseMailSlot()
+        API.CloseHandle(hMailslot)
+    End Sub
+
+    ''' <summary>
     ''' Shared and handle-based, so it can query any open slot handle. Returns Nothing when
     ''' GetMailslotInfo fails, so callers must check before reading fields.
     ''' </summary>

@@ -123,6 +123,11 @@ Namespace ЛИСЭНСЬ
             thReadSlot.Name = "readslot"
             thReadSlot.Start()
         End Sub
+        Public ReadOnly Property Started() As Boolean
+            Get
+                Return thReadSlot IsNot Nothing
+            End Get
+        End Property
         Public Sub [Stop]()
             thReadSlot.Abort()
         End Sub

@@ -30,6 +30,18 @@ Namespace ЛИСЭНСЬ
             End Get
         End Property
 
+        ''' <summary>
+        ''' The same probe for a slot given by name, without opening a writer to it.
+        ''' </summary>
+        Public Shared ReadOnly Property SlotExists(ByVal Name As SlotName) As Boolean
+            Get
+                Dim h As IntPtr = API.CreateMailslot(Name.ToString(), 0, API.READ_TIMEOUT.WaitForever, IntPtr.Zero)
+                If (h.ToInt64 = -1) Then Return True
+                API.CloseHandle(h)
+                Return False
+            End Get
+        End Property
+
         Public ReadOnly Property Name() As SlotName
             Get
                 Return _name

@@ -43,5 +43,12 @@ Namespace ЛИСЭНСЬ
                 Return _name
             End Get
         End Property
+
+        ''' <summary>
+        ''' Lets a bare name stand for the local slot of that name wherever a SlotName is taken.
+        ''' </summary>
+        Public Shared Widening Operator CType(ByVal name As String) As SlotName
+            Return New SlotName(name)
+        End Operator
     End Class
 End Namespace

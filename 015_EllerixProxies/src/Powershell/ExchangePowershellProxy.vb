@@ -16,7 +16,7 @@ Public Class ExchangePowershellProxy : Implements IDisposable
 #Region "Private Variables"
     Private _creds As PSCredential
     Private _sess As PSSession
-    Private _ps As PowerShell
+    Private _ps As Global.System.Management.Automation.PowerShell
     Private _runspace As Runspace
     Private disposedValue As Boolean                ' To detect redundant calls
     Private ReadOnly _idleTimeoutSeconds As Integer
@@ -164,7 +164,7 @@ Public Class ExchangePowershellProxy : Implements IDisposable
         _maxCmdletResultSizeKB = MaximumReceivedDataSizePerCommandKB
         _idleTimeoutSeconds = IdleTimeoutSeconds
 
-        _ps = PowerShell.Create
+        _ps = Global.System.Management.Automation.PowerShell.Create
         ' Applies to this process only; machine and user policies are left as they are.
         _ps.AddScript("set-executionpolicy unrestricted -force -scope process")
         _ps.Invoke()
@@ -608,7 +608,7 @@ Public Class ExchangePowershellProxy : Implements IDisposable
     Private Sub RecreateSession()
         Try
             SyncLock _readyCheckLocker
-                _ps = PowerShell.Create
+                _ps = Global.System.Management.Automation.PowerShell.Create
                 _ps.AddScript("set-executionpolicy unrestricted -force -scope process")
                 _ps.Invoke()
                 _ps.Commands.Clear()

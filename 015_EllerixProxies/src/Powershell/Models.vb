@@ -148,6 +148,32 @@ Namespace Powershell
         End Function
 
         ''' <summary>
+        ''' Creates the same command as a script that reads each valued argument from a session
+        ''' variable of its own (-Name:$variable), so no value is quoted into the text. A Nothing
+        ''' value is still written as a bare switch.
+        ''' </summary>
+        Public Function ToScript() As Script
+
+            Dim result As New Script()
+            Dim line As New StringBuilder(Name)
+
+            If Me.Arguments IsNot Nothing Then
+                For Each kvp As KeyValuePair(Of String, Object) In Me.Arguments
+                    If kvp.Value Is Nothing Then
+                        line.Append(" -").Append(kvp.Key)
+                    Else
+                        Dim varName As String = "arg" & result.ScriptVars.Count & "_" & Guid.NewGuid().ToString("N")
+                        result.ScriptVars.Add(varName, kvp.Value)
+                        line.Append(" -").Append(kvp.Key).Append(":$").Append(varName)
+                    End If
+                Next
+            End If
+
+            result.ScriptText = line.ToString()
+            Return result
+        End Function
+
+        ''' <summary>
         ''' The first element is the command name and the optional second is an array of parameter
         ''' arrays. Lengths above two match no branch and give Nothing.
         ''' </summary>

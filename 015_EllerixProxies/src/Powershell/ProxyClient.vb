@@ -1,4 +1,4 @@
-Imports Ellerix.CommonClasses.MailSlots
+Imports Ellerix.Proxies.ЛИСЭНСЬ
 Imports System.Net
 Imports Microsoft.Win32
 Imports System.Reflection
@@ -574,7 +574,7 @@ Namespace Powershell
 				End Try
 
 				' ClientDisconnect never waits for a reply; it always reports ServiceUnavailable.
-				If m.MethodVerb = Method.Methods.ClientDisconnect Then
+				If m.MethodType = Method.Methods.ClientDisconnect Then
 					Return New [Return](Nothing, HttpStatusCode.ServiceUnavailable, Guid.Empty, Guid.Empty, Nothing)
 				End If
 
@@ -654,7 +654,7 @@ Namespace Powershell
 
 			' Pulse wakes one waiter per object. Each pending call has its own object, so every
 			' call still inside DoMethodCall is released.
-			For Each lock In _methodCallLockers.Values()
+			For Each lock As Object In _methodCallLockers.Values()
 				Dim methodCallLockers = lock
 				SyncLock methodCallLockers
 					Threading.Monitor.Pulse(lock)

@@ -1,5 +1,5 @@
 Imports Ellerix.CommonClasses
-Imports Ellerix.CommonClasses.MailSlots
+Imports Ellerix.Proxies.ЛИСЭНСЬ
 Imports System.Management.Automation.Runspaces
 Imports System.Management.Automation
 Imports System.IO
@@ -93,14 +93,13 @@ Module modMain
             End If
 
             _trayIconEvent = New ManualResetEvent(False)
-            If Environment.UserInteractive Then
-                ' If a user is logged into this system, show the proxy in the tray
-                Dim trayThread As New Threading.Thread(AddressOf StartTrayIcon)
-                trayThread.IsBackground = True
-                trayThread.Name = "TrayIconMessagePump"
-                trayThread.Start()
-                trayThread = Nothing
-            End If
+            ' The tray is always started: the wait below and every method call use it, so a
+            ' proxy without it would never open its mailslot.
+            Dim trayThread As New Threading.Thread(AddressOf StartTrayIcon)
+            trayThread.IsBackground = True
+            trayThread.Name = "TrayIconMessagePump"
+            trayThread.Start()
+            trayThread = Nothing
             Threading.Thread.Sleep(100)       ' Wait for the thread to start.  If it crashes, the main app will terminate too, if set to do so.
 
             If Not SetupMethodQueues() Then
