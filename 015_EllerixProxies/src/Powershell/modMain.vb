@@ -453,6 +453,11 @@ Module modMain
             _disconnectedCallers.Add(method.CallerID)
         End SyncLock
 
+        ' A caller that has disconnected no longer holds the proxy open.
+        SyncLock _callerPIDs
+            _callerPIDs.Remove(method.CallerID)
+        End SyncLock
+
         ret = New [Return](GetType(String), HttpStatusCode.OK, method.MethodID, Guid.Empty, "Caller disconnect completed.")
     End Sub
 
@@ -843,7 +848,8 @@ Module modMain
 
             If rex IsNot Nothing Then
                 If rex.ErrorRecord IsNot Nothing Then
-                    ret = New [Return](GetType(PowerShellException), HttpStatusCode.InternalServerError, m.MethodID, m.SessionID, New PowerShellException(ex.Message, rex.ErrorRecord.CategoryInfo.Activity, rex.ErrorRecord.CategoryInfo.Category.ToString(), rex.ErrorRecord.CategoryInfo.Reason, rex.ErrorRecord.CategoryInfo.TargetName, rex.ErrorRecord.CategoryInfo.TargetType))
+                    ' The exception itself travels, wrapped in a CoreType, as the callers read it back.
+                    ret = New [Return](GetType(PowerShellException), HttpStatusCode.InternalServerError, m.MethodID, m.SessionID, CType(New PowerShellException(ex.Message, rex.ErrorRecord.CategoryInfo.Activity, rex.ErrorRecord.CategoryInfo.Category.ToString(), rex.ErrorRecord.CategoryInfo.Reason, rex.ErrorRecord.CategoryInfo.TargetName, rex.ErrorRecord.CategoryInfo.TargetType), CoreType))
                 Else
                     ret = New [Return](GetType(System.Exception), HttpStatusCode.InternalServerError, m.MethodID, m.SessionID, New Exception(ex.Message))
                 End If
@@ -867,7 +873,7 @@ Module modMain
 
                 Dim errs As New MultipleErrorsException(ex.Message, mexs)
 
-                ret = New [Return](GetType(MultipleErrorsException), HttpStatusCode.InternalServerError, m.MethodID, m.SessionID, errs)
+                ret = New [Return](GetType(MultipleErrorsException), HttpStatusCode.InternalServerError, m.MethodID, m.SessionID, CType(errs, CoreType))
             Else
                 ret = New [Return](GetType(System.Exception), HttpStatusCode.InternalServerError, m.MethodID, m.SessionID, New Exception(ex.Message))
             End If

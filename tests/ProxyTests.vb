@@ -1,0 +1,130 @@
+Imports System.IO
+Imports System.Text.RegularExpressions
+Imports System.Threading
+Imports Ellerix.MSOL
+Imports Ellerix.Proxies.Powershell
+Imports Ellerix.Proxies.ЛИСЭНСЬ
+Imports Xunit
+
+<CollectionDefinition("Proxy", DisableParallelization:=True)>
+Public Class ProxyCollection
+End Class
+
+''' <summary>
+''' 006's PowershellProxyInstance as a program uses it: it starts the proxy exe in out/ (015), which
+''' runs the Exchange commands in the PowerShell stand-in and the MSOnline ones in MSOLProxy.exe.
+''' Each test disconnects at its end, so the tray's "Shutdown Proxy" may end the proxy at any time.
+''' </summary>
+<Collection("Proxy")>
+Public Class ProxyTests
+    Implements IClassFixture(Of ProxyTests.Tenant)
+
+    Private Const Admin As String = "admin@ellerixdemo.onmicrosoft.com"
+    Private Const AdminPassword As String = "Passw0rd!"
+
+    ''' <summary>
+    ''' Points the MSOnline stand-in at a copy of its tenant file and Exchange Online at the
+    ''' stand-in's server; ends a proxy still running at the end through its tray menu.
+    ''' </summary>
+    Public Class Tenant
+        Implements IDisposable
+
+        Public Sub New()
+            Dim msol As String = Path.Combine(Path.GetTempPath(), "msol-" & Guid.NewGuid().ToString("N") & ".xml")
+            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "msol.xml"), msol)
+            Environment.SetEnvironmentVariable("ELLERIX_MSOL", msol)
+            Environment.SetEnvironmentVariable("EllerixO365Endpoint", "outlook.office365.com")
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            If MailSlotWriter.SlotExists("Powershell.Proxy.SlotIn.v1.0.0.0") Then
+                ClickShutdownProxy(Windows(False).Reverse())
+            End If
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub RunsAnExchangeCmdletThroughTheProxy()
+        Dim proxy As New PowershellProxyInstance()
+        Try
+            Dim mailbox As Office365Mailbox = proxy.GetMailbox(Admin, AdminPassword, New Dictionary(Of String, String) From {{"Identity", "jane.doe@target.example"}})
+            Assert.Equal("Jane Doe", mailbox.DisplayName)
+        Finally
+            proxy.CloseDownProxy()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RunsAnMSOnlineCallThroughTheProxy()
+        Dim proxy As New PowershellProxyInstance()
+        Try
+            Dim user As MsolUser = proxy.GetMsolUser(Admin, AdminPassword, "jane.doe@target.example")
+            Assert.Equal("Jane Doe", user.DisplayName)
+            Assert.True(user.IsLicensed)
+            Assert.Equal({"SMTP:jane.doe@target.example", "smtp:jane.doe@ellerixdemo.onmicrosoft.com"}, user.ProxyAddresses)
+            Assert.Equal("ellerixdemo:ENTERPRISEPACK", user.Licenses.Single().AccountSkuId)
+            Assert.Equal("EXCHANGE_S_ENTERPRISE", user.Licenses.Single().ServiceStatus(0).serviceplan.ServiceName)
+        Finally
+            proxy.CloseDownProxy()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub FailingCommandsComeBackAsPowerShellException()
+        Dim proxy As New PowershellProxyInstance()
+        Try
+            Dim exchange As PowerShellException = Assert.Throws(Of PowerShellException)(Sub() proxy.RemoveMailUser(Admin, AdminPassword, "nobody@target.example"))
+            Assert.Contains("nobody@target.example", exchange.Message)
+
+            Dim msol As PowerShellException = Assert.Throws(Of PowerShellException)(Sub() proxy.GetMsolUser(Admin, AdminPassword, "nobody@target.example"))
+            Assert.Equal("nobody@target.example", msol.Target)
+        Finally
+            proxy.CloseDownProxy()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TrayShutdownEndsTheProxyOnceNoCallerIsLeft()
+        Dim before As String() = Windows(False)
+        Dim proxy As New PowershellProxyInstance()
+        Dim exited As New ManualResetEvent(False)
+        AddHandler proxy.ProxyExited, Sub() exited.Set()
+
+        proxy.CloseDownProxy()
+        ClickShutdownProxy(Windows(False).Except(before).Concat(before.Reverse()))
+
+        Assert.True(exited.WaitOne(30000), "The proxy did not end.")
+    End Sub
+
+    ''' <summary>
+    ''' Right-clicks each window in turn until one opens a menu (the tray icon's), then clicks that
+    ''' menu's first item, "Shutdown Proxy".
+    ''' </summary>
+    Private Shared Sub ClickShutdownProxy(ByVal candidates As IEnumerable(Of String))
+        Xdo("mousemove 300 300")
+        For Each window As String In candidates
+            Dim shown As String() = Windows(True)
+            Xdo("click --window " & window & " 3")
+            Thread.Sleep(500)
+            Dim menu As String = Windows(True).Except(shown).FirstOrDefault()
+            If menu IsNot Nothing Then
+                Dim position As Match = Regex.Match(Xdo("getwindowgeometry " & menu), "Position: (\d+),(\d+)")
+                Xdo("mousemove " & (CInt(position.Groups(1).Value) + 20) & " " & (CInt(position.Groups(2).Value) + 10) & " click 1")
+                Return
+            End If
+        Next
+    End Sub
+
+    Private Shared Function Windows(ByVal onlyVisible As Boolean) As String()
+        Return Xdo("search " & If(onlyVisible, "--onlyvisible", "--all") & " --name """"").Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
+    End Function
+
+    Private Shared Function Xdo(ByVal arguments As String) As String
+        Dim start As New ProcessStartInfo("xdotool", arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Using p As Process = Process.Start(start)
+            Dim output As String = p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+            Return output
+        End Using
+    End Function
+End Class
