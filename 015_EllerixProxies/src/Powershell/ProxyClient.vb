@@ -583,7 +583,7 @@ Namespace Powershell
 				' TimeoutException reply, so the call does not wait forever.
 				Do While Not Threading.Monitor.Wait(_methodCallLockers(m.MethodID), 300000)
 					If Not _out.SlotExists Then
-						Return New [Return](GetType(Exception), HttpStatusCode.ServiceUnavailable, m.MethodID, m.SessionID, New TimeoutException("Failed to get a response from the proxy in a timely manner.  It may have been restarted."))
+						Return New [Return](GetType(Exception), HttpStatusCode.ServiceUnavailable, m.MethodID, m.SessionID, CType(New TimeoutException("Failed to get a response from the proxy in a timely manner.  It may have been restarted."), CoreType))
 					End If
 				Loop
 

@@ -371,7 +371,7 @@ Module modMain
                             Try
                                 Directory.CreateDirectory(CStr(mkvp.Value))
                             Catch ex As Exception
-                                ret = New [Return](GetType(System.Exception), HttpStatusCode.NotFound, method.MethodID, Guid.Empty, ex)
+                                ret = New [Return](GetType(System.Exception), HttpStatusCode.NotFound, method.MethodID, Guid.Empty, CType(ex, CoreType))
                             End Try
                         End If
 
@@ -690,7 +690,7 @@ Module modMain
                                 End If
                             Catch ex As Exception
                                 Trace.TraceError(ex.ToString())
-                                ret = New [Return](GetType(System.Exception), HttpStatusCode.InternalServerError, m.MethodID, m.SessionID, New System.Exception(ex.ToString()))
+                                ret = New [Return](GetType(System.Exception), HttpStatusCode.InternalServerError, m.MethodID, m.SessionID, CType(New System.Exception(ex.ToString()), CoreType))
                             End Try
                         End If
                     End SyncLock
@@ -843,15 +843,15 @@ Module modMain
 
             Trace.TraceError(ex.ToString)
 
+            ' Each exception travels itself, wrapped in a CoreType, as the callers read it back.
             Dim rex As System.Management.Automation.RemoteException = TryCast(ex, System.Management.Automation.RemoteException)
             Dim mex As MultipleErrorsException = TryCast(ex, MultipleErrorsException)
 
             If rex IsNot Nothing Then
                 If rex.ErrorRecord IsNot Nothing Then
-                    ' The exception itself travels, wrapped in a CoreType, as the callers read it back.
                     ret = New [Return](GetType(PowerShellException), HttpStatusCode.InternalServerError, m.MethodID, m.SessionID, CType(New PowerShellException(ex.Message, rex.ErrorRecord.CategoryInfo.Activity, rex.ErrorRecord.CategoryInfo.Category.ToString(), rex.ErrorRecord.CategoryInfo.Reason, rex.ErrorRecord.CategoryInfo.TargetName, rex.ErrorRecord.CategoryInfo.TargetType), CoreType))
                 Else
-                    ret = New [Return](GetType(System.Exception), HttpStatusCode.InternalServerError, m.MethodID, m.SessionID, New Exception(ex.Message))
+                    ret = New [Return](GetType(System.Exception), HttpStatusCode.InternalServerError, m.MethodID, m.SessionID, CType(New Exception(ex.Message), CoreType))
                 End If
             ElseIf mex IsNot Nothing Then
                 Dim mexs As New List(Of Exception)
@@ -875,7 +875,7 @@ Module modMain
 
                 ret = New [Return](GetType(MultipleErrorsException), HttpStatusCode.InternalServerError, m.MethodID, m.SessionID, CType(errs, CoreType))
             Else
-                ret = New [Return](GetType(System.Exception), HttpStatusCode.InternalServerError, m.MethodID, m.SessionID, New Exception(ex.Message))
+                ret = New [Return](GetType(System.Exception), HttpStatusCode.InternalServerError, m.MethodID, m.SessionID, CType(New Exception(ex.Message), CoreType))
             End If
         End Try
 
@@ -1233,7 +1233,7 @@ Module modMain
             ' Start the MSOL proxy process unless its inbound mailslot is already there
             Do Until MailSlotWriter.SlotExists(MSOLOutSlotName) OrElse _msolProcess IsNot Nothing
                 Dim msolProxyPath As String = String.Empty
-                msolProxyPath = Path.GetDirectoryName(Me.GetType().Assembly.Location) & "\MSOLProxy.exe"
+                msolProxyPath = Path.Combine(Path.GetDirectoryName(Me.GetType().Assembly.Location), "MSOLProxy.exe")
 
                 _msolProcess = Process.Start(msolProxyPath, "/msolInstanceID=" & SessionID.ToString())
                 _msolProcess.EnableRaisingEvents = True
@@ -1540,7 +1540,7 @@ Module modMain
                             Return New [Return](GetType(Boolean), HttpStatusCode.OK, m.MethodID, m.SessionID, True)
                         End If
 
-                        Return New [Return](GetType(System.Exception), HttpStatusCode.InternalServerError, m.MethodID, m.SessionID, ex)
+                        Return New [Return](GetType(System.Exception), HttpStatusCode.InternalServerError, m.MethodID, m.SessionID, CType(ex, CoreType))
                     End Try
 
                     If m.MethodType = Method.Methods.ShutdownProxy Then
