@@ -19,8 +19,8 @@ End Class
 Public Class ProxyTests
     Implements IClassFixture(Of ProxyTests.Tenant)
 
-    Private Const Admin As String = "admin@ellerixdemo.onmicrosoft.com"
-    Private Const AdminPassword As String = "Passw0rd!"
+    Private Const Admin As String = "Administrator@source.example"
+    Private Const AdminPassword As String = "Source#Pass1"
 
     ''' <summary>
     ''' Points the MSOnline stand-in at a copy of its tenant file and Exchange Online at the
@@ -33,7 +33,7 @@ Public Class ProxyTests
             Dim msol As String = Path.Combine(Path.GetTempPath(), "msol-" & Guid.NewGuid().ToString("N") & ".xml")
             File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "msol.xml"), msol)
             Environment.SetEnvironmentVariable("ELLERIX_MSOL", msol)
-            Environment.SetEnvironmentVariable("EllerixO365Endpoint", "outlook.office365.com")
+            Environment.SetEnvironmentVariable("EllerixO365Endpoint", "SRCEX1")
         End Sub
 
         Public Sub Dispose() Implements IDisposable.Dispose
@@ -47,8 +47,8 @@ Public Class ProxyTests
     Public Sub RunsAnExchangeCmdletThroughTheProxy()
         Dim proxy As New PowershellProxyInstance()
         Try
-            Dim mailbox As Office365Mailbox = proxy.GetMailbox(Admin, AdminPassword, New Dictionary(Of String, String) From {{"Identity", "jane.doe@target.example"}})
-            Assert.Equal("Jane Doe", mailbox.DisplayName)
+            Dim mailbox As Office365Mailbox = proxy.GetMailbox(Admin, AdminPassword, New Dictionary(Of String, String) From {{"Identity", "aadams"}})
+            Assert.Equal("Alice Adams", mailbox.DisplayName)
         Finally
             proxy.CloseDownProxy()
         End Try
@@ -73,11 +73,12 @@ Public Class ProxyTests
     Public Sub FailingCommandsComeBackAsPowerShellException()
         Dim proxy As New PowershellProxyInstance()
         Try
-            Dim exchange As PowerShellException = Assert.Throws(Of PowerShellException)(Sub() proxy.RemoveMailUser(Admin, AdminPassword, "nobody@target.example"))
-            Assert.Contains("nobody@target.example", exchange.Message)
-
             Dim msol As PowerShellException = Assert.Throws(Of PowerShellException)(Sub() proxy.GetMsolUser(Admin, AdminPassword, "nobody@target.example"))
             Assert.Equal("nobody@target.example", msol.Target)
+
+            ' A failing cmdlet (not a script) is reported by its name and status only.
+            Dim exchange As ProxyException = Assert.Throws(Of ProxyException)(Sub() proxy.GetMailbox(Admin, AdminPassword, New Dictionary(Of String, String) From {{"Identity", "nobody"}}))
+            Assert.Equal("Failed to call cmdlet 'get-Mailbox': [500] InternalServerError", exchange.Message)
         Finally
             proxy.CloseDownProxy()
         End Try

@@ -553,7 +553,7 @@ Module modMain
                                 m.MethodParameters("cmdlets") = Nothing
                             End If
 
-                            sess.ConnectExchangePowershell(m.MethodParameters("exchangeserver"), m.MethodParameters("usessl"), m.MethodParameters("authtype"), m.MethodParameters("cmdlets"))
+                            sess.ConnectExchangePowershell(m.MethodParameters("exchangeserver"), m.MethodParameters("usessl"), m.MethodParameters("authtype"), CType(m.MethodParameters("cmdlets"), String()))
 
                             SyncLock _exchPS
                                 If Not _exchPS.ContainsKey(m.CallerID) Then
@@ -598,7 +598,7 @@ Module modMain
                                 m.MethodParameters("cmdlets") = Nothing
                             End If
 
-                            sess.ConnectOffice365Powershell(m.MethodParameters("exchangeserver"), m.MethodParameters("cmdlets"))
+                            sess.ConnectOffice365Powershell(m.MethodParameters("exchangeserver"), CType(m.MethodParameters("cmdlets"), String()))
 
                             SyncLock _exchPS
                                 If Not _exchPS.ContainsKey(m.CallerID) Then
