@@ -22,24 +22,28 @@ Public Class ProxyTests
     Private Const Admin As String = "Administrator@source.example"
     Private Const AdminPassword As String = "Source#Pass1"
 
+    ''' <summary>The windows there were before the proxy started; its tray icon's window is not among them.</summary>
+    Private Shared _otherWindows As String()
+
     ''' <summary>
-    ''' Points the MSOnline stand-in at a copy of its tenant file and Exchange Online at the
-    ''' stand-in's server; ends a proxy still running at the end through its tray menu.
+    ''' Points the MSOnline and directory stand-ins at copies of their files and Exchange Online at
+    ''' the directory's Exchange server; ends a proxy still running at the end through its tray menu.
     ''' </summary>
     Public Class Tenant
         Implements IDisposable
 
         Public Sub New()
-            Dim msol As String = Path.Combine(Path.GetTempPath(), "msol-" & Guid.NewGuid().ToString("N") & ".xml")
-            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "msol.xml"), msol)
-            Environment.SetEnvironmentVariable("ELLERIX_MSOL", msol)
+            _otherWindows = Windows(False)
+            For Each data As String() In {({"ELLERIX_MSOL", "msol.xml"}), ({"ELLERIX_DIRECTORY", "directory.xml"})}
+                Dim copy As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & "-" & data(1))
+                File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, data(1)), copy)
+                Environment.SetEnvironmentVariable(data(0), copy)
+            Next
             Environment.SetEnvironmentVariable("EllerixO365Endpoint", "SRCEX1")
         End Sub
 
         Public Sub Dispose() Implements IDisposable.Dispose
-            If MailSlotWriter.SlotExists("Powershell.Proxy.SlotIn.v1.0.0.0") Then
-                ClickShutdownProxy(Windows(False).Reverse())
-            End If
+            If MailSlotWriter.SlotExists("Powershell.Proxy.SlotIn.v1.0.0.0") Then ClickShutdownProxy()
         End Sub
     End Class
 
@@ -86,24 +90,23 @@ Public Class ProxyTests
 
     <Fact>
     Public Sub TrayShutdownEndsTheProxyOnceNoCallerIsLeft()
-        Dim before As String() = Windows(False)
         Dim proxy As New PowershellProxyInstance()
         Dim exited As New ManualResetEvent(False)
         AddHandler proxy.ProxyExited, Sub() exited.Set()
 
         proxy.CloseDownProxy()
-        ClickShutdownProxy(Windows(False).Except(before).Concat(before.Reverse()))
+        ClickShutdownProxy()
 
         Assert.True(exited.WaitOne(30000), "The proxy did not end.")
     End Sub
 
     ''' <summary>
-    ''' Right-clicks each window in turn until one opens a menu (the tray icon's), then clicks that
-    ''' menu's first item, "Shutdown Proxy".
+    ''' Right-clicks the proxy's windows, newest first, until one opens a menu (the tray icon's),
+    ''' then clicks that menu's first item, "Shutdown Proxy".
     ''' </summary>
-    Private Shared Sub ClickShutdownProxy(ByVal candidates As IEnumerable(Of String))
+    Private Shared Sub ClickShutdownProxy()
         Xdo("mousemove 300 300")
-        For Each window As String In candidates
+        For Each window As String In Windows(False).Except(_otherWindows).Reverse()
             Dim shown As String() = Windows(True)
             Xdo("click --window " & window & " 3")
             Thread.Sleep(500)
