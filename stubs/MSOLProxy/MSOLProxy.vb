@@ -86,6 +86,9 @@ Module MSOLProxy
             End Select
         Catch ex As PowerShellException
             Return New [Return](GetType(PowerShellException), HttpStatusCode.InternalServerError, m.MethodID, m.SessionID, CType(ex, CoreType))
+        Catch ex As Exception
+            ' The proxy waits for an answer, so a fault of this process comes back as one too.
+            Return New [Return](GetType(Exception), HttpStatusCode.InternalServerError, m.MethodID, m.SessionID, CType(New Exception(ex.Message), CoreType))
         End Try
     End Function
 
