@@ -53,6 +53,10 @@ Public Class ProxyTests
         Try
             Dim mailbox As Office365Mailbox = proxy.GetMailbox(Admin, AdminPassword, New Dictionary(Of String, String) From {{"Identity", "aadams"}})
             Assert.Equal("Alice Adams", mailbox.DisplayName)
+
+            ' A failing cmdlet (not a script) is reported by its name and status only.
+            Dim failed As ProxyException = Assert.Throws(Of ProxyException)(Sub() proxy.GetMailbox(Admin, AdminPassword, New Dictionary(Of String, String) From {{"Identity", "nobody"}}))
+            Assert.Equal("Failed to call cmdlet 'get-Mailbox': [500] InternalServerError", failed.Message)
         Finally
             proxy.CloseDownProxy()
         End Try
@@ -74,15 +78,11 @@ Public Class ProxyTests
     End Sub
 
     <Fact>
-    Public Sub FailingCommandsComeBackAsPowerShellException()
+    Public Sub AFailingCommandComesBackAsPowerShellException()
         Dim proxy As New PowershellProxyInstance()
         Try
-            Dim msol As PowerShellException = Assert.Throws(Of PowerShellException)(Sub() proxy.GetMsolUser(Admin, AdminPassword, "nobody@target.example"))
-            Assert.Equal("nobody@target.example", msol.Target)
-
-            ' A failing cmdlet (not a script) is reported by its name and status only.
-            Dim exchange As ProxyException = Assert.Throws(Of ProxyException)(Sub() proxy.GetMailbox(Admin, AdminPassword, New Dictionary(Of String, String) From {{"Identity", "nobody"}}))
-            Assert.Equal("Failed to call cmdlet 'get-Mailbox': [500] InternalServerError", exchange.Message)
+            Dim failed As PowerShellException = Assert.Throws(Of PowerShellException)(Sub() proxy.GetMsolUser(Admin, AdminPassword, "nobody@target.example"))
+            Assert.Equal("nobody@target.example", failed.Target)
         Finally
             proxy.CloseDownProxy()
         End Try
