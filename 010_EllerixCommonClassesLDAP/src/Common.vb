@@ -83,12 +83,12 @@ Public Class Common
     End Enum
 
     ''' <summary>
-    ''' COM class for the directory's 64-bit integer value. It lets SetProp create one with New and
-    ''' set its halves.
+    ''' The directory's 64-bit integer value (the ADSI LargeInteger class), as a plain object that
+    ''' implements its dispatch interface, so SetProp can create one with New on any runtime and set
+    ''' its halves.
     ''' </summary>
     <Guid("927971F5-0939-11D1-8BE1-00C04FD8D503"), _
-        ClassInterface(ClassInterfaceType.None), _
-        ComImport(), TypeLibType(TypeLibTypeFlags.FCanCreate)> _
+        ClassInterface(ClassInterfaceType.None)> _
     Private Class ADLargeInt
         Implements IADLargeInt
 
@@ -2624,7 +2624,7 @@ Public Class Common
 
                         ' The attribute name is used with ranged retrieval, so GetProp asks for
                         ' that slice and strips ";range=..." before reading the cache.
-                        Dim mbxDnArray As String() = Common.GetStringArray(Me.Entry, "homeMentryBL;range=0-1000")
+                        Dim mbxDnArray As String() = Common.GetStringArray(Me.Entry, "homeMDBBL;range=0-1000")
 
                         For Each mbxdn As String In mbxDnArray
                             Me._mailboxes.Add(New ExchangeMailbox(Me.Entry, mbxdn))
@@ -2634,7 +2634,7 @@ Public Class Common
                         ' 1000 values.
                         While mbxDnArray.Length = 1000
 
-                            mbxDnArray = Common.GetStringArray(Me.Entry, "homeMentryBL;range=" & mbxDnArray.Length.ToString() & "-" & (mbxDnArray.Length + 1000).ToString())
+                            mbxDnArray = Common.GetStringArray(Me.Entry, "homeMDBBL;range=" & mbxDnArray.Length.ToString() & "-" & (mbxDnArray.Length + 1000).ToString())
 
                             For Each mbxdn As String In mbxDnArray
                                 Me._mailboxes.Add(New ExchangeMailbox(Me.Entry, mbxdn))
