@@ -91,7 +91,7 @@ Public Class SolutionSettings
 			' found the loop always returns.
 			Array.Sort(vals)
 			Array.Reverse(vals)
-			For Each val In vals
+			For Each val As IISAuthenticationMode In vals
 				If (flags And val) = val Then
 					Return CType(val, IISAuthenticationMode)
 				End If
@@ -2091,7 +2091,7 @@ Public Class SolutionSettings
 		Private Property AllSettings As Dictionary(Of String, String)
 			Get
 				Dim ret As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
-				For Each val In Common.GetStringArray(_obj._thisEntry, StorageProperty)
+				For Each val As String In Common.GetStringArray(_obj._thisEntry, StorageProperty)
 					If val.Contains(propDelim) Then
 						' Each value of the multi-valued "url" attribute is one "key≥value" pair.
 						' The split count of 2 means only the first delimiter separates key from
