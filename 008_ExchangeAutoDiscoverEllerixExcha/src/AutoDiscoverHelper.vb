@@ -30,16 +30,16 @@ Public Class AutoDiscoverHelper
             Dim usersCas As New Dictionary(Of String, CASInfo)
 
             For Each kvp In _UserProps
-                ' The keys are already lowercase, so Me(kvp.Key) always finds them. However, one
+                ' The keys are already lowercase, so GetOffice365CasInfo(kvp.Key) always finds them. However, one
                 ' user missing a required setting makes the whole property throw.
-                usersCas.Add(kvp.Key, Me(kvp.Key))
+                usersCas.Add(kvp.Key, GetOffice365CasInfo(kvp.Key))
             Next
 
             Return usersCas
         End Get
     End Property
 
-    Default Public ReadOnly Property GetOffice365CasInfo(ByVal UserName As String) As CASInfo
+    Public ReadOnly Property GetOffice365CasInfo(ByVal UserName As String) As CASInfo
         Get
             ' In Visual Basic, Nothing = String.Empty is True, so a Nothing user name is rejected
             ' here too.
