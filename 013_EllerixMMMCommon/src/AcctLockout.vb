@@ -1,5 +1,5 @@
 Imports System.DirectoryServices
-Imports Ellerix.EllerixADHelperClass
+Imports Ellerix.MMMCommon.EllerixADHelperClass
 
 
 Imports System.Runtime.InteropServices

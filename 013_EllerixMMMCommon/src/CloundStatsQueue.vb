@@ -1,5 +1,5 @@
 Imports System.IO
-Imports EllerixADHelperClass.EllerixADHelper
+Imports Ellerix.MMMCommon.EllerixADHelperClass.EllerixADHelper
 ''' <summary>
 ''' Disk queue of MigStats records. A file is *.SI while it waits and *.Processing once it has been
 ''' handed out. Every queue access holds the named mutex "Ellerix.Cloud.Metrics", so separate

@@ -90,9 +90,9 @@ Partial Public Class EllerixADHelperClass
                 ' With a source address, a target matches on sAMAccountName, mail, any smtp proxy
                 ' address or mailNickname. Without one, only sAMAccountName and mailNickname are
                 ' tried.
-                If recipient.SourceRecipient(False) <> "" Then
+                If recipient.SourceRecipient.PrimarySmtp(False) <> "" Then
                     filter = "(&(objectclass=user)(|(sAMAccountName=" & CleanSamAccountName(recipient.SourceRecipient.SamAccountName) & _
-                    ")(mail=" & EscapeLdapFilterValue(recipient.SourceRecipient(True)) & ")(proxyAddresses=*smtp:" & EscapeLdapFilterValue(recipient.SourceRecipient(True)) & ")(mailNickname=" & EscapeLdapFilterValue(recipient.SourceRecipient.SamAccountName) & ")))"
+                    ")(mail=" & EscapeLdapFilterValue(recipient.SourceRecipient.PrimarySmtp(True)) & ")(proxyAddresses=*smtp:" & EscapeLdapFilterValue(recipient.SourceRecipient.PrimarySmtp(True)) & ")(mailNickname=" & EscapeLdapFilterValue(recipient.SourceRecipient.SamAccountName) & ")))"
                 Else
                     filter = "(&(objectclass=user)(|(sAMAccountName=" & CleanSamAccountName(recipient.SourceRecipient.SamAccountName) & ")(mailNickname=" & EscapeLdapFilterValue(recipient.SourceRecipient.SamAccountName) & ")))"
                 End If

@@ -1090,13 +1090,6 @@ Partial Public Class EllerixADHelperClass
         Partial Public Class ADLds
             Implements IDisposable
             Private Const RootOID As String = "1.2.840.113556.1.8000.2554.38466.30957.40782.22668.17042.5064666.1"
-            ''' <summary>
-            ''' {0} is filled with String.Format. With 7, a class OID becomes RootOID &amp; ".1.7"
-            ''' and an attribute OID becomes RootOID &amp; ".2.7", so classes and attributes never
-            ''' share an OID.
-            ''' </summary>
-            Private Const RootClassesOID As String = RootOID & ".1.{0}"
-            Private Const RootAttributeOID As String = RootOID & ".2.{0}"
             Private Const ConfigSchemaTrackingObjectName As String = "{99E94CB4-AA47-417E-9502-0CC044725602}"
             ''' <summary>
             ''' ADSI PutEx control code for appending values to a property.

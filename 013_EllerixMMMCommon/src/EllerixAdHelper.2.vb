@@ -198,10 +198,10 @@ Partial Public Class EllerixADHelperClass
 
                     SetProp(MigSelDirectoryEntry, "PS-HasMertics", False, False)
 
-                    ' The batch link is written only when ci(False) is non-empty, so an existing
+                    ' The batch link is written only when ci.ADLDS_BatchDN(False) is non-empty, so an existing
                     ' PS-Batch-BL is otherwise left as it was.
-                    If Not String.IsNullOrEmpty(ci(False)) Then
-                        SetProp(MigSelDirectoryEntry, "PS-Batch-BL", ci(False), False)
+                    If Not String.IsNullOrEmpty(ci.ADLDS_BatchDN(False)) Then
+                        SetProp(MigSelDirectoryEntry, "PS-Batch-BL", ci.ADLDS_BatchDN(False), False)
                     End If
 
                     ' The type name lets a later reader deserialize PS-SerializedData into a

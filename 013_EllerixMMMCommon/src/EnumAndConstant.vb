@@ -1,6 +1,6 @@
 Imports System.IO
 
-Imports Ellerix.MMMCommon.Encryption
+Imports Encryption
 
 ''' <summary>
 ''' Holds shared constants, message texts and edition selectors. Its shared fields are

@@ -30,7 +30,7 @@ Partial Public Class MigWizard
             Validated = True
         Else
             ' A recipient without a primary address skips every check after this one.
-            If oADHelper.SourceRecipient.Mail.Length = 0 Then
+            If oADHelper.SourceRecipient.PrimarySmtp(True).Length = 0 Then
                 FailedValidation.Add("The following user, " & oADHelper.SourceRecipient.DisplayName & ", failed validation and cannot be selected for migration because it does not have a primary SMTP address. Please correct and try again")
                 Validated = True
             Else
@@ -43,7 +43,7 @@ Partial Public Class MigWizard
                     End If
                 Next
                 ' Only the first of these three rules that matches is reported.
-                If oADHelper.SourceRecipient.Mail.Contains("HasBeenMigratedTo.") Then
+                If oADHelper.SourceRecipient.PrimarySmtp(True).Contains("HasBeenMigratedTo.") Then
                     FailedValidation.Add("The following user, " & oADHelper.SourceRecipient.DisplayName & ", failed validation and cannot be selected for migration because it has already been migrated. If you would like to migrate this object again, please reset all display attributes to their original values and try again.")
                     Validated = True
                 ElseIf oADHelper.SourceRecipient.DisplayName.ToLower.Contains("migrated:") Then
@@ -80,7 +80,7 @@ Partial Public Class MigWizard
             Dim DirectoryResult As SearchResult
             Dim RetrievedEntry As DirectoryEntry
             Dim LdapPath As String = "LDAP://" & oDomainCredentials.DomainController.DomainControllerName & ":" & oDomainCredentials.DomainController.LdapPort
-            Dim RootEntry As DirectoryEntry = Ellerix.EllerixADHelperClass.EllerixADHelper.GetAdObject(LdapPath, oDomainCredentials.DomainController.Domain, oDomainCredentials.DomainController.UserName, oDomainCredentials.DomainController.Password, False, False, Nothing)
+            Dim RootEntry As DirectoryEntry = Ellerix.MMMCommon.EllerixADHelperClass.EllerixADHelper.GetAdObject(LdapPath, oDomainCredentials.DomainController.Domain, oDomainCredentials.DomainController.UserName, oDomainCredentials.DomainController.Password, False, False, Nothing)
             Using DirectorySearcher As New DirectorySearcher()
                 DirectorySearcher.SearchRoot = RootEntry
                 DirectorySearcher.SearchScope = SearchScope.Subtree

@@ -1,5 +1,5 @@
 Imports Infragistics.Win.UltraWinListView
-Imports EllerixADHelperClass.EllerixADHelper
+Imports Ellerix.MMMCommon.EllerixADHelperClass.EllerixADHelper
 
 
 ''' <summary>

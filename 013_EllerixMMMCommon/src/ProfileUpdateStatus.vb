@@ -1,4 +1,4 @@
-Imports SolutionSettingsManager
+Imports Ellerix.CommonClasses.SolutionSettingsManager
 Imports Microsoft.VisualBasic
 
 Public Enum ProfileUpdateStatus

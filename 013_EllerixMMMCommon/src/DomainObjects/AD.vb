@@ -188,8 +188,8 @@ Namespace DomainObjects
             Dim _arrlist As New ArrayList
 
             For Each _obj As MigrationSelection In Me
-                ' Only selections in the Queued or MigrationFailed_WithRollBack state are listed.
-                If _obj.MigratedState.CurrentState = EnumAndConstant.MigrationState.Queued OrElse _obj.MigratedState.CurrentState = EnumAndConstant.MigrationState.MigrationFailed_WithRollBack Then
+                ' Only selections still queued (NotMigrated) or in the MigrationFailed_WithRollBack state are listed.
+                If _obj.MigratedState.CurrentState = EnumAndConstant.MigrationState.NotMigrated OrElse _obj.MigratedState.CurrentState = EnumAndConstant.MigrationState.MigrationFailed_WithRollBack Then
                     Dim items() As Infragistics.Win.UltraWinListView.UltraListViewSubItem
                     items = CType(_obj.DoPendingView(), Infragistics.Win.UltraWinListView.UltraListViewSubItem())
 
@@ -719,8 +719,8 @@ Namespace DomainObjects
         Public Function ToSerializedString() As String
             Dim asString As String
             Dim asByte() As Byte
-            asByte = DomainObjects.HelperClass.Serialize(Me)
-            asString = DomainObjects.HelperClass.ByteArrayToString(asByte)
+            asByte = HelperClass.Serialize(Me)
+            asString = HelperClass.ByteArrayToString(asByte)
             ToSerializedString = asString
         End Function
         ''' <summary>
@@ -732,9 +732,9 @@ Namespace DomainObjects
                                     As TargetProperties
             Dim result As TargetProperties
             Dim asByteArr() As Byte
-            asByteArr = DomainObjects.HelperClass.ConvertToByteArray(serializedData)
+            asByteArr = HelperClass.ConvertToByteArray(serializedData)
             ' CType throws InvalidCastException when the data holds an object of another type.
-            result = CType(DomainObjects.HelperClass.DESerialize(asByteArr), _
+            result = CType(HelperClass.DESerialize(asByteArr), _
                            TargetProperties)
 
             Return result

@@ -1,5 +1,5 @@
 Imports System.IO
-Imports Ellerix.CommonClasses.AD.Helper
+Imports Ellerix.MMMCommon.EllerixADHelperClass
 Imports System.DirectoryServices.ActiveDirectory
 Imports System.Net
 Imports Ellerix.CommonClasses.LDAP
@@ -50,7 +50,7 @@ Namespace DomainObjects
         Default Public ReadOnly Property GetDirObject(ByVal Is55 As Boolean) As DirectoryServices.DirectoryEntry
             Get
                 If Me._userName <> String.Empty OrElse Me._Domain <> String.Empty Then
-                    Return Ellerix.CommonClasses.AD.Helper.EllerixADHelperClass.EllerixADHelper.GetAdObject(_domainController, _Domain, _userName, Me.Password, Is55, False, Nothing)
+                    Return Ellerix.MMMCommon.EllerixADHelperClass.EllerixADHelper.GetAdObject(_domainController, _Domain, _userName, Me.Password, Is55, False, Nothing)
                 Else
                     Return Nothing
                 End If
@@ -70,7 +70,7 @@ Namespace DomainObjects
         End Property
 
         Public Property Exchange2010OrHigher_PowerShellRemoteHost As EllerixADHelperClass.EllerixADHelper.EXServerInfo = Nothing
-        Public Property Exchange2010OrHigher_JumpMailbox As New MigrationDomainObjects.MigrationSelection
+        Public Property Exchange2010OrHigher_JumpMailbox As New DomainObjects.MigrationSelection
 
         ''' <summary>
         ''' Any exception from the forest lookup yields Nothing.
@@ -180,7 +180,7 @@ Namespace DomainObjects
                     Dim oInitVector As Encryption.Data
                     oInitVector = New Encryption.Data
                     oInitVector.Base64 = Me._password
-                    Dim oCipbertText As Encryption.Data = sp.Decrypt(oInitVector, New Encryption.Data(EnumAndConstant.EncryptionKey))
+                    Dim oCipbertText As Encryption.Data = sp.Decrypt(oInitVector, New Encryption.Data(EnumAndConstant.__))
                     Return oCipbertText.ToString
                 Catch ex As Exception
                     Return String.Empty
@@ -309,7 +309,7 @@ Namespace DomainObjects
             End If
 
             ' Must run before SetupClass, which reads the decrypted password through Me.Password.
-            Dim Cyphertext As Encryption.Data = cryptoObject.Encrypt(New Encryption.Data(Password), New Encryption.Data(EnumAndConstant.EncryptionKey))
+            Dim Cyphertext As Encryption.Data = cryptoObject.Encrypt(New Encryption.Data(Password), New Encryption.Data(EnumAndConstant.__))
             Me._password = Cyphertext.ToBase64
 
             ' Exceptions from SetupClass leave the constructor, so an unreachable DC means no
@@ -400,7 +400,7 @@ Namespace DomainObjects
                     Try
                         ' A failure in either branch is swallowed by the outer Catch and leaves
                         ' DomainNamingContext as Nothing.
-                        Dim oRoot As System.DirectoryServices.DirectoryEntry = Ellerix.CommonClasses.AD.Helper.EllerixADHelperClass.EllerixADHelper.GetAdObject("LDAP://" & Me._domainController & ":" & Me._LdapPort & "/RootDSE", Me._Domain, Me._userName, Me.Password, False, False, Nothing)
+                        Dim oRoot As System.DirectoryServices.DirectoryEntry = Ellerix.MMMCommon.EllerixADHelperClass.EllerixADHelper.GetAdObject("LDAP://" & Me._domainController & ":" & Me._LdapPort & "/RootDSE", Me._Domain, Me._userName, Me.Password, False, False, Nothing)
                         _domainNamingContext = GetStringProp(oRoot, "defaultNamingContext", vbCr)
                         oRoot.Close()
                     Catch ex As Exception

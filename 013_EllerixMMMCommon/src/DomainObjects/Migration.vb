@@ -450,7 +450,7 @@ Public Class Office365
                     Dim salt As New Encryption.Data("My Password")
                     Dim enctype1 As New Encryption.Data
                     enctype1.Base64() = _Office365Password
-                    Dim newenctype2 As Encryption.Data = sym1.Decrypt(enctype1, New Encryption.Data(EnumAndConstant.EncryptionKey))
+                    Dim newenctype2 As Encryption.Data = sym1.Decrypt(enctype1, New Encryption.Data(EnumAndConstant.__))
                     Return newenctype2.ToString
                 Catch ex As Exception
 
@@ -461,7 +461,7 @@ Public Class Office365
         End Property
         Sub SetOffice365Password(ByVal Password As String)
             Dim sym As New Encryption.Symmetric(Encryption.Symmetric.Provider.Rijndael, True)
-            Dim encdata As Encryption.Data = sym.Encrypt(New Encryption.Data(Password), New Encryption.Data(EnumAndConstant.EncryptionKey))
+            Dim encdata As Encryption.Data = sym.Encrypt(New Encryption.Data(Password), New Encryption.Data(EnumAndConstant.__))
             _Office365Password = encdata.ToBase64
         End Sub
 

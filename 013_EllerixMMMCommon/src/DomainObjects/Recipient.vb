@@ -5,10 +5,10 @@ Imports System.Collections.Generic
 Imports ima.EllerixExceptionHandler
 Imports System.Text.RegularExpressions
 Imports System.DirectoryServices
-Imports Ellerix.AutoDiscoverHelper
+Imports ExchangeAutoDiscover.Ellerix.Exchange.AutoDiscoverHelper
 Imports System.ServiceProcess.ServiceController
 Imports Ellerix.MSOL
-Imports ElleRix.SolutionSettingsManager
+Imports Ellerix.CommonClasses.SolutionSettingsManager
 
 
 Namespace DomainObjects
