@@ -299,7 +299,7 @@ Namespace Directory
 
                     Case ParsingRdnState.GetUnquotedValue
                         Try
-                            If input.Chars(index) = "\" And (input.Chars(index + 1) = " "c Or input.Chars(index + 1) = "#"c) Then
+                            If input.Chars(index) = "\" AndAlso (input.Chars(index + 1) = " "c Or input.Chars(index + 1) = "#"c) Then
                                 WriteUtf8Bytes(data, input.Chars(index + 1))
                                 index += 2
                             End If
