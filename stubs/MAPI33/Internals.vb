@@ -459,21 +459,21 @@ Namespace __MAPI33__INTERNALS__
             Return [Error].Success
         End Function
 
-        Public Function OpenAttach(ByVal number As Integer, ByVal iid As Object, ByVal flags As Object, ByRef attach As IAttach) As [Error]
+        Public Function OpenAttach(ByVal number As Integer, ByVal iid As Object, ByVal flags As Object, ByRef attach As IAttachment) As [Error]
             Dim a = Rec.Attachments.FirstOrDefault(Function(r) CInt(r(PR_ATTACH_NUM).Raw) = number)
             If a Is Nothing Then Return [Error].NotFound
-            attach = New IAttach(Me, a)
+            attach = New IAttachment(Me, a)
             Return [Error].Success
         End Function
 
-        Public Function CreateAttach(ByVal iid As Object, ByVal flags As Object, ByRef number As Integer, ByRef attach As IAttach) As [Error]
+        Public Function CreateAttach(ByVal iid As Object, ByVal flags As Object, ByRef number As Integer, ByRef attach As IAttachment) As [Error]
             Dim a As New Dictionary(Of UInteger, Value)
             number = CInt(Rec.NextRowId)
             Rec.NextRowId += 1
             Put(a, PR_ATTACH_NUM, number)
             Put(a, StoreFiles.PR_OBJECT_TYPE, 7)
             Rec.Attachments.Add(a)
-            attach = New IAttach(Me, a)
+            attach = New IAttachment(Me, a)
             Return [Error].Success
         End Function
 

@@ -408,7 +408,7 @@ Namespace MAPI33
             Return DirectCast(obj, IMessage)
         End Function
     End Class
-    Public Class IAttach
+    Public Class IAttachment
         Inherits __MAPI33__INTERNALS__.Attach
         Friend Sub New(ByVal message As __MAPI33__INTERNALS__.Message, ByVal props As Dictionary(Of UInteger, Value))
             MyBase.New(message, props)

@@ -7,7 +7,7 @@ Namespace Ellerix.CommonClasses.Exchange
 ''' Every value stays below &amp;H80000000, so the &amp; suffix never changes one. A tag with the
 ''' top bit set needs &amp; or it sign-extends to a negative Long.
 ''' </summary>
-Enum Int64Tags As Long
+Public Enum Int64Tags As Long
 
 	PR_ADDRBOOK_MID = &H674F0014&
 	PR_ASSOC_MESSAGE_SIZE_EXTENDED = &H66B40014&
