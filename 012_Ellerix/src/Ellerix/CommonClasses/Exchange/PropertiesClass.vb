@@ -1168,13 +1168,6 @@ Namespace Ellerix.CommonClasses.Exchange
             End Get
         End Property
 
-        ReadOnly Property Props(ByVal TagsToGet() As MAPI33.Tags) As List(Of MAPI33.MapiTypes.Value)
-            Get
-                Dim Tags As New List(Of UInt32)
-                Tags.AddRange(TagsToGet)
-                Return Props(Tags.ToArray)
-            End Get
-        End Property
         ReadOnly Property Props(ByVal TagsToGet() As UInt32) As List(Of MAPI33.MapiTypes.Value)
             Get
                 Dim resTags As New List(Of Tags)
@@ -1212,13 +1205,6 @@ Namespace Ellerix.CommonClasses.Exchange
 #End Region
 #Region "Added for MSDN code compatibility"
 
-        ReadOnly Property UnicodeProps(ByVal TagsToGet() As MAPI33.Tags) As List(Of MAPI33.MapiTypes.Value)
-            Get
-                Dim Tags As New List(Of UInt32)
-                Tags.AddRange(TagsToGet)
-                Return UnicodeProps(Tags.ToArray)
-            End Get
-        End Property
         ReadOnly Property UnicodeProps(ByVal TagsToGet() As UInt32) As List(Of MAPI33.MapiTypes.Value)
             Get
                 Dim resTags As New List(Of Tags)

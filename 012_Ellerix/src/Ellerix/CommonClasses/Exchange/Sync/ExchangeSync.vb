@@ -74,7 +74,7 @@ Public Class TableConstraint
         For Each m In cols
             ' Keys compare case-insensitively, so two columns whose names differ only in case make
             ' Dictionary.Add throw ArgumentException.
-            ca._primaryKeyColumns.Add(m.Name, m)
+            CType(ca._primaryKeyColumns, Dictionary(Of String, TableColumn)).Add(m.Name, m)
         Next
         ca._primaryKey = True
         Return ca
@@ -92,7 +92,7 @@ Public Class TableConstraint
         ' the Unique flag alone decides which SQL is written.
         ca._primaryKeyColumns = New TableColumns
         For Each m In cols
-            ca._primaryKeyColumns.Add(m.Name, m)
+            CType(ca._primaryKeyColumns, Dictionary(Of String, TableColumn)).Add(m.Name, m)
         Next
         ca._unique = True
         Return ca
