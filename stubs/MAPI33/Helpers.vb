@@ -34,6 +34,11 @@ Namespace MAPI33.Helpers
             Next
             Return Nothing
         End Function
+        ''' <summary>The value of a tag among the values of one object, or Nothing.</summary>
+        Public Shared Function FindProp(ByVal values As Value(), ByVal tag As Tags) As Value
+            If values Is Nothing Then Return Nothing
+            Return values.FirstOrDefault(Function(v) v IsNot Nothing AndAlso CUInt(v.PropTag) = CUInt(tag))
+        End Function
         Public Shared Function [Get](ByVal obj As __MAPI33__INTERNALS__.MAPIProp, ByVal tag As Tags, ByRef value As Value) As [Error]
             Dim values As Value() = Nothing
             Dim hr = obj.GetProps(New Tags() {tag}, 0, values)
@@ -129,7 +134,9 @@ Namespace MAPI33.Helpers
         End Function
     End Class
 
-    Public Class EntryIds
+End Namespace
+
+Namespace MAPI33.Helpers.EntryIds
 
         ''' <summary>Entry IDs of the well-known folders, read from the store and its root folder.</summary>
         Public Class Folders
@@ -246,7 +253,10 @@ Namespace MAPI33.Helpers
                 Return Nothing
             End Function
         End Class
-    End Class
+
+End Namespace
+
+Namespace MAPI33.Helpers
 
     Public Class Acl
         ''' <summary>The rights of Default, Anonymous and each member (by X500 DN) of a folder's ACL.</summary>

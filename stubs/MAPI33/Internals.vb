@@ -8,21 +8,19 @@ Imports MAPI33.Storage
 Namespace __MAPI33__INTERNALS__
 
     Public Class Unknown
-        Implements MAPI33.IUnknown
+        Inherits MAPI33.IUnknown
         ''' <summary>There is no native COM object behind the stand-in.</summary>
         Public ReadOnly Property NATIVEOBJECT As IntPtr
             Get
                 Return IntPtr.Zero
             End Get
         End Property
-        Public Overridable Sub Dispose() Implements IDisposable.Dispose
-        End Sub
     End Class
 
     ''' <summary>An object with properties; subclasses decide where SaveChanges writes them.</summary>
     Public Class MAPIProp
         Inherits Unknown
-        <Flags()> Public Enum FLAGS As UInteger
+        <Flags()> Public Enum FLAGS As Integer
             None = 0
             Modify = 1
             KeepOpenReadOnly = 1
@@ -30,7 +28,7 @@ Namespace __MAPI33__INTERNALS__
             Commit = 2
             KeepOpenReadWrite = 2
             ForceSave = 4
-            Unicode = &H80000000UI
+            Unicode = &H80000000
         End Enum
         Friend Props As New Dictionary(Of UInteger, Value)
 
@@ -111,7 +109,7 @@ Namespace __MAPI33__INTERNALS__
         Public Overridable Function OpenProperty(ByVal tag As Tags, ByVal iid As Guid, ByVal options As Object, ByVal flags As Object, ByRef obj As IUnknown) As [Error]
             If iid = IStream.IID Then
                 Dim v = Lookup(CUInt(tag))
-                If v Is Nothing AndAlso (CUInt(If(flags, 0UI)) And 2UI) = 0 Then Return [Error].NotFound
+                If v Is Nothing AndAlso (Flg(flags) And 2UI) = 0 Then Return [Error].NotFound
                 Dim bytes As Byte() = Nothing
                 If v IsNot Nothing Then
                     If TypeOf v.Raw Is Byte() Then bytes = DirectCast(v.Raw, Byte())
@@ -124,7 +122,7 @@ Namespace __MAPI33__INTERNALS__
         End Function
 
         Public Function GetIDsFromNames(ByVal names As MAPINAMEID(), ByVal flags As Object, ByRef tags As Tags()) As [Error]
-            Dim create = (CUInt(If(flags, 0UI)) And 2UI) <> 0
+            Dim create = (Flg(flags) And 2UI) <> 0
             If names Is Nothing Then
                 tags = NameMap.Values.Select(Function(id) CType(id << 16, Tags)).ToArray
                 Return [Error].Success
@@ -185,7 +183,7 @@ Namespace __MAPI33__INTERNALS__
             Return [Error].Success
         End Function
 
-        Public Function SaveChanges(ByVal flags As Object) As [Error]
+        Public Function SaveChanges(Optional ByVal flags As Object = Nothing) As [Error]
             Return Persist()
         End Function
     End Class
@@ -216,6 +214,11 @@ Namespace __MAPI33__INTERNALS__
 
     ''' <summary>Opens a folder or message of a store by its entry ID.</summary>
     Friend Module Opener
+        ''' <summary>Flags as callers pass them (any integer or enum), as unsigned bits.</summary>
+        Friend Function Flg(ByVal flags As Object) As UInteger
+            If flags Is Nothing Then Return 0UI
+            Return CUInt(Convert.ToInt64(flags) And &HFFFFFFFFL)
+        End Function
         Friend Function OpenInStore(ByVal store As StoreFiles, ByVal eid As ENTRYID, ByRef objType As MAPI.TYPE, ByRef obj As IUnknown) As [Error]
             Dim counter = If(eid Is Nothing, 1L, store.CounterOf(eid.ab))
             If counter < 0 Then Return [Error].InvalidEntryId
@@ -280,7 +283,7 @@ Namespace __MAPI33__INTERNALS__
         End Function
 
         Public Overrides Function GetContentsTable(ByVal flags As Object, ByRef table As IMAPITable) As [Error]
-            Dim associated = (CUInt(If(flags, 0UI)) And &H40UI) <> 0
+            Dim associated = (Flg(flags) And &H40UI) <> 0
             Dim rows = Store.Children(Rec.Counter, StoreFiles.MessageObject).Where(Function(r) CBool(If(Raw(r.Props, StoreFiles.PR_ASSOCIATED), False)) = associated).Select(Function(r) Row(r)).ToList
             table = New IMAPITable(rows, New Tags() {CType(StoreFiles.PR_ENTRYID, Tags), CType(&H37001FUI, Tags), CType(&H1A001FUI, Tags)})
             Return [Error].Success
@@ -288,7 +291,7 @@ Namespace __MAPI33__INTERNALS__
 
         Public Overrides Function GetHierarchyTable(ByVal flags As Object, ByRef table As IMAPITable) As [Error]
             Dim rows As New List(Of Dictionary(Of UInteger, Value))
-            Dim deep = (CUInt(If(flags, 0UI)) And 1UI) <> 0
+            Dim deep = (Flg(flags) And 1UI) <> 0
             AddChildren(Rec.Counter, 1, deep, rows)
             table = New IMAPITable(rows, New Tags() {CType(StoreFiles.PR_ENTRYID, Tags), CType(StoreFiles.PR_DISPLAY_NAME, Tags)})
             Return [Error].Success
@@ -309,14 +312,14 @@ Namespace __MAPI33__INTERNALS__
         End Function
 
         Public Function CreateMessage(ByVal iid As Object, ByVal flags As Object, ByRef message As IMessage) As [Error]
-            message = New IMessage(Store, Store.NewMessageRecord(Rec.Counter, (CUInt(If(flags, 0UI)) And &H40UI) <> 0))
+            message = New IMessage(Store, Store.NewMessageRecord(Rec.Counter, (Flg(flags) And &H40UI) <> 0))
             Return [Error].Success
         End Function
 
         Public Function CreateFolder(ByVal folderType As Integer, ByVal name As String, ByVal comment As String, ByVal iid As Object, ByVal flags As Object, ByRef folder As IMAPIFolder) As [Error]
             Dim existing = Store.Children(Rec.Counter, StoreFiles.FolderObject).FirstOrDefault(Function(r) String.Equals(CStr(Raw(r.Props, StoreFiles.PR_DISPLAY_NAME)), name, StringComparison.OrdinalIgnoreCase))
             If existing IsNot Nothing Then
-                If (CUInt(If(flags, 0UI)) And 1UI) = 0 Then Return [Error].Collision
+                If (Flg(flags) And 1UI) = 0 Then Return [Error].Collision
                 folder = New IMAPIFolder(Store, existing)
                 Return [Error].Success
             End If
@@ -370,11 +373,14 @@ Namespace __MAPI33__INTERNALS__
                 copy.Recipients = src.Clone.Recipients
                 copy.Attachments = src.Clone.Attachments
                 dest.Store.SaveObject(copy)
-                If (CUInt(If(flags, 0UI)) And 1UI) <> 0 Then Store.DeleteObject(c)
+                If (Flg(flags) And 1UI) <> 0 Then Store.DeleteObject(c)
             Next
             Return [Error].Success
         End Function
 
+        Public Function GetMessageStatus(ByVal eid As ENTRYID, ByRef status As MSGSTATUS) As [Error]
+            Return GetMessageStatus(eid, 0, status)
+        End Function
         Public Function GetMessageStatus(ByVal eid As ENTRYID, ByVal flags As Object, ByRef status As MSGSTATUS) As [Error]
             Dim c = Store.CounterOf(eid.ab)
             If c < 0 OrElse Store.LoadObject(c) Is Nothing Then Return [Error].NotFound
@@ -811,7 +817,7 @@ Namespace __MAPI33__INTERNALS__
         End Function
         ''' <summary>Opens (or, to modify, creates) a section of the profile.</summary>
         Public Function OpenProfileSection(ByVal uid As Guid, ByVal iid As Object, ByVal flags As Object, ByRef section As IProfSect) As [Error]
-            If Profiles.LoadSection(ProfileName, uid) Is Nothing AndAlso (CUInt(If(flags, 0UI)) And 1UI) = 0 Then Return [Error].NotFound
+            If Profiles.LoadSection(ProfileName, uid) Is Nothing AndAlso (Flg(flags) And 1UI) = 0 Then Return [Error].NotFound
             section = New IProfSect(ProfileName, uid)
             Return [Error].Success
         End Function
@@ -867,7 +873,7 @@ Namespace __MAPI33__INTERNALS__
             Return [Error].Success
         End Function
         Public Function OpenProfileSection(ByVal uid As Guid, ByVal iid As Object, ByVal flags As Object, ByRef section As IProfSect) As [Error]
-            If Profiles.LoadSection(ProfileName, uid) Is Nothing AndAlso (CUInt(If(flags, 0UI)) And 1UI) = 0 Then Return [Error].NotFound
+            If Profiles.LoadSection(ProfileName, uid) Is Nothing AndAlso (Flg(flags) And 1UI) = 0 Then Return [Error].NotFound
             section = New IProfSect(ProfileName, uid)
             Return [Error].Success
         End Function
@@ -961,7 +967,7 @@ Namespace __MAPI33__INTERNALS__
         Public Function ModifyTable(ByVal flags As Object, ByVal entries As ROWENTRY()) As [Error]
             Dim list = Rows
             Dim idTag = If(IsAcl, PR_MEMBER_ID, PR_RULE_ID)
-            If IsAcl AndAlso (CUInt(If(flags, 0UI)) And 1UI) <> 0 Then list.RemoveAll(Function(r) CLng(r(PR_MEMBER_ID).Raw) > 0)
+            If IsAcl AndAlso (Flg(flags) And 1UI) <> 0 Then list.RemoveAll(Function(r) CLng(r(PR_MEMBER_ID).Raw) > 0)
             For Each e In entries
                 Dim d As New Dictionary(Of UInteger, Value)
                 For Each v In e.PropVals

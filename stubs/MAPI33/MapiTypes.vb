@@ -175,13 +175,13 @@ Namespace MAPI33
     ''' <summary>A property identified by name (a GUID and a number or a string).</summary>
     <Serializable()> Public MustInherit Class MAPINAMEID
         Public guid As Guid
+        Public type As TagTypes
         Friend MustOverride ReadOnly Property Key As String
     End Class
 
     <Serializable()> Public Class MAPINAMEIDInt
         Inherits MAPINAMEID
         Public id As Integer
-        Public type As TagTypes
         Public Sub New(ByVal guid As Guid, ByVal id As Integer, Optional ByVal type As TagTypes = TagTypes.Unspecified)
             Me.guid = guid : Me.id = id : Me.type = type
         End Sub
@@ -229,6 +229,10 @@ Namespace MAPI33
             If bytes Is Nothing Then Return Nothing
             If EntryIds.ABUSERPERMANENTENTRYID.Matches(bytes) Then Return New EntryIds.ABUSERPERMANENTENTRYID(bytes)
             Return New ENTRYID(bytes)
+        End Function
+        Public Shared Function Create(ByVal value As MapiTypes.Value) As ENTRYID
+            If value Is Nothing Then Return Nothing
+            Return Create(TryCast(value.Raw, Byte()))
         End Function
         Public Shared Function Create(ByVal hex As String) As ENTRYID
             If hex Is Nothing Then Return Nothing
@@ -799,6 +803,9 @@ Namespace MAPI33.MapiTypes
 
     <Serializable()> Public Class MapiNull
         Inherits Value
+        Public Sub New()
+            MyBase.New(0)
+        End Sub
         Public Sub New(ByVal tag As Tags)
             MyBase.New(tag)
         End Sub

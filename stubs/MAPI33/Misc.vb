@@ -214,9 +214,9 @@ Namespace MAPI33.MapiNotifications
         End Enum
         Public TableEvent As EventType
         Public Result As [Error]
-        Public Index As Value
-        Public Prior As Value
-        Public Row As Value
+        Public Index As MapiInt32
+        Public Prior As MapiInt32
+        Public Row As MapiInt32
     End Class
 
 End Namespace
@@ -330,7 +330,7 @@ Namespace MAPI33.EntryIds
                 Return System.Text.Encoding.ASCII.GetString(ab, 28, ab.Length - 28).TrimEnd(ChrW(0))
             End Get
         End Property
-        Public ReadOnly Property DisplayType As Integer
+        Public ReadOnly Property Type As Integer
             Get
                 Return BitConverter.ToInt32(ab, 24)
             End Get
@@ -341,9 +341,38 @@ End Namespace
 
 Namespace MAPI33
 
-    Public Interface IUnknown
-        Inherits IDisposable
-    End Interface
+    ''' <summary>The base of every MAPI object the stand-in hands out.</summary>
+    Public MustInherit Class IUnknown
+        Implements IDisposable
+        Public Overridable Sub Dispose() Implements IDisposable.Dispose
+        End Sub
+        Public Shared Function FromIMessage(ByVal message As IMessage) As IUnknown
+            Return message
+        End Function
+    End Class
+
+    ''' <summary>The MAPI identifiers of the providers whose entry IDs the callers build.</summary>
+    Public Class MUIDS
+        Public Shared ReadOnly EmsAb As Byte() = {&HDC, &HA7, &H40, &HC8, &HC0, &H42, &H10, &H1A, &HB4, &HB9, &H8, &H0, &H2B, &H2F, &HE1, &H82}
+        Public Shared ReadOnly StoreWrap As Byte() = {&H38, &HA1, &HBB, &H10, &H5, &HE5, &H10, &H1A, &HA1, &HBB, &H8, &H0, &H2B, &H2A, &H56, &HC2}
+    End Class
+
+    Public Enum PropTypes As UInteger
+        PT_UNSPECIFIED = 0
+        PT_NULL = 1
+        PT_I2 = 2
+        PT_LONG = 3
+        PT_ERROR = &HA
+        PT_BOOLEAN = &HB
+        PT_OBJECT = &HD
+        PT_I8 = &H14
+        PT_STRING8 = &H1E
+        PT_UNICODE = &H1F
+        PT_SYSTIME = &H40
+        PT_CLSID = &H48
+        PT_BINARY = &H102
+        MV_FLAG = &H1000
+    End Enum
 
     Public Interface IMAPIAdviseSink
         <Flags()> Enum EventTypes As UInteger
@@ -459,6 +488,10 @@ Namespace MAPI33
         Friend Sub New(ByVal profileName As String, ByVal uid As Guid)
             MyBase.New(profileName, uid)
         End Sub
+        ''' <summary>A native section pointer: there are none here, so no section.</summary>
+        Public Shared Widening Operator CType(ByVal pointer As IntPtr) As IProfSect
+            Return Nothing
+        End Operator
     End Class
     Public Class IMailUser
         Inherits __MAPI33__INTERNALS__.MailUser
@@ -528,6 +561,12 @@ Namespace MAPI33
     ''' <summary>A structured storage handed to the message helpers (not kept in a compound file here).</summary>
     Public Class IStorage
         Inherits __MAPI33__INTERNALS__.Unknown
+        Public Shared Function FromIntPtr(ByVal pointer As IntPtr) As IStorage
+            Return New IStorage
+        End Function
+        Public Function Commit(ByVal flags As Integer) As [Error]
+            Return [Error].Success
+        End Function
     End Class
 
 End Namespace

@@ -88,9 +88,46 @@ Namespace MapiNET.EIDs
             Return HexToBytes(hex)
         End Function
 
+        Private Shared ReadOnly AddressBookProvider As New Guid("C840A7DC-42C0-1A10-B4B9-08002B2FE182")
+        Private Shared ReadOnly OneOffProvider As New Guid("A41F2B81-A3BE-1910-9D6E-00DD010F5402")
+
+        ''' <summary>The entry ID of these bytes, as the class its provider and form tell: error,
+        ''' short-term, address book, one-off, store, Exchange folder or message, else plain.</summary>
         Public Shared Function FromBytes(ByVal bytes As Byte()) As EntryID
-            Return New EntryID(bytes)
+            Dim plain As New EntryID(bytes)
+            Dim result As EntryID
+            If bytes.Length < EndOfBaseOffset Then
+                Return plain
+            ElseIf plain.ProviderGUID = Guids.UID_EntryIDError Then
+                result = New EntryIDError(plain)
+                Return result
+            ElseIf (bytes(0) And &H80) <> 0 Then
+                result = New ShortTermEntryID(plain)
+                Return result
+            ElseIf plain.ProviderGUID = AddressBookProvider Then
+                result = New AddressBookEntryID()
+            ElseIf plain.ProviderGUID = OneOffProvider Then
+                result = New OneOffAddressEntryID()
+            ElseIf plain.ProviderGUID = Guids.UID_WrappedStoreProvider Then
+                result = New MailboxStoreEntryID()
+            ElseIf bytes.Length = 46 Then
+                result = New ExchangeFolderEntryID()
+            ElseIf bytes.Length = 70 Then
+                result = New ExchangeMessageEntryID()
+            Else
+                Return plain
+            End If
+            result.Bytes = bytes
+            Return result
         End Function
+
+        Public Shared Widening Operator CType(ByVal hex As String) As EntryID
+            Return FromBytes(HexToBytes(hex))
+        End Operator
+
+        Public Shared Widening Operator CType(ByVal bytes As Byte()) As EntryID
+            Return FromBytes(bytes)
+        End Operator
     End Class
 
 End Namespace

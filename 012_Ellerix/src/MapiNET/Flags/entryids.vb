@@ -137,6 +137,8 @@ Namespace MapiNET.Flags
         ''' </summary>
         ''' <remarks></remarks>
         PublicFolderStore = 3
+        ' A store that is not the primary one of its profile.
+        Secondary = 4
     End Enum
 
     ''' <summary>

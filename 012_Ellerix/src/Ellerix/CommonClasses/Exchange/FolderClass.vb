@@ -126,7 +126,7 @@ Namespace Ellerix.CommonClasses.Exchange
             If objType <> MAPI33.MAPI.TYPE.Folder Then Throw New MapiException("The entry ID does not name a folder.", CUInt(MAPI33.Error.InvalidEntryId))
             thisFolder = DirectCast(obj, MAPI33.IMAPIFolder)
             ObjectWithProperties(thisFolder, Store.Session, Store.Unicode)
-            _entryID = MAPI33.ENTRYID.Create(CType(MyBase.Item(BinaryTags.PR_ENTRYID), Byte()))
+            _entryID = MAPI33.ENTRYID.Create(CType(MyBase.[Property](BinaryTags.PR_ENTRYID), Byte()))
         End Sub
 
         Public ReadOnly Property EntryID As MAPI33.ENTRYID
@@ -231,11 +231,13 @@ Namespace Ellerix.CommonClasses.Exchange
             Return msg
         End Function
 
-        ''' <summary>Copies a message held on a structured storage into this folder.</summary>
-        Public Function AddMessageFromMSG(ByVal Storage As MessagesClass.MessageClass, Optional ByVal Associated As Boolean = False) As MessagesClass.MessageClass
+        ''' <summary>Copies the message held on a structured storage into this folder.</summary>
+        Public Function AddMessageFromMSG(ByVal Storage As MAPI33.IStorage, Optional ByVal Associated As Boolean = False) As MessagesClass.MessageClass
             Dim msg = NewMessage(Associated)
-            Dim problems As MAPI33.SPropProblem() = Nothing
-            Storage.thisMessage.CopyTo(Nothing, Nothing, Nothing, Nothing, MAPI33.IMessage.IID, msg.thisMessage, 0, problems)
+            Using source As New MessagesClass.MessageClass(Me, Storage, False)
+                Dim problems As MAPI33.SPropProblem() = Nothing
+                source.thisMessage.CopyTo(Nothing, Nothing, Nothing, Nothing, MAPI33.IMessage.IID, msg.thisMessage, 0, problems)
+            End Using
             msg.SaveChanges()
             Return msg
         End Function

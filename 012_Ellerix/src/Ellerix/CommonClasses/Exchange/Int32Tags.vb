@@ -7,6 +7,9 @@ Namespace Ellerix.CommonClasses.Exchange
 ''' not a flags enum, and Or-ing two members does not produce a valid tag.
 ''' </summary>
 Public Enum Int32Tags As Long
+    ' The type part of a 32-bit integer tag (PT_LONG, also called PT_I4), used as a mask.
+    PT_Long = &H3
+    PT_Integer = &H3
     ''' <summary>
     ''' Short literals have their leading zeros dropped. &amp;H1F00003 is &amp;H01F00003: the ID is
     ''' &amp;H01F0 and the type is &amp;H0003. Splitting a tag works the same way for every member:

@@ -8,6 +8,8 @@ Namespace Ellerix.CommonClasses.Exchange
 ''' top bit set needs &amp; or it sign-extends to a negative Long.
 ''' </summary>
 Public Enum Int64Tags As Long
+    ' The type part of a 64-bit integer tag, used as a mask.
+    PT_I8 = &H14
 
 	PR_ADDRBOOK_MID = &H674F0014&
 	PR_ASSOC_MESSAGE_SIZE_EXTENDED = &H66B40014&

@@ -55,8 +55,16 @@ Namespace Ellerix.CommonClasses.Exchange
         Inherits Exception
         Private _errorCode As UInteger
 
+        Public Sub New()
+            MyBase.New()
+        End Sub
+
         Public Sub New(ByVal message As String)
             MyBase.New(message)
+        End Sub
+
+        Public Sub New(ByVal message As String, ByVal inner As Exception)
+            MyBase.New(message, inner)
         End Sub
 
         Public Sub New(ByVal message As String, ByVal errorCode As UInteger)

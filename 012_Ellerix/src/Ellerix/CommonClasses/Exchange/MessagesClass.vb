@@ -543,9 +543,9 @@ Namespace Ellerix.CommonClasses.Exchange
             Public ReadOnly Property EntryID(Optional ByVal UpdateFromShortTermID As Boolean = True) As MAPI33.ENTRYID
                 Get
                     If _messageID Is Nothing Then
-                        _messageID = MAPI33.ENTRYID.Create(MyBase.Item(BinaryTags.PR_ENTRYID))
+                        _messageID = MAPI33.ENTRYID.Create(MyBase.[Property](BinaryTags.PR_ENTRYID))
                     ElseIf (_messageID.Flag And 128) = 128 AndAlso UpdateFromShortTermID Then
-                        _messageID = MAPI33.ENTRYID.Create(MyBase.Item(BinaryTags.PR_ENTRYID))
+                        _messageID = MAPI33.ENTRYID.Create(MyBase.[Property](BinaryTags.PR_ENTRYID))
                     End If
                     Return _messageID
                 End Get
@@ -723,13 +723,13 @@ Namespace Ellerix.CommonClasses.Exchange
 
                     ' thatFolder stays Nothing in this constructor, so PR_PARENT_ENTRYID is kept
                     ' for opening the folder later.
-                    Dim _parentFolderID() As Byte = Me.Item(BinaryTags.PR_PARENT_ENTRYID)
+                    Dim _parentFolderID() As Byte = Me.[Property](BinaryTags.PR_PARENT_ENTRYID)
 
                     If _parentFolderID IsNot Nothing AndAlso _parentFolderID.Length > 0 Then
                         parentFolderEntryID = MAPI33.ENTRYID.Create(_parentFolderID)
                     End If
                     thatStoreNeedsDisposing = True
-                    thatStore = New StoresClass.StoreClass(theSession, MAPI33.ENTRYID.Create(Me.Item(BinaryTags.PR_STORE_ENTRYID)), "", "" _
+                    thatStore = New StoresClass.StoreClass(theSession, MAPI33.ENTRYID.Create(Me.[Property](BinaryTags.PR_STORE_ENTRYID)), "", "" _
                                                            , __MAPI33__INTERNALS__.MAPISession.FLAGS.NoMail _
                                                            Or __MAPI33__INTERNALS__.MAPISession.FLAGS.BestAccess _
                                                            Or __MAPI33__INTERNALS__.MAPISession.FLAGS.NoDialog, "")
@@ -763,7 +763,7 @@ Namespace Ellerix.CommonClasses.Exchange
 
                     ObjectWithProperties(thisMessage, thatStore.Session, theStore.Unicode)
 
-                    Dim _parentFolderID() As Byte = Me.Item(BinaryTags.PR_PARENT_ENTRYID)
+                    Dim _parentFolderID() As Byte = Me.[Property](BinaryTags.PR_PARENT_ENTRYID)
 
                     If _parentFolderID IsNot Nothing AndAlso _parentFolderID.Length > 0 Then
                         parentFolderEntryID = MAPI33.ENTRYID.Create(_parentFolderID)
@@ -847,7 +847,7 @@ Namespace Ellerix.CommonClasses.Exchange
 
                         ' The new message is opened in Unicode mode only when this message's store
                         ' reports STORE_UNICODE_OK.
-                        If (CType(Me.Item(Int32Tags.PR_STORE_SUPPORT_MASK), Int32) And CType(MAPI33.WellKnownValues.PR_STORE_SUPPORT_MASK.STORE_UNICODE_OK, Int32)) _
+                        If (CType(Me.[Property](Int32Tags.PR_STORE_SUPPORT_MASK), Int32) And CType(MAPI33.WellKnownValues.PR_STORE_SUPPORT_MASK.STORE_UNICODE_OK, Int32)) _
                                 = CType(MAPI33.WellKnownValues.PR_STORE_SUPPORT_MASK.STORE_UNICODE_OK, Int32) Then
                             tmpAnsiFlag = MAPI33.EDK.STORAGE.FLAGS.MAPI_UNICODE
                         End If
@@ -967,7 +967,7 @@ Namespace Ellerix.CommonClasses.Exchange
                             Dim propertiesToCopy As New List(Of MAPI33.MapiTypes.Value)
                             For Each currentProperty As MAPI33.Tags In CopiedMessagePropertiesToReturn
                                 If ImportedMessage.PropertyExists(currentProperty) Then
-                                    propertiesToCopy.Add(ImportedMessage.Item(currentProperty, False).MapiPropValue)
+                                    propertiesToCopy.Add(ImportedMessage.[Property](currentProperty, False).MapiPropValue)
                                 Else
                                     propertiesToCopy.Add(MAPI33.MapiTypes.Value.Create(currentProperty, Nothing))
                                 End If
@@ -1082,7 +1082,7 @@ Namespace Ellerix.CommonClasses.Exchange
                                                     Dim propertiesToCopy As New List(Of MAPI33.MapiTypes.Value)
                                                     For Each currentProperty As MAPI33.Tags In CopiedMessagePropertiesToReturn
                                                         If NewMessage.PropertyExists(currentProperty) Then
-                                                            propertiesToCopy.Add(NewMessage.Item(currentProperty, False).MapiPropValue)
+                                                            propertiesToCopy.Add(NewMessage.[Property](currentProperty, False).MapiPropValue)
                                                         Else
                                                             propertiesToCopy.Add(MAPI33.MapiTypes.Value.Create(currentProperty, Nothing))
                                                         End If
@@ -1157,7 +1157,7 @@ Namespace Ellerix.CommonClasses.Exchange
                                             Using currentMessage
                                                 Dim propertiesToCopy As New List(Of MAPI33.MapiTypes.Value)
                                                 For Each currentProperty As MAPI33.Tags In CopiedMessagePropertiesToReturn
-                                                    propertiesToCopy.Add(currentMessage.Item(currentProperty, False).MapiPropValue)
+                                                    propertiesToCopy.Add(currentMessage.[Property](currentProperty, False).MapiPropValue)
                                                 Next
                                                 CopiedMessageProperties = propertiesToCopy.ToArray
                                                 NewMessageEntryID = currentMessage.EntryID(True)
@@ -1180,7 +1180,7 @@ Namespace Ellerix.CommonClasses.Exchange
 
                                                 Dim propertiesToCopy As New List(Of MAPI33.MapiTypes.Value)
                                                 For Each currentProperty As MAPI33.Tags In CopiedMessagePropertiesToReturn
-                                                    propertiesToCopy.Add(currentMessage.Item(currentProperty, False).MapiPropValue)
+                                                    propertiesToCopy.Add(currentMessage.[Property](currentProperty, False).MapiPropValue)
                                                 Next
                                                 CopiedMessageProperties = propertiesToCopy.ToArray
                                                 NewMessageEntryID = currentMessage.EntryID(True)
@@ -1390,19 +1390,19 @@ Namespace Ellerix.CommonClasses.Exchange
                             Me.AddProperty(Utility.GetGlobalCounterFromMessageID(SourceMessage.EntryID(True)), CType(syncPeerMessageTag, MAPI33.Tags))
                             Me.AddProperty(Utility.GetGlobalCounterFromFolderID(Me.thatFolder.EntryID), CType(syncFolderTag, MAPI33.Tags))
                             Me.AddProperty(Utility.GetGlobalCounterFromMessageID(Me.EntryID(True)), CType(syncMessageTag, MAPI33.Tags))
-                            Me.AddProperty(Me.Item(DateTags.PR_LAST_MODIFICATION_TIME), CType(syncModifiedDateTag, MAPI33.Tags))
+                            Me.AddProperty(Me.[Property](DateTags.PR_LAST_MODIFICATION_TIME), CType(syncModifiedDateTag, MAPI33.Tags))
                             ' The buffered date is read only after this save, so it derives from
                             ' the modification time recorded for that save. With the default delta
                             ' of 1, a time of 10:00:00 gives a buffered date of 10:00:01.
                             Me.SaveChanges()
 
-                            Me.AddProperty(Me.Item(DateTags.PR_LAST_MODIFICATION_TIME).AddSeconds(ItemSyncDateTimeBufferDelta), CType(syncBufferedDateTag, MAPI33.Tags))
+                            Me.AddProperty(Me.[Property](DateTags.PR_LAST_MODIFICATION_TIME).AddSeconds(ItemSyncDateTimeBufferDelta), CType(syncBufferedDateTag, MAPI33.Tags))
                             Me.SaveChanges()
 
                             ' The existing message's modified date is read before its sync
                             ' properties are added, so the recorded peer date is the one from
                             ' before this write.
-                            Dim SourceModifiedDate As Date = SourceMessage.Item(DateTags.PR_LAST_MODIFICATION_TIME)
+                            Dim SourceModifiedDate As Date = SourceMessage.[Property](DateTags.PR_LAST_MODIFICATION_TIME)
 
                             SourceMessage.AddProperty(Utility.GetGlobalCounterFromMessageID(Me.EntryID(True)), CType(peerSyncPeerMessageTag, MAPI33.Tags))
                             SourceMessage.AddProperty(Utility.GetGlobalCounterFromFolderID(ExistingMsg.thatFolder.EntryID), CType(peerSyncFolderTag, MAPI33.Tags))
@@ -1438,7 +1438,7 @@ Namespace Ellerix.CommonClasses.Exchange
                                                     Exit For
                                                 End If
                                             Next
-                                            Dim testValue As PropertiesClass.PropertyClass = Me.Item(testTag, False)
+                                            Dim testValue As PropertiesClass.PropertyClass = Me.[Property](testTag, False)
                                             Dim NamedPropID As MAPI33.MAPINAMEID = Me.GetNamedProp(currentProp.PropTag)
                                             NamedPropID.type = CType(currentProp.PropTag And &HFFFF, MAPI33.TagTypes)
                                             ' PT_STRING8 (0x1E) is raised to PT_UNICODE (0x1F) by
@@ -1466,7 +1466,7 @@ Namespace Ellerix.CommonClasses.Exchange
                                                     Exit For
                                                 End If
                                             Next
-                                            Dim testValue As PropertiesClass.PropertyClass = Me.Item(testLower, False)
+                                            Dim testValue As PropertiesClass.PropertyClass = Me.[Property](testLower, False)
                                             If (testTag And &HFF) = &H1E Then testTag += 1
                                             SourceMessage.AddProperty(testValue.Value, testTag)
                                         Else
@@ -1501,7 +1501,7 @@ Namespace Ellerix.CommonClasses.Exchange
                             ' message has been saved. It is followed by another save, so the
                             ' buffered time derives from that message's latest modification time.
                             peerSyncBufferedDateTag = ExistingMsg.thatFolder.GetNamedPropID(New MAPI33.MAPINAMEIDInt(thisOrgID, 1722351680, MAPI33.TagTypes.SysTime), True) Or &H40UI
-                            SourceMessage.AddProperty(SourceMessage.Item(DateTags.PR_LAST_MODIFICATION_TIME).AddSeconds(ItemSyncDateTimeBufferDelta), CType(peerSyncBufferedDateTag, MAPI33.Tags))
+                            SourceMessage.AddProperty(SourceMessage.[Property](DateTags.PR_LAST_MODIFICATION_TIME).AddSeconds(ItemSyncDateTimeBufferDelta), CType(peerSyncBufferedDateTag, MAPI33.Tags))
                             SourceMessage.SaveChanges()
 
                         End If
@@ -1551,7 +1551,7 @@ Namespace Ellerix.CommonClasses.Exchange
                     ' PR_MESSAGE_FLAGS is in the exclusion list, so the source flags are handed to
                     ' NewMessage when the copy is created.
                     Using CopiedMessage As MessageClass = TargetFolder.NewMessage(CopyAsAssociatedMessage _
-                                                                , CType(Me.Item(Int32Tags.PR_MESSAGE_FLAGS), MAPI33.WellKnownValues.PR_MESSAGE_FLAGS))
+                                                                , CType(Me.[Property](Int32Tags.PR_MESSAGE_FLAGS), MAPI33.WellKnownValues.PR_MESSAGE_FLAGS))
                         ' Captured before any copying, so the Catch at the end can delete a partly
                         ' written copy.
                         OriginalEntryID = CopiedMessage.EntryID(True)
@@ -1657,13 +1657,13 @@ Namespace Ellerix.CommonClasses.Exchange
                                 Me.AddProperty(Utility.GetGlobalCounterFromFolderID(Me.thatFolder.EntryID), CType(syncFolderTag, MAPI33.Tags))
                                 Me.AddProperty(Utility.GetGlobalCounterFromMessageID(Me.EntryID(True)), CType(syncMessageTag, MAPI33.Tags))
 
-                                Me.AddProperty(Me.Item(DateTags.PR_LAST_MODIFICATION_TIME), CType(syncModifiedDateTag, MAPI33.Tags))
+                                Me.AddProperty(Me.[Property](DateTags.PR_LAST_MODIFICATION_TIME), CType(syncModifiedDateTag, MAPI33.Tags))
                                 Me.SaveChanges()
 
-                                Me.AddProperty(Me.Item(DateTags.PR_LAST_MODIFICATION_TIME).AddSeconds(ItemSyncDateTimeBufferDelta), CType(syncBufferedDateTag, MAPI33.Tags))
+                                Me.AddProperty(Me.[Property](DateTags.PR_LAST_MODIFICATION_TIME).AddSeconds(ItemSyncDateTimeBufferDelta), CType(syncBufferedDateTag, MAPI33.Tags))
                                 Me.SaveChanges()
 
-                                Dim CopiedModifiedDate As Date = CopiedMessage.Item(DateTags.PR_LAST_MODIFICATION_TIME)
+                                Dim CopiedModifiedDate As Date = CopiedMessage.[Property](DateTags.PR_LAST_MODIFICATION_TIME)
                                 CopiedMessage.AddProperty(Utility.GetGlobalCounterFromMessageID(Me.EntryID(True)), CType(peerSyncPeerMessageTag, MAPI33.Tags))
                                 CopiedMessage.AddProperty(Utility.GetGlobalCounterFromFolderID(TargetFolder.EntryID), CType(peerSyncFolderTag, MAPI33.Tags))
                                 CopiedMessage.AddProperty(Utility.GetGlobalCounterFromMessageID(CopiedMessage.EntryID(True)), CType(peerSyncMessageTag, MAPI33.Tags))
@@ -1685,7 +1685,7 @@ Namespace Ellerix.CommonClasses.Exchange
                                     ' ignored.
                                     If (PS_PRIVATE_PR_LAST_MODIFICATION_TIME And &HFF) = &H40 Then
                                         CumulativeRegistryKeys.SetValue("ModifiedDateAdditionalProp", PS_PRIVATE_PR_LAST_MODIFICATION_TIME, Microsoft.Win32.RegistryValueKind.DWord)
-                                        CopiedMessage.AddProperty(Me.Item(DateTags.PR_LAST_MODIFICATION_TIME), CType(PS_PRIVATE_PR_LAST_MODIFICATION_TIME, MAPI33.Tags))
+                                        CopiedMessage.AddProperty(Me.[Property](DateTags.PR_LAST_MODIFICATION_TIME), CType(PS_PRIVATE_PR_LAST_MODIFICATION_TIME, MAPI33.Tags))
                                     End If
                                 End If
                                 ' VB converts True to -1, so Math.Abs stores the flag as 1 or 0.
@@ -1731,7 +1731,7 @@ Namespace Ellerix.CommonClasses.Exchange
                                                                 Exit For
                                                             End If
                                                         Next
-                                                        Dim testValue As PropertiesClass.PropertyClass = Me.Item(testTag, False)
+                                                        Dim testValue As PropertiesClass.PropertyClass = Me.[Property](testTag, False)
                                                         Dim NamedPropID As MAPI33.MAPINAMEID = Me.GetNamedProp(currentProp.PropTag)
                                                         NamedPropID.type = CType(currentProp.PropTag And &HFFFF, MAPI33.TagTypes)
                                                         If (currentProp.PropTag And &HFF) = &H1E Then NamedPropID.type += 1
@@ -1794,7 +1794,7 @@ Namespace Ellerix.CommonClasses.Exchange
                                                                 Exit For
                                                             End If
                                                         Next
-                                                        Dim testValue As PropertiesClass.PropertyClass = Me.Item(testLower, False)
+                                                        Dim testValue As PropertiesClass.PropertyClass = Me.[Property](testLower, False)
                                                         If (testTag And &HFF) = &H1E Then testTag += 1
 
                                                         CopiedMessage.AddProperty(testValue.Value, testTag)
@@ -1855,7 +1855,7 @@ Namespace Ellerix.CommonClasses.Exchange
                                 'Update the modified date on the destination message...
                                 Dim peerSyncBufferedDateTag As UInt32
                                 peerSyncBufferedDateTag = TargetFolder.GetNamedPropID(New MAPI33.MAPINAMEIDInt(thisOrgID, 1722351680, MAPI33.TagTypes.SysTime), True) Or &H40UI
-                                CopiedMessage.AddProperty(CopiedMessage.Item(DateTags.PR_LAST_MODIFICATION_TIME).AddSeconds(ItemSyncDateTimeBufferDelta), CType(peerSyncBufferedDateTag, MAPI33.Tags))
+                                CopiedMessage.AddProperty(CopiedMessage.[Property](DateTags.PR_LAST_MODIFICATION_TIME).AddSeconds(ItemSyncDateTimeBufferDelta), CType(peerSyncBufferedDateTag, MAPI33.Tags))
                                 CopiedMessage.SaveChanges()
                             End If
 
@@ -1868,7 +1868,7 @@ Namespace Ellerix.CommonClasses.Exchange
                                     For Each currentProperty As MAPI33.Tags In CopiedMessagePropertiesToReturn
                                         Try
                                             If CopiedMessage.PropertyExists(currentProperty) Then
-                                                propertiesToCopy.Add(CopiedMessage.Item(currentProperty, False).MapiPropValue)
+                                                propertiesToCopy.Add(CopiedMessage.[Property](currentProperty, False).MapiPropValue)
                                             Else
                                                 propertiesToCopy.Add(MAPI33.MapiTypes.Value.Create(currentProperty, Nothing))
                                             End If
@@ -2107,7 +2107,7 @@ Namespace Ellerix.CommonClasses.Exchange
             ''' </summary>
             Public Function Submit(Optional ByVal DeleteAfterSubmit As Boolean = True, Optional ByVal DeleteIfFailed As Boolean = False) As Boolean
                 If DeleteAfterSubmit Then
-                    Me.Item(BooleanTags.PR_DELETE_AFTER_SUBMIT) = True
+                    Me.[Property](BooleanTags.PR_DELETE_AFTER_SUBMIT) = True
                     Me.SaveChanges()
                 End If
                 Dim resultCode As MAPI33.Error = thisMessage.SubmitMessage(0)

@@ -579,6 +579,23 @@ Namespace Ellerix.CommonClasses.Exchange
                     Return _arrayElementType
                 End Get
             End Property
+            ''' <summary>
+            ''' The plain value: the string, number, date, bytes or array the MAPI value holds;
+            ''' Nothing for a missing or error value. Setting it sets the property.
+            ''' </summary>
+            Public Property Value As Object
+                Get
+                    If _value Is Nothing OrElse TypeOf _value Is MapiTypes.MapiError OrElse TypeOf _value Is MapiTypes.MapiNull Then Return Nothing
+                    Return CObj(_value).Value
+                End Get
+                Set(ByVal value As Object)
+                    SetProperty(value)
+                End Set
+            End Property
+            ''' <summary>A string given where a property is expected: a Unicode string value.</summary>
+            Public Shared Widening Operator CType(ByVal value As String) As PropertyClass
+                Return New PropertyClass(New MapiTypes.MapiUnicode(CType(&H1FUI, MAPI33.Tags), value), Nothing)
+            End Operator
             Friend Sub SetMapiValue(ByVal Value As MapiTypes.Value)
                 _value = Value
             End Sub

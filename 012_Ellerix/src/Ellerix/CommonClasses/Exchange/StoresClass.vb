@@ -327,7 +327,7 @@ Namespace Ellerix.CommonClasses.Exchange
                     If _orgID = Guid.Empty Then
                         SyncLock _orgIDLocker
                             If _orgID = Guid.Empty Then
-                                Dim MailboxOwnerEID As MAPI33.ENTRYID = Me.Item(EntryIDTags.PR_MAILBOX_OWNER_ENTRYID)
+                                Dim MailboxOwnerEID As MAPI33.ENTRYID = Me.[Property](EntryIDTags.PR_MAILBOX_OWNER_ENTRYID)
                                 If MailboxOwnerEID Is Nothing Then Return Nothing
                                 Using AE As AddressEntryClass = Me.Session.GetAddressEntry(MailboxOwnerEID, False)
                                     If AE.PropertyExists(BinaryTags.PR_EMS_AB_OBJECT_GUID) Then
@@ -456,11 +456,11 @@ Namespace Ellerix.CommonClasses.Exchange
                     If Inbox IsNot Nothing Then
                         Dim thisEID_render, thisEID_root As MAPI33.ENTRYID
                         If MultivaluedIndex < 0 Then
-                            thisEID_render = Inbox.Item(PropID)
+                            thisEID_render = Inbox.[Property](PropID)
                             thisEID_root = Me.RootFolder(PropID)
                         Else
-                            thisEID_render = Inbox.Item(PropID, MultivaluedIndex)
-                            thisEID_root = Me.RootFolder.Item(PropID, MultivaluedIndex)
+                            thisEID_render = Inbox.[Property](PropID, MultivaluedIndex)
+                            thisEID_root = Me.RootFolder.[Property](PropID, MultivaluedIndex)
                         End If
                         Dim ParentContainer As FolderClass
                         Select Case ChildOf
@@ -477,15 +477,15 @@ createNewFolder:
                                 Using thisFolder As FolderClass = ParentContainer.NewSubFolder(FolderName, "", FolderClass.FolderTypes.Generic, True, True)
                                     If strType IsNot Nothing Then thisFolder(StringTags.PR_CONTAINER_CLASS, "|") = CStr(strType)
                                     If MultivaluedIndex >= 0 Then
-                                        Inbox.Item(PropID, MultivaluedIndex) = thisFolder.EntryID
+                                        Inbox.[Property](PropID, MultivaluedIndex) = thisFolder.EntryID
                                     Else
-                                        Inbox.Item(PropID) = thisFolder.EntryID
+                                        Inbox.[Property](PropID) = thisFolder.EntryID
                                     End If
                                     Inbox.SaveChanges()
                                     If MultivaluedIndex >= 0 Then
-                                        Me.RootFolder.Item(PropID, MultivaluedIndex) = thisFolder.EntryID
+                                        Me.RootFolder.[Property](PropID, MultivaluedIndex) = thisFolder.EntryID
                                     Else
-                                        Me.RootFolder.Item(PropID) = thisFolder.EntryID
+                                        Me.RootFolder.[Property](PropID) = thisFolder.EntryID
                                     End If
                                     RootFolder.SaveChanges()
                                     thisEID_render = thisFolder.EntryID
@@ -496,9 +496,9 @@ createNewFolder:
                                     Using fldr As FolderClass = Me.FolderFromID(thisEID_root)
                                         If fldr Is Nothing Then GoTo createNewFolder
                                         If MultivaluedIndex >= 0 Then
-                                            Inbox.Item(PropID, MultivaluedIndex) = thisEID_root
+                                            Inbox.[Property](PropID, MultivaluedIndex) = thisEID_root
                                         Else
-                                            Inbox.Item(PropID) = thisEID_root
+                                            Inbox.[Property](PropID) = thisEID_root
                                         End If
                                         Inbox.SaveChanges()
                                         thisEID_render = thisEID_root
@@ -511,9 +511,9 @@ createNewFolder:
                                     Using fldr As FolderClass = Me.FolderFromID(thisEID_render)
                                         If fldr Is Nothing Then GoTo createNewFolder
                                         If MultivaluedIndex >= 0 Then
-                                            Me.RootFolder.Item(PropID, MultivaluedIndex) = fldr.EntryID
+                                            Me.RootFolder.[Property](PropID, MultivaluedIndex) = fldr.EntryID
                                         Else
-                                            Me.RootFolder.Item(PropID) = fldr.EntryID
+                                            Me.RootFolder.[Property](PropID) = fldr.EntryID
                                         End If
                                         RootFolder.SaveChanges()
                                         thisEID_root = thisEID_render
@@ -553,7 +553,7 @@ createNewFolder:
                 If String.IsNullOrEmpty(FolderName) Then FolderName = CType(FolderType.GetType.GetCustomAttributes(GetType(ComponentModel.DescriptionAttribute), False)(0), ComponentModel.DescriptionAttribute).Description
                 Dim WKF As FolderClass = IPMSubtree.NewSubFolder(FolderName, "", FolderClass.FolderTypes.Generic, True, True)
                 ' Conversation action and quick step settings folders are marked hidden.
-                If FolderType = WellKnownFolders.ConversationActionSettings OrElse FolderType = WellKnownFolders.QuickStepSettings Then WKF.Item(BooleanTags.PR_ATTR_HIDDEN) = True
+                If FolderType = WellKnownFolders.ConversationActionSettings OrElse FolderType = WellKnownFolders.QuickStepSettings Then WKF.[Property](BooleanTags.PR_ATTR_HIDDEN) = True
                 Dim lstRen As AdditionalRenID = Nothing
                 If NON_IPMSubtree.PropertyExists(BinaryTags.PR_ADDITIONAL_REN_ENTRYIDS_EX) Then
                     Using ms As New System.IO.MemoryStream(NON_IPMSubtree(BinaryTags.PR_ADDITIONAL_REN_ENTRYIDS_EX))
@@ -885,7 +885,7 @@ createNewFolder:
                             ThrowErrorOnFail(DirectCast(Me.thisStore, __MAPI33__INTERNALS__.MsgStore).GetReceiveFolder("IPM", 0, strInbox, Inbox), Me.thatSession.CallResultsTracker)
                             Return strInbox
                         Case WellKnownFolders.IpmSubtree
-                            Return Me.Item(EntryIDTags.PR_IPM_SUBTREE_ENTRYID)
+                            Return Me.[Property](EntryIDTags.PR_IPM_SUBTREE_ENTRYID)
                         Case WellKnownFolders.Journal
                             Dim objInbox As FolderClass = WellKnownFolder(WellKnownFolders.Inbox, Nothing)
                             If objInbox IsNot Nothing Then

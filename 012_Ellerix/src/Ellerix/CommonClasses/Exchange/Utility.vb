@@ -7,7 +7,7 @@ Namespace Ellerix.CommonClasses.Exchange
     ''' Helpers shared by the MAPI classes: result checks, reading values and tables, and the parts of
     ''' entry IDs the copy code records.
     ''' </summary>
-    Public Module Utility
+    Public NotInheritable Class Utility
 
         ''' <summary>A tag and its value, as ConfigureService takes them.</summary>
         Public Class MapiProp
@@ -36,31 +36,31 @@ Namespace Ellerix.CommonClasses.Exchange
             End Sub
         End Class
 
-        Private _initializeCount As Integer
+        Private Shared _initializeCount As Integer
 
         ''' <summary>MAPI is initialized once per process; the count pairs Initialize with Uninitialize.</summary>
-        Public Sub Initialize(ByVal ProfileKey As Microsoft.Win32.RegistryKey, ByVal CalledFromOtherThanMainThread As Boolean, ByVal Service As Boolean)
+        Public Shared Sub Initialize(ByVal ProfileKey As Microsoft.Win32.RegistryKey, ByVal CalledFromOtherThanMainThread As Boolean, ByVal Service As Boolean)
             Threading.Interlocked.Increment(_initializeCount)
         End Sub
 
-        Public Sub Initialize(ByVal CalledFromOtherThanMainThread As Boolean, ByVal Service As Boolean)
+        Public Shared Sub Initialize(ByVal CalledFromOtherThanMainThread As Boolean, ByVal Service As Boolean)
             Initialize(Nothing, CalledFromOtherThanMainThread, Service)
         End Sub
 
-        Public Sub Uninitialize(ByVal CalledFromOtherThanMainThread As Boolean)
+        Public Shared Sub Uninitialize(ByVal CalledFromOtherThanMainThread As Boolean)
             If _initializeCount > 0 Then Threading.Interlocked.Decrement(_initializeCount)
         End Sub
 
         ''' <summary>True for success and for the warnings (codes without the severity bit).</summary>
-        Public Function Success(ByVal hr As MAPI33.Error) As Boolean
+        Public Shared Function Success(ByVal hr As MAPI33.Error) As Boolean
             Return (CUInt(hr) And &H80000000UI) = 0
         End Function
 
-        Public Sub ThrowErrorOnFail(ByVal hr As MAPI33.Error, ByVal tracker As Session.MapiCallResultsTracker)
+        Public Shared Sub ThrowErrorOnFail(ByVal hr As MAPI33.Error, ByVal tracker As Session.MapiCallResultsTracker)
             ThrowErrorOnFail(hr, Nothing, tracker)
         End Sub
 
-        Public Sub ThrowErrorOnFail(ByVal hr As MAPI33.Error, ByVal message As String, ByVal tracker As Session.MapiCallResultsTracker)
+        Public Shared Sub ThrowErrorOnFail(ByVal hr As MAPI33.Error, ByVal message As String, ByVal tracker As Session.MapiCallResultsTracker)
             If tracker IsNot Nothing Then tracker.AddResult(hr)
             If Not Success(hr) Then
                 If String.IsNullOrEmpty(message) Then message = "MAPI call failed with " & hr.ToString & " [0x" & hr.ToString("X") & "]"
@@ -68,60 +68,60 @@ Namespace Ellerix.CommonClasses.Exchange
             End If
         End Sub
 
-        Private Function Raw(ByVal v As Object) As Object
+        Private Shared Function Raw(ByVal v As Object) As Object
             If v Is Nothing OrElse TypeOf v Is MapiTypes.MapiError Then Return Nothing
             If TypeOf v Is MapiTypes.Value Then Return CObj(v).Value
             Return v
         End Function
 
-        Public Function GetString(ByVal v As Object) As String
+        Public Shared Function GetString(ByVal v As Object) As String
             Dim r = Raw(v)
             Return If(r Is Nothing, Nothing, r.ToString)
         End Function
 
-        Public Function GetBinary(ByVal v As Object) As Byte()
+        Public Shared Function GetBinary(ByVal v As Object) As Byte()
             Return TryCast(Raw(v), Byte())
         End Function
 
-        Public Function GetInteger(ByVal v As Object) As Integer
+        Public Shared Function GetInteger(ByVal v As Object) As Integer
             Dim r = Raw(v)
             Return If(r Is Nothing, 0, CInt(r))
         End Function
 
-        Public Function GetLong(ByVal v As Object) As Long
+        Public Shared Function GetLong(ByVal v As Object) As Long
             Dim r = Raw(v)
             Return If(r Is Nothing, 0L, CLng(r))
         End Function
 
-        Public Function GetBoolean(ByVal v As Object) As Boolean
+        Public Shared Function GetBoolean(ByVal v As Object) As Boolean
             Dim r = Raw(v)
             Return r IsNot Nothing AndAlso CBool(r)
         End Function
 
-        Public Function GetDate(ByVal v As Object) As Date
+        Public Shared Function GetDate(ByVal v As Object) As Date
             Dim r = Raw(v)
             Return If(r Is Nothing, Date.MinValue, CDate(r))
         End Function
 
-        Public Function TagsArray(ByVal ParamArray tags() As MAPI33.Tags) As MAPI33.Tags()
+        Public Shared Function TagsArray(ByVal ParamArray tags() As MAPI33.Tags) As MAPI33.Tags()
             Return tags
         End Function
 
         ''' <summary>All rows of a table as values(row, column), in the table's columns.</summary>
-        Public Function GetTableRows(ByVal table As MAPI33.IMAPITable, ByVal sess As Session, ByVal Columns() As MAPI33.Tags) As MapiTypes.Value(,)
+        Public Shared Function GetTableRows(ByVal table As MAPI33.IMAPITable, ByVal sess As Session, ByVal Columns() As MAPI33.Tags) As MapiTypes.Value(,)
             If Columns IsNot Nothing Then ThrowErrorOnFail(table.SetColumns(Columns, 0), If(sess Is Nothing, Nothing, sess.CallResultsTracker))
             Dim rows As MapiTypes.Value(,) = Nothing
             ThrowErrorOnFail(table.QueryRows(Integer.MaxValue, 0, rows), If(sess Is Nothing, Nothing, sess.CallResultsTracker))
             Return rows
         End Function
 
-        Public Function GetTableRows(ByVal table As MAPI33.IMAPITable, ByVal sess As Session, ByVal Unicode As Boolean, ByVal Restriction As MapiRestrictions.Restriction) As MapiTypes.Value(,)
+        Public Shared Function GetTableRows(ByVal table As MAPI33.IMAPITable, ByVal sess As Session, ByVal Unicode As Boolean, ByVal Restriction As MapiRestrictions.Restriction) As MapiTypes.Value(,)
             If Restriction IsNot Nothing Then ThrowErrorOnFail(table.Restrict(Restriction, 0), If(sess Is Nothing, Nothing, sess.CallResultsTracker))
             Return GetTableRows(table, sess, CType(Nothing, MAPI33.Tags()))
         End Function
 
         ''' <summary>One column of a table as a list, read in batches.</summary>
-        Public Function GetListFromTable(Of T)(ByVal table As MAPI33.IMAPITable, ByVal Column As MAPI33.Tags, ByVal Restriction As MapiRestrictions.Restriction, ByVal BatchSize As Integer, ByVal sess As Session) As T()
+        Public Shared Function GetListFromTable(Of T)(ByVal table As MAPI33.IMAPITable, ByVal Column As MAPI33.Tags, ByVal Restriction As MapiRestrictions.Restriction, ByVal BatchSize As Integer, ByVal sess As Session) As T()
             If Restriction IsNot Nothing Then table.Restrict(Restriction, 0)
             table.SetColumns(New MAPI33.Tags() {Column}, 0)
             Dim result As New List(Of T)
@@ -144,7 +144,7 @@ Namespace Ellerix.CommonClasses.Exchange
 
         ''' <summary>A table as a DataTable: one column per tag, named by the tag in 8 hex digits,
         ''' holding the MAPI values.</summary>
-        Public Function GetTableAsDataTable(ByVal table As MAPI33.IMAPITable, ByVal Unicode As Boolean, ByVal Restriction As MapiRestrictions.Restriction, ByVal Columns() As MAPI33.Tags) As DataTable
+        Public Shared Function GetTableAsDataTable(ByVal table As MAPI33.IMAPITable, ByVal Unicode As Boolean, ByVal Restriction As MapiRestrictions.Restriction, ByVal Columns() As MAPI33.Tags) As DataTable
             If Restriction IsNot Nothing Then table.Restrict(Restriction, 0)
             If Columns IsNot Nothing Then table.SetColumns(Columns, 0)
             Dim cols() As MAPI33.Tags = Nothing
@@ -164,21 +164,21 @@ Namespace Ellerix.CommonClasses.Exchange
             Return dt
         End Function
 
-        Public Function GetTableAsDataTable(ByVal table As MAPI33.IMAPITable, ByVal Columns() As MAPI33.Tags) As DataTable
+        Public Shared Function GetTableAsDataTable(ByVal table As MAPI33.IMAPITable, ByVal Columns() As MAPI33.Tags) As DataTable
             Return GetTableAsDataTable(table, False, Nothing, Columns)
         End Function
 
         ''' <summary>The 6-byte global counter of a folder entry ID (bytes 38 to 43), as a number.</summary>
-        Public Function GetGlobalCounterFromFolderID(ByVal FolderID As MAPI33.ENTRYID) As Long
+        Public Shared Function GetGlobalCounterFromFolderID(ByVal FolderID As MAPI33.ENTRYID) As Long
             Return CounterAt(FolderID.ab, 38)
         End Function
 
         ''' <summary>The 6-byte global counter of the message in a message entry ID (bytes 62 to 67).</summary>
-        Public Function GetGlobalCounterFromMessageID(ByVal MessageID As MAPI33.ENTRYID) As Long
+        Public Shared Function GetGlobalCounterFromMessageID(ByVal MessageID As MAPI33.ENTRYID) As Long
             Return CounterAt(MessageID.ab, 62)
         End Function
 
-        Private Function CounterAt(ByVal b As Byte(), ByVal offset As Integer) As Long
+        Private Shared Function CounterAt(ByVal b As Byte(), ByVal offset As Integer) As Long
             Dim c As Long
             For i = 0 To 5
                 c = (c << 8) Or b(offset + i)
@@ -186,14 +186,14 @@ Namespace Ellerix.CommonClasses.Exchange
             Return c
         End Function
 
-        Public Function HexStringToBytes(ByVal hex As String) As Byte()
+        Public Shared Function HexStringToBytes(ByVal hex As String) As Byte()
             Return MAPI33.ENTRYID.Create(hex).ab
         End Function
 
-        Public Function EntryIDToBytes(ByVal eid As MAPI33.ENTRYID) As Byte()
+        Public Shared Function EntryIDToBytes(ByVal eid As MAPI33.ENTRYID) As Byte()
             Return If(eid Is Nothing, Nothing, eid.ab)
         End Function
 
-    End Module
+    End Class
 
 End Namespace

@@ -8,6 +8,9 @@ Namespace Ellerix.CommonClasses.Exchange
     ''' exceed Int32.MaxValue.
     ''' </summary>
     Public Enum BooleanTags As Long
+    ' The type parts of a boolean tag and of an error value, used as masks.
+    PT_Boolean = &HB
+    PT_Error = &HA
         PR_ADATP3_DEFAULT = 1038483467
         PR_ALTERNATE_RECIPIENT_ALLOWED = 131083
         PR_ASSOCIATED = 1739194379 '67AA000Bh

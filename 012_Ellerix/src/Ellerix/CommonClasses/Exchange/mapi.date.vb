@@ -7,6 +7,8 @@ Namespace Ellerix.CommonClasses.Exchange
     ''' Int32.MaxValue.
     ''' </summary>
     Public Enum DateTags As Long
+    ' The type part of a date tag (PT_SYSTIME), used as a mask.
+    PR_Date = &H40
         PR_ACTION_DATE = 276955200
         PR_ARRIVAL_TIME = 1717502016
         PR_BACKFILL_TIMEOUT = 1727004736

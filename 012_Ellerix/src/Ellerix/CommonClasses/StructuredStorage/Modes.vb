@@ -48,3 +48,30 @@ Namespace Ellerix.CommonClasses.StructuredStorage
     End Structure
 
 End Namespace
+
+Namespace Ellerix.CommonClasses.StructuredStorage
+
+    ''' <summary>The COM structured storage interface (a storage of a compound file), in its
+    ''' vtable order.</summary>
+    <Runtime.InteropServices.ComImport()>
+    <Runtime.InteropServices.Guid("0000000B-0000-0000-C000-000000000046")>
+    <Runtime.InteropServices.InterfaceType(Runtime.InteropServices.ComInterfaceType.InterfaceIsIUnknown)>
+    Public Interface IStorage
+        Sub CreateStream(<Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPWStr)> ByVal pwcsName As String, ByVal grfMode As Modes, ByVal reserved1 As Integer, ByVal reserved2 As Integer, ByRef ppstm As IStream)
+        Sub OpenStream(<Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPWStr)> ByVal pwcsName As String, ByVal reserved1 As IntPtr, ByVal grfMode As Modes, ByVal reserved2 As Integer, ByRef ppstm As IStream)
+        Sub CreateStorage(<Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPWStr)> ByVal pwcsName As String, ByVal grfMode As Modes, ByVal reserved1 As Integer, ByVal reserved2 As Integer, ByRef ppstg As IStorage)
+        Sub OpenStorage(<Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPWStr)> ByVal pwcsName As String, ByVal pstgPriority As IStorage, ByVal grfMode As Modes, ByVal snbExclude As IntPtr, ByVal reserved As Integer, ByRef ppstg As IStorage)
+        Sub CopyTo(ByVal ciidExclude As Integer, ByVal rgiidExclude As Guid(), ByVal snbExclude As IntPtr, ByVal pstgDest As IStorage)
+        Sub MoveElementTo(<Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPWStr)> ByVal pwcsName As String, ByVal pstgDest As IStorage, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPWStr)> ByVal pwcsNewName As String, ByVal grfFlags As MoveFlags)
+        Sub Commit(ByVal grfCommitFlags As CommitFlags)
+        Sub Revert()
+        Sub EnumElements(ByVal reserved1 As Integer, ByVal reserved2 As IntPtr, ByVal reserved3 As Integer, ByRef ppenum As IEnumSTATSTG)
+        Sub DestroyElement(<Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPWStr)> ByVal pwcsName As String)
+        Sub RenameElement(<Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPWStr)> ByVal pwcsOldName As String, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPWStr)> ByVal pwcsNewName As String)
+        Sub SetElementTimes(<Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPWStr)> ByVal pwcsName As String, ByRef pctime As Runtime.InteropServices.ComTypes.FILETIME, ByRef patime As Runtime.InteropServices.ComTypes.FILETIME, ByRef pmtime As Runtime.InteropServices.ComTypes.FILETIME)
+        Sub SetClass(ByRef clsid As Guid)
+        Sub SetStateBits(ByVal grfStateBits As Integer, ByVal grfMask As Integer)
+        Sub Stat(ByRef pstatstg As StatStg, ByVal grfStatFlag As StatStg.Flags)
+    End Interface
+
+End Namespace
