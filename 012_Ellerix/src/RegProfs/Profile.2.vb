@@ -34,157 +34,157 @@ Public Class ProfileExchangeGlobalSection : Inherits ProfileSection
     ''' </summary>
     Public Property PR_STORE_PROVIDERS As Guid()
         Get
-            Return Me.Item(PROP_TAG.PR_STORE_PROVIDERS).AsRegistryGuidArray
+            Return Me.Prop(PROP_TAG.PR_STORE_PROVIDERS).AsRegistryGuidArray
         End Get
         Set(value As Guid())
             Dim bytes As New List(Of Byte)
 
-            For Each guid In value
+            For Each guid As Guid In value
                 bytes.AddRange(Utility.GuidToRegBytes(guid))
             Next
 
-            Me.Item(PROP_TAG.PR_STORE_PROVIDERS).Value = bytes.ToArray
+            Me.Prop(PROP_TAG.PR_STORE_PROVIDERS).Value = bytes.ToArray
         End Set
     End Property
 
     Public Property PR_AB_PROVIDERS As Guid()
         Get
-            Return Me.Item(PROP_TAG.PR_AB_PROVIDERS).AsRegistryGuidArray
+            Return Me.Prop(PROP_TAG.PR_AB_PROVIDERS).AsRegistryGuidArray
         End Get
         Set(value As Guid())
             Dim bytes As New List(Of Byte)
 
-            For Each guid In value
+            For Each guid As Guid In value
                 bytes.AddRange(Utility.GuidToRegBytes(guid))
             Next
 
-            Me.Item(PROP_TAG.PR_AB_PROVIDERS).Value = bytes.ToArray
+            Me.Prop(PROP_TAG.PR_AB_PROVIDERS).Value = bytes.ToArray
         End Set
     End Property
 
     Public Property PR_TRANSPORT_PROVIDERS As Guid()
         Get
-            Return Me.Item(PROP_TAG.PR_TRANSPORT_PROVIDERS).AsRegistryGuidArray
+            Return Me.Prop(PROP_TAG.PR_TRANSPORT_PROVIDERS).AsRegistryGuidArray
         End Get
         Set(value As Guid())
             Dim bytes As New List(Of Byte)
 
-            For Each guid In value
+            For Each guid As Guid In value
                 bytes.AddRange(Utility.GuidToRegBytes(guid))
             Next
 
-            Me.Item(PROP_TAG.PR_TRANSPORT_PROVIDERS).Value = bytes.ToArray
+            Me.Prop(PROP_TAG.PR_TRANSPORT_PROVIDERS).Value = bytes.ToArray
         End Set
     End Property
 
     Public Property PR_FILTERING_HOOKS As Guid()
         Get
-            Return Me.Item(PROP_TAG.PR_FILTERING_HOOKS).AsRegistryGuidArray
+            Return Me.Prop(PROP_TAG.PR_FILTERING_HOOKS).AsRegistryGuidArray
         End Get
         Set(value As Guid())
             Dim bytes As New List(Of Byte)
 
-            For Each guid In value
+            For Each guid As Guid In value
                 bytes.AddRange(Utility.GuidToRegBytes(guid))
             Next
 
-            Me.Item(PROP_TAG.PR_FILTERING_HOOKS).Value = bytes.ToArray
+            Me.Prop(PROP_TAG.PR_FILTERING_HOOKS).Value = bytes.ToArray
         End Set
     End Property
 
     Public Property PR_SERVICE_EXTRA_UIDS As Guid()
         Get
-            Return Me.Item(PROP_TAG.PR_SERVICE_EXTRA_UIDS).AsRegistryGuidArray
+            Return Me.Prop(PROP_TAG.PR_SERVICE_EXTRA_UIDS).AsRegistryGuidArray
         End Get
         Set(value As Guid())
             Dim bytes As New List(Of Byte)
 
-            For Each guid In value
+            For Each guid As Guid In value
                 bytes.AddRange(Utility.GuidToRegBytes(guid))
             Next
 
-            Me.Item(PROP_TAG.PR_SERVICE_EXTRA_UIDS).Value = bytes.ToArray
+            Me.Prop(PROP_TAG.PR_SERVICE_EXTRA_UIDS).Value = bytes.ToArray
         End Set
     End Property
 
     Public Property PR_IDENTITY_ENTRYID() As Byte()
         Get
-            Return Me.Item(PROP_TAG.PR_IDENTITY_ENTRYID).Value
+            Return Me.Prop(PROP_TAG.PR_IDENTITY_ENTRYID).Value
         End Get
         Set(value As Byte())
-            Me.Item(PROP_TAG.PR_IDENTITY_ENTRYID).Value = value
+            Me.Prop(PROP_TAG.PR_IDENTITY_ENTRYID).Value = value
         End Set
     End Property
 
     Public Property PR_PROFILE_VERSION() As Int32
         Get
-            Return Me.Item(PROP_TAG.PR_PROFILE_VERSION)
+            Return Me.Prop(PROP_TAG.PR_PROFILE_VERSION)
         End Get
         Set(value As Int32)
-            Me.Item(PROP_TAG.PR_PROFILE_VERSION).Value = value
+            Me.Prop(PROP_TAG.PR_PROFILE_VERSION).Value = value
         End Set
     End Property
 
     Public Property PR_PROFILE_CONFIG_FLAGS() As Int32
         Get
-            Return Me.Item(PROP_TAG.PR_PROFILE_CONFIG_FLAGS)
+            Return Me.Prop(PROP_TAG.PR_PROFILE_CONFIG_FLAGS)
         End Get
         Set(value As Int32)
-            Me.Item(PROP_TAG.PR_PROFILE_CONFIG_FLAGS).Value = value
+            Me.Prop(PROP_TAG.PR_PROFILE_CONFIG_FLAGS).Value = value
         End Set
     End Property
 
     Public Property PR_PROFILE_HOME_SERVER() As String
         Get
-            Return Me.Item(PROP_TAG.PR_PROFILE_HOME_SERVER)
+            Return Me.Prop(PROP_TAG.PR_PROFILE_HOME_SERVER)
         End Get
         Set(value As String)
-            Me.Item(PROP_TAG.PR_PROFILE_HOME_SERVER).Value = value
+            Me.Prop(PROP_TAG.PR_PROFILE_HOME_SERVER).Value = value
         End Set
     End Property
 
     Public Property PR_PROFILE_USER_SMTP_EMAIL_ADDRESS() As String
         Get
-            Return Me.Item(1715535903UI)
+            Return Me.Prop(1715535903UI)
         End Get
         Set(value As String)
-            Me.Item(1715535903UI).Value = value
+            Me.Prop(1715535903UI).Value = value
         End Set
     End Property
 
     Public Property PR_PROFILE_USER() As String
         Get
-            Return Me.Item(PROP_TAG.PR_PROFILE_USER)
+            Return Me.Prop(PROP_TAG.PR_PROFILE_USER)
         End Get
         Set(value As String)
-            Me.Item(PROP_TAG.PR_PROFILE_USER).Value = value
+            Me.Prop(PROP_TAG.PR_PROFILE_USER).Value = value
         End Set
     End Property
 
     Public Property PR_PROFILE_CONNECT_FLAGS() As Int32
         Get
-            Return Me.Item(PROP_TAG.PR_PROFILE_CONNECT_FLAGS)
+            Return Me.Prop(PROP_TAG.PR_PROFILE_CONNECT_FLAGS)
         End Get
         Set(value As Int32)
-            Me.Item(PROP_TAG.PR_PROFILE_CONNECT_FLAGS).Value = value
+            Me.Prop(PROP_TAG.PR_PROFILE_CONNECT_FLAGS).Value = value
         End Set
     End Property
 
     Public Property PR_PROFILE_TRANSPORT_FLAGS() As Int32
         Get
-            Return Me.Item(PROP_TAG.PR_PROFILE_TRANSPORT_FLAGS)
+            Return Me.Prop(PROP_TAG.PR_PROFILE_TRANSPORT_FLAGS)
         End Get
         Set(value As Int32)
-            Me.Item(PROP_TAG.PR_PROFILE_TRANSPORT_FLAGS).Value = value
+            Me.Prop(PROP_TAG.PR_PROFILE_TRANSPORT_FLAGS).Value = value
         End Set
     End Property
 
     Public Property ModernAuthUPN As String
         Get
-            Return Me.Item(ModernAuthUPNPropID)
+            Return Me.Prop(ModernAuthUPNPropID)
         End Get
         Set(value As String)
-            Me.Item(ModernAuthUPNPropID).Value = value
+            Me.Prop(ModernAuthUPNPropID).Value = value
         End Set
     End Property
 
@@ -205,7 +205,7 @@ Public Class ProfileExchangeGlobalSection : Inherits ProfileSection
     ''' </summary>
     Public Property ModernAuthObjectID As ModernAuthObjID
         Get
-            Dim foo = Me.Item(ModernAuthOIDPropID)
+            Dim foo = Me.Prop(ModernAuthOIDPropID)
             Dim bar As String = foo
             ' A missing or empty value gives a default structure whose fields are both Nothing.
             ' Writing that default back stores "_", which then reads as two empty strings rather
@@ -221,7 +221,7 @@ Public Class ProfileExchangeGlobalSection : Inherits ProfileSection
         Set(value As ModernAuthObjID)
             ' The separator is always written, even when Type is empty, so "abc" with Type "" is
             ' stored as "abc_".
-            Me.Item(ModernAuthOIDPropID).Value = value.ID & "_" & value.Type
+            Me.Prop(ModernAuthOIDPropID).Value = value.ID & "_" & value.Type
         End Set
     End Property
 
@@ -232,7 +232,7 @@ Public Class ProfileExchangeGlobalSection : Inherits ProfileSection
     ''' </summary>
     Public Property ExchangeMailboxGuid As Guid
         Get
-            Dim foo = Me.Item(ExchangeMailboxGuidPropID).Value
+            Dim foo = Me.Prop(ExchangeMailboxGuidPropID).Value
             If TypeOf foo Is Byte() AndAlso DirectCast(foo, Byte()).Length = 16 Then
                 Return New Guid(DirectCast(foo, Byte()))
             Else
@@ -240,97 +240,97 @@ Public Class ProfileExchangeGlobalSection : Inherits ProfileSection
             End If
         End Get
         Set(value As Guid)
-            Me.Item(ExchangeMailboxGuidPropID).Value = value.ToByteArray
+            Me.Prop(ExchangeMailboxGuidPropID).Value = value.ToByteArray
         End Set
     End Property
 
     Public Property PR_PROFILE_UI_STATE() As Int32
         Get
-            Return Me.Item(PROP_TAG.PR_PROFILE_UI_STATE)
+            Return Me.Prop(PROP_TAG.PR_PROFILE_UI_STATE)
         End Get
         Set(value As Int32)
-            Me.Item(PROP_TAG.PR_PROFILE_UI_STATE).Value = value
+            Me.Prop(PROP_TAG.PR_PROFILE_UI_STATE).Value = value
         End Set
     End Property
 
     Public Property PR_PROFILE_UNRESOLVED_NAME() As String
         Get
-            Return Me.Item(PROP_TAG.PR_PROFILE_UNRESOLVED_NAME)
+            Return Me.Prop(PROP_TAG.PR_PROFILE_UNRESOLVED_NAME)
         End Get
         Set(value As String)
-            Me.Item(1711734815UI).Value = value
+            Me.Prop(1711734815UI).Value = value
         End Set
     End Property
 
     Public Property PR_PROFILE_UNRESOLVED_SERVER() As String
         Get
-            Return Me.Item(PROP_TAG.PR_PROFILE_UNRESOLVED_SERVER)
+            Return Me.Prop(PROP_TAG.PR_PROFILE_UNRESOLVED_SERVER)
         End Get
         Set(value As String)
-            Me.Item(1711800351UI).Value = value
+            Me.Prop(1711800351UI).Value = value
         End Set
     End Property
 
     Public Property PR_PROFILE_OFFLINE_STORE_PATH() As String
         Get
-            Return Me.Item(PROP_TAG.PR_PROFILE_OFFLINE_STORE_PATH)
+            Return Me.Prop(PROP_TAG.PR_PROFILE_OFFLINE_STORE_PATH)
         End Get
         Set(value As String)
-            Me.Item(PROP_TAG.PR_PROFILE_OFFLINE_STORE_PATH + &H1).Value = value
+            Me.Prop(PROP_TAG.PR_PROFILE_OFFLINE_STORE_PATH + &H1).Value = value
         End Set
     End Property
 
     Public Property PR_PROFILE_OFFLINE_INFO() As Byte()
         Get
-            Return Me.Item(PROP_TAG.PR_PROFILE_OFFLINE_INFO)
+            Return Me.Prop(PROP_TAG.PR_PROFILE_OFFLINE_INFO)
         End Get
         Set(value As Byte())
-            Me.Item(PROP_TAG.PR_PROFILE_OFFLINE_INFO).Value = value
+            Me.Prop(PROP_TAG.PR_PROFILE_OFFLINE_INFO).Value = value
         End Set
     End Property
 
     Public Property PR_PROFILE_HOME_SERVER_DN() As String
         Get
-            Return Me.Item(PROP_TAG.PR_PROFILE_HOME_SERVER_DN)
+            Return Me.Prop(PROP_TAG.PR_PROFILE_HOME_SERVER_DN)
         End Get
         Set(value As String)
-            Me.Item(PROP_TAG.PR_PROFILE_HOME_SERVER_DN).Value = value
+            Me.Prop(PROP_TAG.PR_PROFILE_HOME_SERVER_DN).Value = value
         End Set
     End Property
 
     Public Property PR_PROFILE_HOME_SERVER_ADDRS() As String()
         Get
-            Return Me.Item(PROP_TAG.PR_PROFILE_HOME_SERVER_ADDRS).Value
+            Return Me.Prop(PROP_TAG.PR_PROFILE_HOME_SERVER_ADDRS).Value
         End Get
         Set(value As String())
-            Me.Item(PROP_TAG.PR_PROFILE_HOME_SERVER_ADDRS).Value = value
+            Me.Prop(PROP_TAG.PR_PROFILE_HOME_SERVER_ADDRS).Value = value
         End Set
     End Property
 
     Public Property PR_PROFILE_AUTH_PACKAGE() As Int32
         Get
-            Return Me.Item(PROP_TAG.PR_PROFILE_AUTH_PACKAGE)
+            Return Me.Prop(PROP_TAG.PR_PROFILE_AUTH_PACKAGE)
         End Get
         Set(value As Int32)
-            Me.Item(PROP_TAG.PR_PROFILE_AUTH_PACKAGE).Value = value
+            Me.Prop(PROP_TAG.PR_PROFILE_AUTH_PACKAGE).Value = value
         End Set
     End Property
 
     Public Property PR_ROH_PROXY_SERVER As String
         Get
-            Return Me.Item(1713504287)
+            Return Me.Prop(1713504287)
         End Get
         Set(value As String)
-            Me.Item(1713504287).Value = value
+            Me.Prop(1713504287).Value = value
         End Set
     End Property
 
     Public Property PR_ROH_FLAGS As Int32
         Get
-            Return Me.Item(1713569795)
+            Return Me.Prop(1713569795)
         End Get
         Set(value As Int32)
-            Me.Item(1713569795).Value = value
+            Me.Prop(1713569795).Value = value
         End Set
     End Property
 
@@ -348,10 +348,10 @@ Public Class ProfileExchangeGlobalSection : Inherits ProfileSection
 
     Public Property PR_ROH_PROXY_PRINCIPAL_NAME As String
         Get
-            Return Me.Item(1713700895)
+            Return Me.Prop(1713700895)
         End Get
         Set(value As String)
-            Me.Item(1713700895).Value = value
+            Me.Prop(1713700895).Value = value
         End Set
     End Property
 
@@ -370,28 +370,28 @@ Public Class ProfileExchangeGlobalSection : Inherits ProfileSection
 
     Public Property PR_PROFILE_RPC_PROXY_SERVER_AUTH_PACKAGE As Int32
         Get
-            Return Me.Item(1713831939)
+            Return Me.Prop(1713831939)
         End Get
         Set(value As Int32)
-            Me.Item(1713831939).Value = value
+            Me.Prop(1713831939).Value = value
         End Set
     End Property
 
     Public Property PR_PROFILE_SERVER_FULL_VERSION As Byte()
         Get
-            Return Me.Item(PR_PROFILE_SERVER_FULL_VERSION_PropID)
+            Return Me.Prop(PR_PROFILE_SERVER_FULL_VERSION_PropID)
         End Get
         Set(value As Byte())
-            Me.Item(PR_PROFILE_SERVER_FULL_VERSION_PropID).Value = value
+            Me.Prop(PR_PROFILE_SERVER_FULL_VERSION_PropID).Value = value
         End Set
     End Property
 
     Public Property PR_PROFILE_ADDR_INFO As Byte()
         Get
-            Return Me.Item(1720123650)
+            Return Me.Prop(1720123650)
         End Get
         Set(value As Byte())
-            Me.Item(1720123650).Value = value
+            Me.Prop(1720123650).Value = value
         End Set
     End Property
 
@@ -412,23 +412,23 @@ Public Class ProfileExchangeGlobalSection : Inherits ProfileSection
         ' on anything stored in the profile.
         If AutoDiscoverUtils.OutlookExe.Version.Major < 14 Then
 
-            If service.Profile.Item(uid) Then Return New ProfileExchangeGlobalSection(service, uid, False)
+            If service.Profile.SectionExists(uid) Then Return New ProfileExchangeGlobalSection(service, uid, False)
 
         Else
 
             ' From version 14 on, if the service carries this entry, the section id is taken from
             ' the service itself. Otherwise the fixed legacy global-section id is used, the same
             ' one used below version 14.
-            If service.Item(1024786690UI).Exists Then
+            If service.Prop(1024786690UI).Exists Then
 
-                uid = service.Item(0).Value
+                uid = service.Prop(0).Value
 
-                If (service.Profile.Item(uid)) Then
+                If (service.Profile.SectionExists(uid)) Then
                     Return New ProfileExchangeGlobalSection(service, uid, False)
                 End If
 
             Else
-                If service.Profile.Item(uid) Then Return New ProfileExchangeGlobalSection(service, uid, False)
+                If service.Profile.SectionExists(uid) Then Return New ProfileExchangeGlobalSection(service, uid, False)
             End If
         End If
         Return Nothing
@@ -462,95 +462,95 @@ Public Class ProfileManifestSection : Inherits ProfileSection
     ''' </summary>
     Public Property PR_AB_PROVIDERS As Guid()
         Get
-            Return Me.Item(PROP_TAG.PR_AB_PROVIDERS).AsRegistryGuidArray
+            Return Me.Prop(PROP_TAG.PR_AB_PROVIDERS).AsRegistryGuidArray
         End Get
         Set(value As Guid())
             If value Is Nothing OrElse value.Length = 0 Then
-                Me.Item(PROP_TAG.PR_AB_PROVIDERS).Delete()
+                Me.Prop(PROP_TAG.PR_AB_PROVIDERS).Delete()
             Else
                 Dim bytes As New List(Of Byte)
 
-                For Each guid In value
+                For Each guid As Guid In value
                     bytes.AddRange(Utility.GuidToRegBytes(guid))
                 Next
 
-                Me.Item(PROP_TAG.PR_AB_PROVIDERS).Value = bytes.ToArray
+                Me.Prop(PROP_TAG.PR_AB_PROVIDERS).Value = bytes.ToArray
             End If
         End Set
     End Property
 
     Public Property PR_STORE_PROVIDERS As Guid()
         Get
-            Return Me.Item(PROP_TAG.PR_STORE_PROVIDERS).AsRegistryGuidArray
+            Return Me.Prop(PROP_TAG.PR_STORE_PROVIDERS).AsRegistryGuidArray
         End Get
         Set(value As Guid())
             If value Is Nothing OrElse value.Length = 0 Then
-                Me.Item(PROP_TAG.PR_STORE_PROVIDERS).Delete()
+                Me.Prop(PROP_TAG.PR_STORE_PROVIDERS).Delete()
             Else
                 Dim bytes As New List(Of Byte)
 
-                For Each guid In value
+                For Each guid As Guid In value
                     bytes.AddRange(Utility.GuidToRegBytes(guid))
                 Next
 
-                Me.Item(PROP_TAG.PR_STORE_PROVIDERS).Value = bytes.ToArray
+                Me.Prop(PROP_TAG.PR_STORE_PROVIDERS).Value = bytes.ToArray
             End If
         End Set
     End Property
 
     Public Property PR_TRANSPORT_PROVIDERS As Guid()
         Get
-            Return Me.Item(PROP_TAG.PR_TRANSPORT_PROVIDERS).AsRegistryGuidArray
+            Return Me.Prop(PROP_TAG.PR_TRANSPORT_PROVIDERS).AsRegistryGuidArray
         End Get
         Set(value As Guid())
             If value Is Nothing OrElse value.Length = 0 Then
-                Me.Item(PROP_TAG.PR_TRANSPORT_PROVIDERS).Delete()
+                Me.Prop(PROP_TAG.PR_TRANSPORT_PROVIDERS).Delete()
             Else
                 Dim bytes As New List(Of Byte)
 
-                For Each guid In value
+                For Each guid As Guid In value
                     bytes.AddRange(Utility.GuidToRegBytes(guid))
                 Next
 
-                Me.Item(PROP_TAG.PR_TRANSPORT_PROVIDERS).Value = bytes.ToArray
+                Me.Prop(PROP_TAG.PR_TRANSPORT_PROVIDERS).Value = bytes.ToArray
             End If
         End Set
     End Property
 
     Public Property PR_FILTERING_HOOKS As Guid()
         Get
-            Return Me.Item(PROP_TAG.PR_FILTERING_HOOKS).AsRegistryGuidArray
+            Return Me.Prop(PROP_TAG.PR_FILTERING_HOOKS).AsRegistryGuidArray
         End Get
         Set(value As Guid())
             If value Is Nothing OrElse value.Length = 0 Then
-                Me.Item(PROP_TAG.PR_FILTERING_HOOKS).Delete()
+                Me.Prop(PROP_TAG.PR_FILTERING_HOOKS).Delete()
             Else
                 Dim bytes As New List(Of Byte)
 
-                For Each guid In value
+                For Each guid As Guid In value
                     bytes.AddRange(Utility.GuidToRegBytes(guid))
                 Next
 
-                Me.Item(PROP_TAG.PR_FILTERING_HOOKS).Value = bytes.ToArray
+                Me.Prop(PROP_TAG.PR_FILTERING_HOOKS).Value = bytes.ToArray
             End If
         End Set
     End Property
 
     Public Property PR_SERVICE_EXTRA_UIDS As Guid()
         Get
-            Return Me.Item(PROP_TAG.PR_SERVICE_EXTRA_UIDS).AsRegistryGuidArray
+            Return Me.Prop(PROP_TAG.PR_SERVICE_EXTRA_UIDS).AsRegistryGuidArray
         End Get
         Set(value As Guid())
             If value Is Nothing OrElse value.Length = 0 Then
-                Me.Item(PROP_TAG.PR_SERVICE_EXTRA_UIDS).Delete()
+                Me.Prop(PROP_TAG.PR_SERVICE_EXTRA_UIDS).Delete()
             Else
                 Dim bytes As New List(Of Byte)
 
-                For Each guid In value
+                For Each guid As Guid In value
                     bytes.AddRange(Utility.GuidToRegBytes(guid))
                 Next
 
-                Me.Item(PROP_TAG.PR_SERVICE_EXTRA_UIDS).Value = bytes.ToArray
+                Me.Prop(PROP_TAG.PR_SERVICE_EXTRA_UIDS).Value = bytes.ToArray
             End If
         End Set
     End Property
@@ -561,19 +561,19 @@ Public Class ProfileManifestSection : Inherits ProfileSection
     ''' </summary>
     Public Property PR_SERVICES As Guid()
         Get
-            Return Me.Item(PROP_TAG.PR_SERVICES).AsRegistryGuidArray
+            Return Me.Prop(PROP_TAG.PR_SERVICES).AsRegistryGuidArray
         End Get
         Set(value As Guid())
             If value Is Nothing OrElse value.Length = 0 Then
-                Me.Item(PROP_TAG.PR_SERVICES).Delete()
+                Me.Prop(PROP_TAG.PR_SERVICES).Delete()
             Else
                 Dim bytes As New List(Of Byte)
 
-                For Each guid In value
+                For Each guid As Guid In value
                     bytes.AddRange(Utility.GuidToRegBytes(guid))
                 Next
 
-                Me.Item(PROP_TAG.PR_SERVICES).Value = bytes.ToArray
+                Me.Prop(PROP_TAG.PR_SERVICES).Value = bytes.ToArray
             End If
         End Set
     End Property
@@ -614,10 +614,10 @@ Public Class ProfileService : Inherits ProfileSection
 
     Public Property PR_SERVICE_ENTRY_NAME As String
         Get
-            Return Me.Item(PROP_TAG.PR_SERVICE_ENTRY_NAME)
+            Return Me.Prop(PROP_TAG.PR_SERVICE_ENTRY_NAME)
         End Get
         Set(value As String)
-            Me.Item(PROP_TAG.PR_SERVICE_ENTRY_NAME + &H1).Value = value
+            Me.Prop(PROP_TAG.PR_SERVICE_ENTRY_NAME + &H1).Value = value
         End Set
     End Property
 
@@ -627,134 +627,134 @@ Public Class ProfileService : Inherits ProfileSection
     ''' </summary>
     Public Property PR_AB_PROVIDERS As Guid()
         Get
-            If Me.Item(PROP_TAG.PR_AB_PROVIDERS).Exists Then
-                Return Me.Item(PROP_TAG.PR_AB_PROVIDERS).AsRegistryGuidArray
+            If Me.Prop(PROP_TAG.PR_AB_PROVIDERS).Exists Then
+                Return Me.Prop(PROP_TAG.PR_AB_PROVIDERS).AsRegistryGuidArray
             Else
                 Return {}
             End If
         End Get
         Set(value As Guid())
             If value Is Nothing OrElse value.Length = 0 Then
-                Me.Item(PROP_TAG.PR_AB_PROVIDERS).Delete()
+                Me.Prop(PROP_TAG.PR_AB_PROVIDERS).Delete()
             Else
                 Dim bytes As New List(Of Byte)
 
-                For Each guid In value
+                For Each guid As Guid In value
                     bytes.AddRange(Utility.GuidToRegBytes(guid))
                 Next
 
-                Me.Item(PROP_TAG.PR_AB_PROVIDERS).Value = bytes.ToArray
+                Me.Prop(PROP_TAG.PR_AB_PROVIDERS).Value = bytes.ToArray
             End If
         End Set
     End Property
 
     Public Property PR_STORE_PROVIDERS As Guid()
         Get
-            If Me.Item(PROP_TAG.PR_STORE_PROVIDERS).Exists Then
-                Return Me.Item(PROP_TAG.PR_STORE_PROVIDERS).AsRegistryGuidArray
+            If Me.Prop(PROP_TAG.PR_STORE_PROVIDERS).Exists Then
+                Return Me.Prop(PROP_TAG.PR_STORE_PROVIDERS).AsRegistryGuidArray
             Else
                 Return {}
             End If
         End Get
         Set(value As Guid())
             If value Is Nothing OrElse value.Length = 0 Then
-                Me.Item(PROP_TAG.PR_STORE_PROVIDERS).Delete()
+                Me.Prop(PROP_TAG.PR_STORE_PROVIDERS).Delete()
             Else
                 Dim bytes As New List(Of Byte)
 
-                For Each guid In value
+                For Each guid As Guid In value
                     bytes.AddRange(Utility.GuidToRegBytes(guid))
                 Next
 
-                Me.Item(PROP_TAG.PR_STORE_PROVIDERS).Value = bytes.ToArray
+                Me.Prop(PROP_TAG.PR_STORE_PROVIDERS).Value = bytes.ToArray
             End If
         End Set
     End Property
 
     Public Property PR_TRANSPORT_PROVIDERS As Guid()
         Get
-            If Me.Item(PROP_TAG.PR_TRANSPORT_PROVIDERS).Exists Then
-                Return Me.Item(PROP_TAG.PR_TRANSPORT_PROVIDERS).AsRegistryGuidArray
+            If Me.Prop(PROP_TAG.PR_TRANSPORT_PROVIDERS).Exists Then
+                Return Me.Prop(PROP_TAG.PR_TRANSPORT_PROVIDERS).AsRegistryGuidArray
             Else
                 Return {}
             End If
         End Get
         Set(value As Guid())
             If value Is Nothing OrElse value.Length = 0 Then
-                Me.Item(PROP_TAG.PR_TRANSPORT_PROVIDERS).Delete()
+                Me.Prop(PROP_TAG.PR_TRANSPORT_PROVIDERS).Delete()
             Else
                 Dim bytes As New List(Of Byte)
 
-                For Each guid In value
+                For Each guid As Guid In value
                     bytes.AddRange(Utility.GuidToRegBytes(guid))
                 Next
 
-                Me.Item(PROP_TAG.PR_TRANSPORT_PROVIDERS).Value = bytes.ToArray
+                Me.Prop(PROP_TAG.PR_TRANSPORT_PROVIDERS).Value = bytes.ToArray
             End If
         End Set
     End Property
 
     Public Property PR_FILTERING_HOOKS As Guid()
         Get
-            If Me.Item(PROP_TAG.PR_FILTERING_HOOKS).Exists Then
-                Return Me.Item(PROP_TAG.PR_FILTERING_HOOKS).AsRegistryGuidArray
+            If Me.Prop(PROP_TAG.PR_FILTERING_HOOKS).Exists Then
+                Return Me.Prop(PROP_TAG.PR_FILTERING_HOOKS).AsRegistryGuidArray
             Else
                 Return {}
             End If
         End Get
         Set(value As Guid())
             If value Is Nothing OrElse value.Length = 0 Then
-                Me.Item(PROP_TAG.PR_FILTERING_HOOKS).Delete()
+                Me.Prop(PROP_TAG.PR_FILTERING_HOOKS).Delete()
             Else
                 Dim bytes As New List(Of Byte)
 
-                For Each guid In value
+                For Each guid As Guid In value
                     bytes.AddRange(Utility.GuidToRegBytes(guid))
                 Next
 
-                Me.Item(PROP_TAG.PR_FILTERING_HOOKS).Value = bytes.ToArray
+                Me.Prop(PROP_TAG.PR_FILTERING_HOOKS).Value = bytes.ToArray
             End If
         End Set
     End Property
 
     Public Property PR_SERVICE_EXTRA_UIDS As Guid()
         Get
-            If Me.Item(PROP_TAG.PR_SERVICE_EXTRA_UIDS).Exists Then
-                Return Me.Item(PROP_TAG.PR_SERVICE_EXTRA_UIDS).AsRegistryGuidArray
+            If Me.Prop(PROP_TAG.PR_SERVICE_EXTRA_UIDS).Exists Then
+                Return Me.Prop(PROP_TAG.PR_SERVICE_EXTRA_UIDS).AsRegistryGuidArray
             Else
                 Return {}
             End If
         End Get
         Set(value As Guid())
             If value Is Nothing OrElse value.Length = 0 Then
-                Me.Item(PROP_TAG.PR_SERVICE_EXTRA_UIDS).Delete()
+                Me.Prop(PROP_TAG.PR_SERVICE_EXTRA_UIDS).Delete()
             Else
                 Dim bytes As New List(Of Byte)
 
-                For Each guid In value
+                For Each guid As Guid In value
                     bytes.AddRange(Utility.GuidToRegBytes(guid))
                 Next
 
-                Me.Item(PROP_TAG.PR_SERVICE_EXTRA_UIDS).Value = bytes.ToArray
+                Me.Prop(PROP_TAG.PR_SERVICE_EXTRA_UIDS).Value = bytes.ToArray
             End If
         End Set
     End Property
 
     Public Property PR_SERVICE_DLL_NAME As String
         Get
-            Return Me.Item(PROP_TAG.PR_SERVICE_DLL_NAME)
+            Return Me.Prop(PROP_TAG.PR_SERVICE_DLL_NAME)
         End Get
         Set(value As String)
-            Me.Item(PROP_TAG.PR_SERVICE_DLL_NAME + &H1).Value = value
+            Me.Prop(PROP_TAG.PR_SERVICE_DLL_NAME + &H1).Value = value
         End Set
     End Property
 
     Public Property PR_SERVICE_SUPPORT_FILES As String()
         Get
-            Return Me.Item(PROP_TAG.PR_SERVICE_SUPPORT_FILES).Value
+            Return Me.Prop(PROP_TAG.PR_SERVICE_SUPPORT_FILES).Value
         End Get
         Set(value As String())
-            Me.Item(PROP_TAG.PR_SERVICE_SUPPORT_FILES + &H1).Value = value
+            Me.Prop(PROP_TAG.PR_SERVICE_SUPPORT_FILES + &H1).Value = value
         End Set
     End Property
 #End Region

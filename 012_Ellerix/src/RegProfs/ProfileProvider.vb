@@ -141,7 +141,7 @@ Public Class ProfileProviders
                 _svc.Profile.ManifestSection.PR_TRANSPORT_PROVIDERS = tmp
         End Select
         ' Links the provider back to its service; the Guid is stored in registry byte form.
-        rtn.Item(PR_SERVICE_UID).Value = Utility.GuidToRegBytes(_svc.UID)
+        rtn.Prop(PR_SERVICE_UID).Value = Utility.GuidToRegBytes(_svc.UID)
         Return rtn
     End Function
     ''' <summary>
@@ -314,46 +314,46 @@ Public Class ProfileProvider
     Public Property PR_PROFILE_MAILBOX As String
         Get
             ' A missing mailbox reads as an empty string rather than failing the cast.
-            If Not Item(MAPI33.Tags.PR_PROFILE_MAILBOX).Exists Then
+            If Not Prop(MAPI33.Tags.PR_PROFILE_MAILBOX).Exists Then
                 Return ""
             Else
-                Return CType(Item(MAPI33.Tags.PR_PROFILE_MAILBOX), String)
+                Return CType(Prop(MAPI33.Tags.PR_PROFILE_MAILBOX), String)
             End If
         End Get
         Set(ByVal value As String)
-            Item(MAPI33.Tags.PR_PROFILE_MAILBOX).Value = value
+            Prop(MAPI33.Tags.PR_PROFILE_MAILBOX).Value = value
         End Set
     End Property
     Public Property PR_RESOURCE_TYPE As Integer
         Get
-            Return CType(Item(MAPI33.Tags.PR_RESOURCE_TYPE), Integer)
+            Return CType(Prop(MAPI33.Tags.PR_RESOURCE_TYPE), Integer)
         End Get
         Set(ByVal value As Integer)
-            Item(MAPI33.Tags.PR_RESOURCE_TYPE).Value = value
+            Prop(MAPI33.Tags.PR_RESOURCE_TYPE).Value = value
         End Set
     End Property
     Public Property x662A001F As String
         Get
-            Return CType(Item(&H662A001F), String)
+            Return CType(Prop(&H662A001F), String)
         End Get
         Set(ByVal value As String)
-            Item(&H662A001F).Value = value
+            Prop(&H662A001F).Value = value
         End Set
     End Property
     Public Property PR_PROVIDER_DISPLAY As String
         Get
-            Return CType(Item(PR_PROVIDER_DISPLAY_A), String)
+            Return CType(Prop(PR_PROVIDER_DISPLAY_A), String)
         End Get
         Set(ByVal value As String)
-            Item(PR_PROVIDER_DISPLAY_W).Value = value
+            Prop(PR_PROVIDER_DISPLAY_W).Value = value
         End Set
     End Property
     Public Property PR_PROVIDER_DLL_NAME As String
         Get
-            Return CType(Item(PR_PROVIDER_DLL_NAME_A), String)
+            Return CType(Prop(PR_PROVIDER_DLL_NAME_A), String)
         End Get
         Set(ByVal value As String)
-            Item(PR_PROVIDER_DLL_NAME_W).Value = value
+            Prop(PR_PROVIDER_DLL_NAME_W).Value = value
         End Set
     End Property
 End Class
