@@ -36,6 +36,10 @@ Namespace __MAPI33__INTERNALS__
             Return [Error].Success
         End Function
 
+        ''' <summary>Called after SetProps and DeleteProps; profile sections save at once.</summary>
+        Friend Overridable Sub Changed()
+        End Sub
+
         Private Shared Function Missing(ByVal tag As UInteger) As Value
             Return New MapiTypes.MapiError(CType((tag And &HFFFF0000UI) Or &HAUI, Tags), [Error].NotFound)
         End Function
@@ -87,6 +91,7 @@ Namespace __MAPI33__INTERNALS__
                 End If
                 Props(tag) = v
             Next
+            Changed()
             Return [Error].Success
         End Function
 
@@ -98,6 +103,7 @@ Namespace __MAPI33__INTERNALS__
                 Dim v = Lookup(CUInt(t))
                 If v IsNot Nothing Then Props.Remove(CUInt(v.PropTag)) : found = True
             Next
+            Changed()
             Return If(found OrElse tags.Length <> 1, [Error].Success, [Error].NotFound)
         End Function
 
@@ -587,8 +593,10 @@ Namespace __MAPI33__INTERNALS__
                 Dim globalUid = Raw(svc.Props, Profiles.PR_EMSMDB_SECTION_UID)
                 Dim globalSec = If(globalUid Is Nothing, Nothing, Profiles.LoadSection(ProfileName, New Guid(DirectCast(globalUid, Byte()))))
                 If globalSec Is Nothing Then Continue For
+                ' The mailbox DN (PR_PROFILE_USER) and home server (PR_PROFILE_HOME_SERVER), in
+                ' either string width.
                 Dim dn = CStr(If(Raw(globalSec.Props, &H6603001EUI), Raw(globalSec.Props, &H6603001FUI)))
-                Dim server = CStr(If(Raw(globalSec.Props, &H6604001EUI), If(Raw(globalSec.Props, &H6604001FUI), "")))
+                Dim server = CStr(If(Raw(globalSec.Props, &H6602001EUI), If(Raw(globalSec.Props, &H6602001FUI), "")))
                 If String.IsNullOrEmpty(dn) Then Continue For
                 For Each prov In Profiles.Providers(ProfileName, svcUid)
                     Dim ptype = CInt(If(Raw(prov.Props, Profiles.PR_PROFILE_TYPE), 0))
@@ -894,6 +902,10 @@ Namespace __MAPI33__INTERNALS__
             Profiles.SaveSection(ProfileName, Uid, Rec)
             Return [Error].Success
         End Function
+        ''' <summary>As in MAPI, a change to a profile section is kept at once.</summary>
+        Friend Overrides Sub Changed()
+            Persist()
+        End Sub
     End Class
 
     ''' <summary>An address-book entry, built from its entry ID (there is no directory behind it).</summary>

@@ -103,7 +103,7 @@ Namespace MAPI33.Storage
         Public Const PR_PROVIDER_UID As UInteger = &H300C0102UI
         Public Const PR_DISPLAY_NAME As UInteger = &H3001001EUI
         Public Const PR_RESOURCE_TYPE As UInteger = &H3E030003UI
-        Public Const PR_PROFILE_TYPE As UInteger = &H66010003UI
+        Public Const PR_PROFILE_TYPE As UInteger = &H660A0003UI
         Public Const PR_PROFILE_NAME As UInteger = &H3D12001EUI
         Public Const PR_EMSMDB_SECTION_UID As UInteger = &H3D150102UI
         Public Const PR_PROVIDER_DISPLAY As UInteger = &H3006001EUI
@@ -396,6 +396,8 @@ Namespace MAPI33.Storage
             SaveObject(root)
             Dim ipm = NewFolderRecord(root.Counter, If(IsPublic, "IPM_SUBTREE", "Top of Information Store"))
             SaveObject(ipm)
+            Dim nonIpm = NewFolderRecord(root.Counter, "NON_IPM_SUBTREE")
+            SaveObject(nonIpm)
             Put(StoreRecord.Props, PR_OBJECT_TYPE, 1)
             Put(StoreRecord.Props, PR_ENTRYID, StoreEntryID())
             Put(StoreRecord.Props, PR_STORE_ENTRYID, StoreEntryID())
@@ -404,6 +406,7 @@ Namespace MAPI33.Storage
             Put(StoreRecord.Props, &H340D0003UI, &H40000 Or &H3FFF)
             Put(StoreRecord.Props, PR_DISPLAY_NAME, If(IsPublic, "Public Folders", "Mailbox - " & MailboxDN.Substring(MailboxDN.LastIndexOf("="c) + 1)))
             Put(StoreRecord.Props, PR_IPM_SUBTREE_ENTRYID, FolderEntryID(ipm.Counter))
+            Put(StoreRecord.Props, &H66200102UI, FolderEntryID(nonIpm.Counter))
             Put(StoreRecord.Props, &H67070102UI, StoreGuid.ToByteArray)
             If Not IsPublic Then
                 Put(StoreRecord.Props, PR_MAILBOX_OWNER_ENTRYID, EntryIds.ABUSERPERMANENTENTRYID.Create(MailboxDN).ab)

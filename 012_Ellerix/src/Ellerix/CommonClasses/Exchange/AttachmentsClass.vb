@@ -162,8 +162,29 @@ Namespace Ellerix.CommonClasses.Exchange
 
         End Class
 
+		''' <summary>
+		''' Attaches a file (given by its path) to the message by value, under its file name; the
+		''' attachment is saved with the message. Returns the attachment number.
+		''' </summary>
 		Public Function Add(ByVal value As Object) As Int32 Implements IList.Add
-
+			Dim path As String = CStr(value)
+			Dim num As Int32
+			Dim attach As IAttachment = Nothing
+			Utility.ThrowErrorOnFail(thatMessage.thisMessage.CreateAttach(Nothing, 0, num, attach), "Failed to create the attachment.", Nothing)
+			Using attach
+				Dim props As New List(Of MapiTypes.Value)
+				props.Add(MapiTypes.Value.Create(CType(Int32Tags.PR_ATTACH_METHOD, Tags), 1))
+				props.Add(MapiTypes.Value.Create(CType(StringTags.PR_ATTACH_FILENAME_W, Tags), GetFileName(path)))
+				props.Add(MapiTypes.Value.Create(CType(StringTags.PR_ATTACH_LONG_FILENAME_W, Tags), GetFileName(path)))
+				props.Add(MapiTypes.Value.Create(CType(&H37010102L, Tags), File.ReadAllBytes(path)))
+				Utility.ThrowErrorOnFail(attach.SetProps(props.ToArray, Nothing), "Failed to set the attachment's properties.", Nothing)
+				Utility.ThrowErrorOnFail(attach.SaveChanges(0), "Failed to save the attachment.", Nothing)
+			End Using
+			Dim nums As New List(Of Int32)
+			If attachmentNums IsNot Nothing Then nums.AddRange(attachmentNums)
+			nums.Add(num)
+			attachmentNums = nums.ToArray
+			Return num
 		End Function
 
 		Public Function Contains(ByVal value As Object) As Boolean Implements IList.Contains

@@ -565,12 +565,16 @@ Partial Public Class Profile
                     If added Then
                         ' The new service's section is opened by UID and released in the Finally,
                         ' even if AddProperty throws.
+                        ' AddExchangeMailbox has ended the administration; the service section
+                        ' is opened through it again.
+                        BeginProfileAdministration()
                         Dim pbox = New ProfileServicesClass.ProfileServiceClass(Me, MSEMSUID)
                         Try
                             pbox.AddProperty(AutoDiscoverUrlOrServer, 524318)
                         Catch ex As Exception
                         Finally
                             pbox.Dispose()
+                            EndProfileAdministration()
                         End Try
                     End If
                 ElseIf OutlookAnywherePreferred Then
@@ -606,12 +610,16 @@ Partial Public Class Profile
                     Dim added = Me.AddExchangeMailbox(ExchangeServerDN, ServerDN, LegacyDN, MyRPCProxySettings, True, ,, MSEMSUID, OutlookAnywhereAuthModeEXCH.Equals("anonymous", StringComparison.OrdinalIgnoreCase), UseAdminPrivilege)
                     AddMailbox_Property_662A001F = ""
                     If added Then
+                        ' AddExchangeMailbox has ended the administration; the service section
+                        ' is opened through it again.
+                        BeginProfileAdministration()
                         Dim pbox = New ProfileServicesClass.ProfileServiceClass(Me, MSEMSUID)
                         Try
                             pbox.AddProperty(AutoDiscoverUrlOrServer, 524318)
                         Catch ex As Exception
                         Finally
                             pbox.Dispose()
+                            EndProfileAdministration()
                         End Try
                     End If
                 Else
@@ -619,12 +627,16 @@ Partial Public Class Profile
                     ' UseAdminPrivilege is not passed here, so the callee's default of True
                     ' applies whatever the caller asked for.
                     If Me.AddExchangeMailbox(ExchangeServerDN, ServerDN, LegacyDN,,,,, MSEMSUID, False) Then
+                        ' AddExchangeMailbox has ended the administration; the service section
+                        ' is opened through it again.
+                        BeginProfileAdministration()
                         Dim pbox = New ProfileServicesClass.ProfileServiceClass(Me, MSEMSUID)
                         Try
                             pbox.AddProperty(AutoDiscoverUrlOrServer, 524318)
                         Catch ex As Exception
                         Finally
                             pbox.Dispose()
+                            EndProfileAdministration()
                         End Try
                     End If
                 End If

@@ -697,9 +697,10 @@ Namespace Ellerix.CommonClasses.Exchange
         Dim iProp As IMAPIProp
         ''' <summary>
         ''' Only the first call creates iProp. Later calls keep it, even for a different PropObject.
+        ''' An object with no native COM object behind it (NATIVEOBJECT zero) gets no iProp.
         ''' </summary>
         Private Sub GetIProp(ByVal PropObject As __MAPI33__INTERNALS__.MAPIProp)
-            If iProp Is Nothing Then
+            If iProp Is Nothing AndAlso PropObject.NATIVEOBJECT <> IntPtr.Zero Then
                 Dim p As IntPtr = PropObject.NATIVEOBJECT
                 iProp = DirectCast(System.Runtime.InteropServices.Marshal.GetTypedObjectForIUnknown(p, GetType(IMAPIProp)), IMAPIProp)
                 System.Runtime.InteropServices.Marshal.Release(p)

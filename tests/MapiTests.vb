@@ -1,0 +1,73 @@
+Imports System.IO
+Imports Ellerix.CommonClasses.Exchange
+Imports Xunit
+
+' The 012 MAPI library's example, run against the MAPI33 stand-in (a message store kept in files
+' under a temporary folder).
+Public Class MapiTests
+    Private Shared ReadOnly DataFolder As String = Path.Combine(Path.GetTempPath, "mapi-tests-" & Guid.NewGuid.ToString("N"))
+
+    Private Const AnnDN As String = "/o=Contoso/ou=Exchange Administrative Group/cn=Recipients/cn=ann"
+    Private Const BobDN As String = "/o=Contoso/ou=Exchange Administrative Group/cn=Recipients/cn=bob"
+    Private Const ServerDN As String = "/o=Contoso/ou=Exchange Administrative Group/cn=Configuration/cn=Servers/cn=MBX1"
+
+    ' An Autodiscover answer for a mailbox on an Exchange server reached over RPC.
+    Private Const AnnAutodiscover As String =
+        "<Autodiscover xmlns=""http://schemas.microsoft.com/exchange/autodiscover/responseschema/2006"">" &
+        "<Response xmlns=""http://schemas.microsoft.com/exchange/autodiscover/outlook/responseschema/2006a"">" &
+        "<User><DisplayName>Ann</DisplayName><LegacyDN>" & AnnDN & "</LegacyDN>" &
+        "<AutoDiscoverSMTPAddress>ann@contoso.test</AutoDiscoverSMTPAddress></User>" &
+        "<Account><AccountType>email</AccountType><Action>settings</Action>" &
+        "<Protocol><Type>EXCH</Type><Server>mbx1.contoso.test</Server><ServerDN>" & ServerDN & "</ServerDN></Protocol>" &
+        "</Account></Response></Autodiscover>"
+
+    Public Sub New()
+        Environment.SetEnvironmentVariable("MAPI33_DATA", DataFolder)
+    End Sub
+
+    ''' <summary>A new profile with Ann's mailbox, logged on, and its default store.</summary>
+    Private Shared Function OpenAnnsStore(ByRef session As Session) As StoresClass.StoreClass
+        Dim profile As New Profile("Ann " & Guid.NewGuid.ToString("N"))
+        Assert.True(profile.Create().Success)
+        Assert.True(profile.AddExchangeMailboxFromADXml("ann@contoso.test", AnnAutodiscover, "autodiscover.contoso.test"))
+        session = profile.GetSession()
+        Dim stores As New StoresClass(session)
+        Return stores(StoresClass.Stores.Default)
+    End Function
+
+    <Fact>
+    Public Sub ProfileSessionStoreFolderMessagesAndCopy()
+        Dim session As Session = Nothing
+        Using store = OpenAnnsStore(session)
+            Assert.Equal(AnnDN, store.MailboxDN)
+            Using projects = store.IPMSubtree.NewSubFolder("Projects", FolderClass.FolderTypes.Generic, "\", False),
+                  archive = store.IPMSubtree.NewSubFolder("Archive", FolderClass.FolderTypes.Generic, "\", False)
+                Dim file = Path.Combine(DataFolder, "figures.txt")
+                IO.File.WriteAllText(file, "Q3: 42")
+                Using msg = projects.NewMessage()
+                    msg(StringTags.PR_SUBJECT_W, "|") = "Quarterly figures"
+                    msg(Int32Tags.PR_IMPORTANCE, 0) = 2
+                    msg.Recipients.Add(MAPI33.EntryIds.ABUSERPERMANENTENTRYID.Create(BobDN))
+                    msg.Attachments.Add(file)
+                    Assert.True(msg.SaveChanges())
+                End Using
+
+                Dim saved = projects.MessageList()
+                Assert.Equal("Quarterly figures", saved.Values.Single)
+                Using back = store.MessageFromID(saved.Keys.Single)
+                    Assert.Equal(2, back(Int32Tags.PR_IMPORTANCE, 0))
+                    Assert.Equal("bob", back.Recipients.Cast(Of RecipientsClass.RecipientClass).Single()(StringTags.PR_DISPLAY_NAME_W).ToString)
+                    Dim attachment = back.Attachments.Cast(Of AttachmentsClass.AttachmentClass).Single
+                    Assert.Equal("figures.txt", attachment.FileName)
+                    Assert.Equal("Q3: 42", New StreamReader(attachment.AttachmentData).ReadToEnd)
+                    Dim copiedProps As MAPI33.MapiTypes.Value() = Nothing
+                    Assert.NotNull(back.CopyMessageUsingCopyTo(archive, False, copiedProps))
+                End Using
+                Assert.Equal("Quarterly figures", archive.MessageList().Values.Single)
+                Assert.Single(projects.MessageList())
+                Assert.Equal({"Archive", "Projects"}, store.IPMSubtree.SubFolderList(False, Nothing).Select(Function(f) f.DisplayName).Where(Function(n) n <> "Inbox").OrderBy(Function(n) n))
+            End Using
+        End Using
+        session.Dispose()
+    End Sub
+End Class
