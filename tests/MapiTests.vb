@@ -5,7 +5,8 @@ Imports Xunit
 ' The 012 MAPI library's example, run against the MAPI33 stand-in (a message store kept in files
 ' under a temporary folder).
 Public Class MapiTests
-    Private Shared ReadOnly DataFolder As String = Path.Combine(Path.GetTempPath, "mapi-tests-" & Guid.NewGuid.ToString("N"))
+    ' Each test gets its own store and profile folder (xunit makes an instance per test).
+    Private ReadOnly DataFolder As String = Path.Combine(Path.GetTempPath, "mapi-tests-" & Guid.NewGuid.ToString("N"))
 
     Private Const AnnDN As String = "/o=Contoso/ou=Exchange Administrative Group/cn=Recipients/cn=ann"
     Private Const BobDN As String = "/o=Contoso/ou=Exchange Administrative Group/cn=Recipients/cn=bob"
@@ -67,6 +68,38 @@ Public Class MapiTests
                 Assert.Single(projects.MessageList())
                 Assert.Equal({"Archive", "Projects"}, store.IPMSubtree.SubFolderList(False, Nothing).Select(Function(f) f.DisplayName).Where(Function(n) n <> "Inbox").OrderBy(Function(n) n))
             End Using
+        End Using
+        session.Dispose()
+    End Sub
+    <Fact>
+    Public Sub FolderAclEntryAndRule()
+        Dim session As Session = Nothing
+        Using store = OpenAnnsStore(session),
+              teamFolder = store.IPMSubtree.NewSubFolder("Shared", FolderClass.FolderTypes.Generic, "\", False)
+            Using acl As New ACLClass(teamFolder)
+                acl.AddACE(MAPI33.EntryIds.ABUSERPERMANENTENTRYID.Create(BobDN), ACLClass.ACEClass.AceRights.RightsNone, ACLClass.ACEClass.AceRoles.RoleReviewer)
+                acl.SaveChanges()
+            End Using
+            Using acl As New ACLClass(teamFolder)
+                Assert.Equal({BobDN}, acl.UserDNs)
+                Dim bob = acl.ACEs.Cast(Of ACLClass.ACEClass).Single(Function(a) a.UserDN = BobDN)
+                Assert.Equal(ACLClass.ACEClass.AceRoles.RoleReviewer, bob.Role)
+            End Using
+
+            Dim rules As New RulesTable(teamFolder)
+            Dim rule = rules.NewRule()
+            rule.PR_RULE_NAME = "Move reports"
+            rule.PR_RULE_SEQUENCE = 10
+            rule.PR_RULE_STATE = 1
+            rule.PR_RULE_LEVEL = 0
+            rule.PR_RULE_USER_FLAGS = 0
+            rule.PR_RULE_PROVIDER = "RuleOrganizer"
+            rule.PR_RULE_CONDITION = New MAPI33.MapiRestrictions.Content(MAPI33.MapiRestrictions.Content.TYPES.SUBSTRING, MAPI33.Tags.PR_SUBJECT_W, MAPI33.MapiTypes.Value.Create(MAPI33.Tags.PR_SUBJECT_W, "report"))
+            rule.PR_RULE_ACTIONS = New MAPI33.MapiRuleActions.Actions(New MAPI33.MapiRuleActions.Action(1, teamFolder.EntryID.ab))
+            teamFolder.Rules = rules
+            Dim reread = New RulesTable(teamFolder).rows.Cast(Of RulesTable.RuleItemClass).Single
+            Assert.Equal("Move reports", reread.PR_RULE_NAME)
+            Assert.Equal(10, reread.PR_RULE_SEQUENCE)
         End Using
         session.Dispose()
     End Sub

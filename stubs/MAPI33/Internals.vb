@@ -965,8 +965,11 @@ Namespace __MAPI33__INTERNALS__
             Return d
         End Function
 
+        Private Shared ReadOnly AclColumns As Tags() = {CType(PR_MEMBER_ID, Tags), CType(PR_MEMBER_ENTRYID, Tags), CType(PR_MEMBER_RIGHTS, Tags), CType(PR_MEMBER_NAME, Tags)}
+        Private Shared ReadOnly RuleColumns As Tags() = {Tags.PR_RULE_ID, Tags.PR_RULE_SEQUENCE, Tags.PR_RULE_STATE, Tags.PR_RULE_USER_FLAGS, Tags.PR_RULE_CONDITION, Tags.PR_RULE_ACTIONS, Tags.PR_RULE_PROVIDER, Tags.PR_RULE_NAME, Tags.PR_RULE_LEVEL, Tags.PR_RULE_PROVIDER_DATA}
+
         Public Function GetTable(ByRef table As IMAPITable) As [Error]
-            table = New IMAPITable(Rows, Nothing)
+            table = New IMAPITable(Rows, If(IsAcl, AclColumns, RuleColumns))
             Return [Error].Success
         End Function
 

@@ -324,10 +324,15 @@ Namespace Ellerix.CommonClasses.Exchange
             End Get
         End Property
 
-        Public ReadOnly Property Rules(Optional ByVal UseRegex As Boolean = False, Optional ByVal OnlyRulesOfType() As String = Nothing) As RulesTable
+        ''' <summary>The folder's server-side rules; setting a rules table saves its rules on this
+        ''' folder (new ones added, known ones changed).</summary>
+        Public Property Rules(Optional ByVal UseRegex As Boolean = False, Optional ByVal OnlyRulesOfType() As String = Nothing) As RulesTable
             Get
                 Return New RulesTable(Me, OnlyRulesOfType, UseRegex)
             End Get
+            Set(ByVal value As RulesTable)
+                RulesTable.SaveRulesOnFolder(Me, value)
+            End Set
         End Property
 
         ''' <summary>Identifies this run of copies; the copy code stamps it on the messages it writes.</summary>

@@ -44,21 +44,25 @@ Public Class RulesTable
                             sc.AddAscending(MAPI33.Tags.PR_RULE_SEQUENCE)
                             objRuleTable.SortTable(sc.SortSet, 0)
                             Dim values As MAPI33.MapiTypes.Value(,) = Utility.GetTableRows(objRuleTable, Folder.thatStore.Session, False, Nothing)
+                            ' The columns are the table's own, so a folder without rules still
+                            ' gets them (there is no first row to read them from).
+                            Dim ruleColumns() As MAPI33.Tags = Nothing
+                            objRuleTable.QueryColumns(0, ruleColumns)
                             Dim uRow As Integer = values.GetUpperBound(0)
-                            Dim uCol As Integer = values.GetUpperBound(1)
+                            Dim uCol As Integer = ruleColumns.Length - 1
                             For i As Integer = 0 To uCol
                                 ' Columns are named by the property tag in hex, and every lookup
                                 ' in this file builds names the same way, so this format must not
                                 ' change. A tag that appears twice gets "-" plus the last column
                                 ' index appended, to keep names unique.
-                                If Me.Columns.Contains(CType(values(0, i).PropTag, MAPI33.Tags).ToString("X")) Then
-                                    With Me.Columns.Add(CType(values(0, i).PropTag, MAPI33.Tags).ToString("X") & "-" & uCol, GetType(Object))
-                                        .Caption = System.Enum.GetName(GetType(MAPI33.Tags), values(0, i).PropTag)
+                                If Me.Columns.Contains(CType(ruleColumns(i), MAPI33.Tags).ToString("X")) Then
+                                    With Me.Columns.Add(CType(ruleColumns(i), MAPI33.Tags).ToString("X") & "-" & uCol, GetType(Object))
+                                        .Caption = System.Enum.GetName(GetType(MAPI33.Tags), ruleColumns(i))
                                         If .Caption = String.Empty Then .Caption = .ColumnName
                                     End With
                                 Else
-                                    With Me.Columns.Add(CUInt(values(0, i).PropTag).ToString("X"), GetType(Object))
-                                        .Caption = System.Enum.GetName(GetType(MAPI33.Tags), values(0, i).PropTag)
+                                    With Me.Columns.Add(CUInt(ruleColumns(i)).ToString("X"), GetType(Object))
+                                        .Caption = System.Enum.GetName(GetType(MAPI33.Tags), ruleColumns(i))
                                         If .Caption = String.Empty Then .Caption = .ColumnName
                                     End With
                                 End If
