@@ -103,4 +103,22 @@ Public Class MapiTests
         End Using
         session.Dispose()
     End Sub
+    <Fact>
+    Public Sub EntryIDsParseAndBuild()
+        ' A mailbox store entry ID built by MapiNET is read back by 012's own parser and by MapiNET.
+        Dim storeID As New MapiNET.EIDs.MailboxStoreEntryID(AnnDN, "MBX1")
+        Dim parsed As MapiEntryID = storeID.Bytes
+        Assert.Equal("MBX1", Assert.IsType(Of MailboxEntryID)(parsed).ServerShortName)
+        Assert.Equal(AnnDN, Assert.IsType(Of MapiNET.EIDs.MailboxStoreEntryID)(MapiNET.EIDs.EntryID.FromBytes(parsed.Bytes)).MailboxX500)
+
+        Dim bob = MapiNET.EIDs.AddressBookEntryID.Create(BobDN, MapiNET.Flags.AddrEntryDisplayType.MailUser)
+        Assert.Equal(BobDN, Assert.IsType(Of MapiNET.EIDs.AddressBookEntryID)(CType(bob.ToString, MapiNET.EIDs.EntryID)).X500)
+
+        Dim db = Guid.NewGuid.ToString("N")
+        Dim folder = Assert.IsType(Of MapiNET.EIDs.ExchangeFolderEntryID)(CType("00000000" & db & "0100" & db & "0000000012340000", MapiNET.EIDs.EntryID))
+        Assert.Equal(&H1234L, folder.FolderGlobalCounter)
+        Dim message = folder.CreateMessageID(New Guid(db), &H5678L)
+        Assert.Equal(&H5678L, message.MessageGlobalCounter)
+        Assert.Equal(&H1234L, message.FolderEntryID.FolderGlobalCounter)
+    End Sub
 End Class

@@ -59,8 +59,11 @@ Namespace MapiNET.EIDs
             Return CType(_bytes.Clone, Byte())
         End Function
 
+        ''' <summary>A copy of the same class with its own bytes.</summary>
         Public Function Clone() As EntryID
-            Return New EntryID(ToArray)
+            Dim copy = DirectCast(MemberwiseClone(), EntryID)
+            copy._bytes = ToArray()
+            Return copy
         End Function
 
         Public Overrides Function ToString() As String
@@ -112,7 +115,7 @@ Namespace MapiNET.EIDs
                 result = New MailboxStoreEntryID()
             ElseIf bytes.Length = 46 Then
                 result = New ExchangeFolderEntryID()
-            ElseIf bytes.Length = 70 Then
+            ElseIf bytes.Length = 70 OrElse bytes.Length = 68 Then
                 result = New ExchangeMessageEntryID()
             Else
                 Return plain
