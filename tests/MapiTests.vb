@@ -121,4 +121,30 @@ Public Class MapiTests
         Assert.Equal(&H5678L, message.MessageGlobalCounter)
         Assert.Equal(&H1234L, message.FolderEntryID.FolderGlobalCounter)
     End Sub
+    <Fact>
+    Public Sub RegistryProfileWithPstIsCopied()
+        Dim name = "Reg " & Guid.NewGuid.ToString("N")
+        Microsoft.Win32.Registry.CurrentUser.CreateSubKey(RegProfs.Profiles.ProfilesKeyPath & "\" & name).Close()
+        Dim pst = Path.Combine(DataFolder, "archive.pst")
+        Directory.CreateDirectory(DataFolder)
+        ' A personal folders file header: magic, CRC, client magic, then version 23 (Unicode).
+        IO.File.WriteAllBytes(pst, {&H21, &H42, &H44, &H4E, 0, 0, 0, 0, &H53, &H4D, 23, 0})
+        Dim original As New RegProfs.Profile(name)
+        original.CreateSection(RegProfs.Utility.ManifestGuid)
+        Dim service = original.AddPST(pst)
+
+        Dim copy = original.Copy(name & " copy")
+        Try
+            Dim copied = copy.Services.Cast(Of RegProfs.ProfileService).Single
+            Assert.Equal("MSUPST MS", copied.PR_SERVICE_NAME)
+            Assert.Equal(service.UID, copied.UID)
+            Assert.Equal({service.UID}, copy.ManifestSection.PR_SERVICES)
+            Assert.Equal(pst, CStr(copied.Providers.Cast(Of RegProfs.ProfileProvider).Single()(RegProfs.Utility.PR_PST_PATH_W)))
+            Assert.True(RegProfs.Profile.Exists(name & " copy"))
+        Finally
+            copy.Delete()
+            original.Delete()
+        End Try
+        Assert.False(RegProfs.Profile.Exists(name & " copy"))
+    End Sub
 End Class

@@ -170,9 +170,25 @@ Namespace RegProfs
             End Get
         End Property
 
+        ''' <summary>
+        ''' The stored value. As MAPI does for profile sections, a string property is also found
+        ''' under its other width (PT_STRING8 / PT_UNICODE); storedAs tells which one was read.
+        ''' </summary>
+        Private Function RawValue(ByRef storedAs As PropID) As Object
+            If _rk Is Nothing Then Return Nothing
+            Dim raw = _rk.GetValue(_id.ToString)
+            If raw Is Nothing AndAlso (_id.Type = PropID.PropType.PT_STRING8 OrElse _id.Type = PropID.PropType.PT_UNICODE) Then
+                Dim other As New PropID((_id.Tag And &HFFFF0000UI) Or If(_id.Type = PropID.PropType.PT_STRING8, &H1FUI, &H1EUI))
+                raw = _rk.GetValue(other.ToString)
+                If raw IsNot Nothing Then storedAs = other
+            End If
+            Return raw
+        End Function
+
         Public ReadOnly Property Exists As Boolean
             Get
-                Return _rk IsNot Nothing AndAlso _rk.GetValue(_id.ToString) IsNot Nothing
+                Dim storedAs As PropID = _id
+                Return RawValue(storedAs) IsNot Nothing
             End Get
         End Property
 
@@ -184,18 +200,19 @@ Namespace RegProfs
         End Property
 
         Public Function Delete() As Boolean
-            If Not Exists Then Return False
-            _rk.DeleteValue(_id.ToString, False)
+            Dim storedAs As PropID = _id
+            If RawValue(storedAs) Is Nothing Then Return False
+            _rk.DeleteValue(storedAs.ToString, False)
             Return True
         End Function
 
         Public Property Value As Object
             Get
-                If _rk Is Nothing Then Return Nothing
-                Dim raw = _rk.GetValue(_id.ToString)
+                Dim storedAs As PropID = _id
+                Dim raw = RawValue(storedAs)
                 Dim b = TryCast(raw, Byte())
                 If b Is Nothing Then Return raw
-                Select Case _id.Type
+                Select Case storedAs.Type
                     Case PropID.PropType.PT_UNICODE : Return System.Text.Encoding.Unicode.GetString(b).TrimEnd(ChrW(0))
                     Case PropID.PropType.PT_STRING8 : Return System.Text.Encoding.Default.GetString(b).TrimEnd(ChrW(0))
                     Case PropID.PropType.PT_LONG : Return If(b.Length >= 4, BitConverter.ToInt32(b, 0), 0)
@@ -208,7 +225,11 @@ Namespace RegProfs
             End Get
             Set(ByVal value As Object)
                 Dim b As Byte()
-                If TypeOf value Is Byte() Then
+                If TypeOf value Is String() Then
+                    ' Multi-valued strings are kept as a list of strings.
+                    _rk.SetValue(_id.ToString, value, RegistryValueKind.MultiString)
+                    Return
+                ElseIf TypeOf value Is Byte() Then
                     b = DirectCast(value, Byte())
                 ElseIf TypeOf value Is String Then
                     Dim s = DirectCast(value, String) & ChrW(0)
