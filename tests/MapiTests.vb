@@ -147,4 +147,27 @@ Public Class MapiTests
         End Try
         Assert.False(RegProfs.Profile.Exists(name & " copy"))
     End Sub
+    <Fact>
+    Public Sub SyncDatabaseIsSetUp()
+        Directory.CreateDirectory(DataFolder)
+        Dim db As New Sync.Database(Path.Combine(DataFolder, "sync.db"))
+        Dim items As New Sync.TableDef("SyncItems")
+        Assert.True(items.Columns.AddPrimaryKey("SourceID", Sync.ColumnTypes.TEXT, Data.SqlClient.SortOrder.Ascending))
+        Assert.True(items.Columns.Add("TargetID", Sync.ColumnTypes.TEXT, True))
+        Assert.True(items.Columns.Add("Modified", Sync.ColumnTypes.INTEGER))
+        Assert.True(items.Indexes.Add("Target", True, True, items.Columns("TargetID")))
+        db.TableDefs.Add(items.Name, items)
+        db.SetupDB()
+        db.SetupDB()
+        Using cn = db.GetCN(True), cmd = cn.CreateCommand
+            cmd.CommandText = "select group_concat(name) from (select name from sqlite_master where name not like 'sqlite%' order by name)"
+            Assert.Equal("IX_SyncItems_Target,SyncItems", cmd.ExecuteScalar)
+            cmd.CommandText = "insert into SyncItems (SourceID, TargetID, Modified) values (@s, @t, 1)"
+            cmd.Parameters.AddWithValue("s", "A1")
+            cmd.Parameters.AddWithValue("t", "B1")
+            cmd.ExecuteNonQuery()
+            cmd.Parameters("s").Value = "A2"
+            Assert.Throws(Of Data.SQLite.SQLiteException)(Sub() cmd.ExecuteNonQuery())
+        End Using
+    End Sub
 End Class
