@@ -170,4 +170,31 @@ Public Class MapiTests
             Assert.Throws(Of Data.SQLite.SQLiteException)(Sub() cmd.ExecuteNonQuery())
         End Using
     End Sub
+    <Fact>
+    Public Sub TokenFromMapiRC()
+        ' MapiRC runs as the sign-in helper does: its port and caller ID in its environment.
+        Dim free As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        free.Start()
+        Dim port = CType(free.LocalEndpoint, Net.IPEndPoint).Port
+        free.Stop()
+        Dim start As New ProcessStartInfo(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "MapiRC")) With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        start.EnvironmentVariables("ListenPort") = port.ToString
+        start.EnvironmentVariables("MapiRCID") = Guid.NewGuid.ToString
+        Using rc = Process.Start(start)
+            Try
+                Assert.StartsWith("MapiRC listening", rc.StandardOutput.ReadLine)
+                Dim cache = TokenCache.CreateInstanceAndConnect()
+                Dim token = cache("ann@contoso.test")
+                Assert.Equal("ann@contoso.test", token.UPN)
+                Assert.StartsWith("FAKE-", token.AuthToken)
+                Assert.False(token.IsExpired)
+                Dim renewed = cache.RefreshToken(token.RefreshToken)
+                Assert.Equal(token.OID, renewed.OID)
+                Assert.NotEqual(token.AuthToken, renewed.AuthToken)
+                Assert.ThrowsAny(Of Exception)(Function() cache.RefreshToken(token.RefreshToken))
+            Finally
+                rc.Kill()
+            End Try
+        End Using
+    End Sub
 End Class

@@ -81,7 +81,7 @@ Public Class TokenCache
             ' again.
             If portNum <> 0 AndAlso Not String.IsNullOrEmpty(authID) Then
                 ' Create HttpClient instance
-                _tokenCache = New TokenCache(portNum, authID, "")
+                _tokenCache = New TokenCache(portNum, authID, ".")
                 Return _tokenCache
             Else
                 ' Couldn't read required environment variables

@@ -31,7 +31,7 @@ Namespace Ellerix.CommonClasses.Exchange
 
         Public Shared ReadOnly CallResultsTracker As New MapiCallResultsTracker
 
-        Public thisSession As MAPI33.IMAPISession
+        Friend thisSession As MAPI33.IMAPISession
         Friend ReadOnly _openStores As New List(Of String)
         Friend ReadOnly _connectedStores As New List(Of StoresClass.StoreClass)
         Friend ReadOnly _connectedStoresLocker As New Object
