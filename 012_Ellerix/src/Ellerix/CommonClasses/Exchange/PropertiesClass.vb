@@ -579,6 +579,23 @@ Namespace Ellerix.CommonClasses.Exchange
                     Return _arrayElementType
                 End Get
             End Property
+            ''' <summary>
+            ''' The plain value: the string, number, date, bytes or array the MAPI value holds;
+            ''' Nothing for a missing or error value. Setting it sets the property.
+            ''' </summary>
+            Public Property Value As Object
+                Get
+                    If _value Is Nothing OrElse TypeOf _value Is MapiTypes.MapiError OrElse TypeOf _value Is MapiTypes.MapiNull Then Return Nothing
+                    Return CObj(_value).Value
+                End Get
+                Set(ByVal value As Object)
+                    SetProperty(value)
+                End Set
+            End Property
+            ''' <summary>A string given where a property is expected: a Unicode string value.</summary>
+            Public Shared Widening Operator CType(ByVal value As String) As PropertyClass
+                Return New PropertyClass(New MapiTypes.MapiUnicode(CType(&H1FUI, MAPI33.Tags), value), Nothing)
+            End Operator
             Friend Sub SetMapiValue(ByVal Value As MapiTypes.Value)
                 _value = Value
             End Sub
@@ -680,9 +697,10 @@ Namespace Ellerix.CommonClasses.Exchange
         Dim iProp As IMAPIProp
         ''' <summary>
         ''' Only the first call creates iProp. Later calls keep it, even for a different PropObject.
+        ''' An object with no native COM object behind it (NATIVEOBJECT zero) gets no iProp.
         ''' </summary>
         Private Sub GetIProp(ByVal PropObject As __MAPI33__INTERNALS__.MAPIProp)
-            If iProp Is Nothing Then
+            If iProp Is Nothing AndAlso PropObject.NATIVEOBJECT <> IntPtr.Zero Then
                 Dim p As IntPtr = PropObject.NATIVEOBJECT
                 iProp = DirectCast(System.Runtime.InteropServices.Marshal.GetTypedObjectForIUnknown(p, GetType(IMAPIProp)), IMAPIProp)
                 System.Runtime.InteropServices.Marshal.Release(p)
@@ -1168,13 +1186,6 @@ Namespace Ellerix.CommonClasses.Exchange
             End Get
         End Property
 
-        ReadOnly Property Props(ByVal TagsToGet() As MAPI33.Tags) As List(Of MAPI33.MapiTypes.Value)
-            Get
-                Dim Tags As New List(Of UInt32)
-                Tags.AddRange(TagsToGet)
-                Return Props(Tags.ToArray)
-            End Get
-        End Property
         ReadOnly Property Props(ByVal TagsToGet() As UInt32) As List(Of MAPI33.MapiTypes.Value)
             Get
                 Dim resTags As New List(Of Tags)
@@ -1212,13 +1223,6 @@ Namespace Ellerix.CommonClasses.Exchange
 #End Region
 #Region "Added for MSDN code compatibility"
 
-        ReadOnly Property UnicodeProps(ByVal TagsToGet() As MAPI33.Tags) As List(Of MAPI33.MapiTypes.Value)
-            Get
-                Dim Tags As New List(Of UInt32)
-                Tags.AddRange(TagsToGet)
-                Return UnicodeProps(Tags.ToArray)
-            End Get
-        End Property
         ReadOnly Property UnicodeProps(ByVal TagsToGet() As UInt32) As List(Of MAPI33.MapiTypes.Value)
             Get
                 Dim resTags As New List(Of Tags)
