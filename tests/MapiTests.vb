@@ -1,0 +1,200 @@
+Imports System.IO
+Imports Ellerix.CommonClasses.Exchange
+Imports Xunit
+
+' The 012 MAPI library's example, run against the MAPI33 stand-in (a message store kept in files
+' under a temporary folder).
+Public Class MapiTests
+    ' Each test gets its own store and profile folder (xunit makes an instance per test).
+    Private ReadOnly DataFolder As String = Path.Combine(Path.GetTempPath, "mapi-tests-" & Guid.NewGuid.ToString("N"))
+
+    Private Const AnnDN As String = "/o=Contoso/ou=Exchange Administrative Group/cn=Recipients/cn=ann"
+    Private Const BobDN As String = "/o=Contoso/ou=Exchange Administrative Group/cn=Recipients/cn=bob"
+    Private Const ServerDN As String = "/o=Contoso/ou=Exchange Administrative Group/cn=Configuration/cn=Servers/cn=MBX1"
+
+    ' An Autodiscover answer for a mailbox on an Exchange server reached over RPC.
+    Private Const AnnAutodiscover As String =
+        "<Autodiscover xmlns=""http://schemas.microsoft.com/exchange/autodiscover/responseschema/2006"">" &
+        "<Response xmlns=""http://schemas.microsoft.com/exchange/autodiscover/outlook/responseschema/2006a"">" &
+        "<User><DisplayName>Ann</DisplayName><LegacyDN>" & AnnDN & "</LegacyDN>" &
+        "<AutoDiscoverSMTPAddress>ann@contoso.test</AutoDiscoverSMTPAddress></User>" &
+        "<Account><AccountType>email</AccountType><Action>settings</Action>" &
+        "<Protocol><Type>EXCH</Type><Server>mbx1.contoso.test</Server><ServerDN>" & ServerDN & "</ServerDN></Protocol>" &
+        "</Account></Response></Autodiscover>"
+
+    Public Sub New()
+        Environment.SetEnvironmentVariable("MAPI33_DATA", DataFolder)
+    End Sub
+
+    ''' <summary>A new profile with Ann's mailbox, logged on, and its default store.</summary>
+    Private Shared Function OpenAnnsStore(ByRef session As Session) As StoresClass.StoreClass
+        Dim profile As New Profile("Ann " & Guid.NewGuid.ToString("N"))
+        Assert.True(profile.Create().Success)
+        Assert.True(profile.AddExchangeMailboxFromADXml("ann@contoso.test", AnnAutodiscover, "autodiscover.contoso.test"))
+        session = profile.GetSession()
+        Dim stores As New StoresClass(session)
+        Return stores(StoresClass.Stores.Default)
+    End Function
+
+    <Fact>
+    Public Sub ProfileSessionStoreFolderMessagesAndCopy()
+        Dim session As Session = Nothing
+        Using store = OpenAnnsStore(session)
+            Assert.Equal(AnnDN, store.MailboxDN)
+            Using projects = store.IPMSubtree.NewSubFolder("Projects", FolderClass.FolderTypes.Generic, "\", False),
+                  archive = store.IPMSubtree.NewSubFolder("Archive", FolderClass.FolderTypes.Generic, "\", False)
+                Dim file = Path.Combine(DataFolder, "figures.txt")
+                IO.File.WriteAllText(file, "Q3: 42")
+                Using msg = projects.NewMessage()
+                    msg(StringTags.PR_SUBJECT_W, "|") = "Quarterly figures"
+                    msg(Int32Tags.PR_IMPORTANCE, 0) = 2
+                    msg.Recipients.Add(MAPI33.EntryIds.ABUSERPERMANENTENTRYID.Create(BobDN))
+                    msg.Attachments.Add(file)
+                    Assert.True(msg.SaveChanges())
+                End Using
+
+                Dim saved = projects.MessageList()
+                Assert.Equal("Quarterly figures", saved.Values.Single)
+                Using back = store.MessageFromID(saved.Keys.Single)
+                    Assert.Equal(2, back(Int32Tags.PR_IMPORTANCE, 0))
+                    Assert.Equal("bob", back.Recipients.Cast(Of RecipientsClass.RecipientClass).Single()(StringTags.PR_DISPLAY_NAME_W).ToString)
+                    Dim attachment = back.Attachments.Cast(Of AttachmentsClass.AttachmentClass).Single
+                    Assert.Equal("figures.txt", attachment.FileName)
+                    Assert.Equal("Q3: 42", New StreamReader(attachment.AttachmentData).ReadToEnd)
+                    Dim copiedProps As MAPI33.MapiTypes.Value() = Nothing
+                    Assert.NotNull(back.CopyMessageUsingCopyTo(archive, False, copiedProps))
+                End Using
+                Assert.Equal("Quarterly figures", archive.MessageList().Values.Single)
+                Assert.Single(projects.MessageList())
+                Assert.Equal({"Archive", "Projects"}, store.IPMSubtree.SubFolderList(False, Nothing).Select(Function(f) f.DisplayName).Where(Function(n) n <> "Inbox").OrderBy(Function(n) n))
+            End Using
+        End Using
+        session.Dispose()
+    End Sub
+    <Fact>
+    Public Sub FolderAclEntryAndRule()
+        Dim session As Session = Nothing
+        Using store = OpenAnnsStore(session),
+              teamFolder = store.IPMSubtree.NewSubFolder("Shared", FolderClass.FolderTypes.Generic, "\", False)
+            Using acl As New ACLClass(teamFolder)
+                acl.AddACE(MAPI33.EntryIds.ABUSERPERMANENTENTRYID.Create(BobDN), ACLClass.ACEClass.AceRights.RightsNone, ACLClass.ACEClass.AceRoles.RoleReviewer)
+                acl.SaveChanges()
+            End Using
+            Using acl As New ACLClass(teamFolder)
+                Assert.Equal({BobDN}, acl.UserDNs)
+                Dim bob = acl.ACEs.Cast(Of ACLClass.ACEClass).Single(Function(a) a.UserDN = BobDN)
+                Assert.Equal(ACLClass.ACEClass.AceRoles.RoleReviewer, bob.Role)
+            End Using
+
+            Dim rules As New RulesTable(teamFolder)
+            Dim rule = rules.NewRule()
+            rule.PR_RULE_NAME = "Move reports"
+            rule.PR_RULE_SEQUENCE = 10
+            rule.PR_RULE_STATE = 1
+            rule.PR_RULE_LEVEL = 0
+            rule.PR_RULE_USER_FLAGS = 0
+            rule.PR_RULE_PROVIDER = "RuleOrganizer"
+            rule.PR_RULE_CONDITION = New MAPI33.MapiRestrictions.Content(MAPI33.MapiRestrictions.Content.TYPES.SUBSTRING, MAPI33.Tags.PR_SUBJECT_W, MAPI33.MapiTypes.Value.Create(MAPI33.Tags.PR_SUBJECT_W, "report"))
+            rule.PR_RULE_ACTIONS = New MAPI33.MapiRuleActions.Actions(New MAPI33.MapiRuleActions.Action(1, teamFolder.EntryID.ab))
+            teamFolder.Rules = rules
+            Dim reread = New RulesTable(teamFolder).rows.Cast(Of RulesTable.RuleItemClass).Single
+            Assert.Equal("Move reports", reread.PR_RULE_NAME)
+            Assert.Equal(10, reread.PR_RULE_SEQUENCE)
+        End Using
+        session.Dispose()
+    End Sub
+    <Fact>
+    Public Sub EntryIDsParseAndBuild()
+        ' A mailbox store entry ID built by MapiNET is read back by 012's own parser and by MapiNET.
+        Dim storeID As New MapiNET.EIDs.MailboxStoreEntryID(AnnDN, "MBX1")
+        Dim parsed As MapiEntryID = storeID.Bytes
+        Assert.Equal("MBX1", Assert.IsType(Of MailboxEntryID)(parsed).ServerShortName)
+        Assert.Equal(AnnDN, Assert.IsType(Of MapiNET.EIDs.MailboxStoreEntryID)(MapiNET.EIDs.EntryID.FromBytes(parsed.Bytes)).MailboxX500)
+
+        Dim bob = MapiNET.EIDs.AddressBookEntryID.Create(BobDN, MapiNET.Flags.AddrEntryDisplayType.MailUser)
+        Assert.Equal(BobDN, Assert.IsType(Of MapiNET.EIDs.AddressBookEntryID)(CType(bob.ToString, MapiNET.EIDs.EntryID)).X500)
+
+        Dim db = Guid.NewGuid.ToString("N")
+        Dim folder = Assert.IsType(Of MapiNET.EIDs.ExchangeFolderEntryID)(CType("00000000" & db & "0100" & db & "0000000012340000", MapiNET.EIDs.EntryID))
+        Assert.Equal(&H1234L, folder.FolderGlobalCounter)
+        Dim message = folder.CreateMessageID(New Guid(db), &H5678L)
+        Assert.Equal(&H5678L, message.MessageGlobalCounter)
+        Assert.Equal(&H1234L, message.FolderEntryID.FolderGlobalCounter)
+    End Sub
+    <Fact>
+    Public Sub RegistryProfileWithPstIsCopied()
+        Dim name = "Reg " & Guid.NewGuid.ToString("N")
+        Microsoft.Win32.Registry.CurrentUser.CreateSubKey(RegProfs.Profiles.ProfilesKeyPath & "\" & name).Close()
+        Dim pst = Path.Combine(DataFolder, "archive.pst")
+        Directory.CreateDirectory(DataFolder)
+        ' A personal folders file header: magic, CRC, client magic, then version 23 (Unicode).
+        IO.File.WriteAllBytes(pst, {&H21, &H42, &H44, &H4E, 0, 0, 0, 0, &H53, &H4D, 23, 0})
+        Dim original As New RegProfs.Profile(name)
+        original.CreateSection(RegProfs.Utility.ManifestGuid)
+        Dim service = original.AddPST(pst)
+
+        Dim copy = original.Copy(name & " copy")
+        Try
+            Dim copied = copy.Services.Cast(Of RegProfs.ProfileService).Single
+            Assert.Equal("MSUPST MS", copied.PR_SERVICE_NAME)
+            Assert.Equal(service.UID, copied.UID)
+            Assert.Equal({service.UID}, copy.ManifestSection.PR_SERVICES)
+            Assert.Equal(pst, CStr(copied.Providers.Cast(Of RegProfs.ProfileProvider).Single()(RegProfs.Utility.PR_PST_PATH_W)))
+            Assert.True(RegProfs.Profile.Exists(name & " copy"))
+        Finally
+            copy.Delete()
+            original.Delete()
+        End Try
+        Assert.False(RegProfs.Profile.Exists(name & " copy"))
+    End Sub
+    <Fact>
+    Public Sub SyncDatabaseIsSetUp()
+        Directory.CreateDirectory(DataFolder)
+        Dim db As New Sync.Database(Path.Combine(DataFolder, "sync.db"))
+        Dim items As New Sync.TableDef("SyncItems")
+        Assert.True(items.Columns.AddPrimaryKey("SourceID", Sync.ColumnTypes.TEXT, Data.SqlClient.SortOrder.Ascending))
+        Assert.True(items.Columns.Add("TargetID", Sync.ColumnTypes.TEXT, True))
+        Assert.True(items.Columns.Add("Modified", Sync.ColumnTypes.INTEGER))
+        Assert.True(items.Indexes.Add("Target", True, True, items.Columns("TargetID")))
+        db.TableDefs.Add(items.Name, items)
+        db.SetupDB()
+        db.SetupDB()
+        Using cn = db.GetCN(True), cmd = cn.CreateCommand
+            cmd.CommandText = "select group_concat(name) from (select name from sqlite_master where name not like 'sqlite%' order by name)"
+            Assert.Equal("IX_SyncItems_Target,SyncItems", cmd.ExecuteScalar)
+            cmd.CommandText = "insert into SyncItems (SourceID, TargetID, Modified) values (@s, @t, 1)"
+            cmd.Parameters.AddWithValue("s", "A1")
+            cmd.Parameters.AddWithValue("t", "B1")
+            cmd.ExecuteNonQuery()
+            cmd.Parameters("s").Value = "A2"
+            Assert.Throws(Of Data.SQLite.SQLiteException)(Sub() cmd.ExecuteNonQuery())
+        End Using
+    End Sub
+    <Fact>
+    Public Sub TokenFromMapiRC()
+        ' MapiRC runs as the sign-in helper does: its port and caller ID in its environment.
+        Dim free As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        free.Start()
+        Dim port = CType(free.LocalEndpoint, Net.IPEndPoint).Port
+        free.Stop()
+        Dim start As New ProcessStartInfo(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "MapiRC")) With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        start.EnvironmentVariables("ListenPort") = port.ToString
+        start.EnvironmentVariables("MapiRCID") = Guid.NewGuid.ToString
+        Using rc = Process.Start(start)
+            Try
+                Assert.StartsWith("MapiRC listening", rc.StandardOutput.ReadLine)
+                Dim cache = TokenCache.CreateInstanceAndConnect()
+                Dim token = cache("ann@contoso.test")
+                Assert.Equal("ann@contoso.test", token.UPN)
+                Assert.StartsWith("FAKE-", token.AuthToken)
+                Assert.False(token.IsExpired)
+                Dim renewed = cache.RefreshToken(token.RefreshToken)
+                Assert.Equal(token.OID, renewed.OID)
+                Assert.NotEqual(token.AuthToken, renewed.AuthToken)
+                Assert.ThrowsAny(Of Exception)(Function() cache.RefreshToken(token.RefreshToken))
+            Finally
+                rc.Kill()
+            End Try
+        End Using
+    End Sub
+End Class
