@@ -329,7 +329,8 @@ Namespace System.Management.Automation
             If kind = "Mailbox" Then
                 values("IsMailboxEnabled") = True
                 values("Database") = DnValue(Value(e, "homeMDB"))
-                values("ExchangeGuid") = New Guid(CType(e.Properties("msExchMailboxGuid").Value, Byte()))
+                Dim mailboxGuid = TryCast(e.Properties("msExchMailboxGuid").Value, Byte())
+                values("ExchangeGuid") = If(mailboxGuid Is Nothing, Guid.Empty, New Guid(mailboxGuid))
             End If
             If kind = "MailUser" OrElse kind = "MailContact" Then values("ExternalEmailAddress") = Value(e, "targetAddress")
             Return PSObject.Deserialized(TypeRoot & kind, values)

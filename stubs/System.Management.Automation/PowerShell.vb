@@ -512,8 +512,8 @@ Namespace System.Management.Automation
     End Class
 
     ''' <summary>Scripts of the plain form the programs send: statements separated by ";" or new lines, each an
-    ''' optional "$name =" and a pipeline of commands with "-Name value" parameters; values are numbers, quoted
-    ''' or bare text and "$variable.Property" references.</summary>
+    ''' optional "$name =" and a pipeline of commands with "-Name value" or "-Name:value" parameters; values are
+    ''' numbers, quoted or bare text and "$variable.Property" references.</summary>
     Friend NotInheritable Class ScriptRunner
         Private ReadOnly _runspace As Runspace
         Private ReadOnly _streams As PSDataStreams
@@ -555,7 +555,12 @@ Namespace System.Management.Automation
             Dim parameters As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
             Dim i = 1
             While i < tokens.Count
-                If tokens(i).StartsWith("-") AndAlso tokens(i).Length > 1 AndAlso Not Char.IsDigit(tokens(i)(1)) Then
+                Dim colon = tokens(i).IndexOf(":"c)
+                If tokens(i).StartsWith("-") AndAlso colon > 1 AndAlso colon < tokens(i).Length - 1 AndAlso Not Char.IsDigit(tokens(i)(1)) Then
+                    ' -Name:value, one token
+                    parameters(tokens(i).Substring(1, colon - 1)) = ValueOf(tokens(i).Substring(colon + 1))
+                    i += 1
+                ElseIf tokens(i).StartsWith("-") AndAlso tokens(i).Length > 1 AndAlso Not Char.IsDigit(tokens(i)(1)) Then
                     Dim name = tokens(i).Substring(1).TrimEnd(":"c)
                     If i + 1 < tokens.Count AndAlso Not (tokens(i + 1).StartsWith("-") AndAlso tokens(i + 1).Length > 1 AndAlso Not Char.IsDigit(tokens(i + 1)(1))) Then
                         parameters(name) = ValueOf(tokens(i + 1))
@@ -579,7 +584,8 @@ Namespace System.Management.Automation
 
         Private Function ValueOf(token As String) As Object
             If token.StartsWith("$") Then Return Resolve(token)
-            If token.Length >= 2 AndAlso (token.StartsWith("""") OrElse token.StartsWith("'")) Then Return token.Substring(1, token.Length - 2)
+            If token.Length >= 2 AndAlso SingleQuotes.Contains(token(0)) Then Return RegularExpressions.Regex.Replace(token.Substring(1, token.Length - 2), "([" & SingleQuotes & "])[" & SingleQuotes & "]", "$1")
+            If token.Length >= 2 AndAlso token.StartsWith("""") Then Return token.Substring(1, token.Length - 2)
             Dim n As Long
             If Long.TryParse(token, NumberStyles.Integer, CultureInfo.InvariantCulture, n) Then Return If(n >= Integer.MinValue AndAlso n <= Integer.MaxValue, CObj(CInt(n)), CObj(n))
             Return token
@@ -605,6 +611,9 @@ Namespace System.Management.Automation
             Return v
         End Function
 
+        ''' <summary>The characters PowerShell reads as a single quote; one doubled inside a single-quoted string stands for itself.</summary>
+        Private Const SingleQuotes As String = "'‘’‚‛"
+
         ''' <summary>Splits outside quotes.</summary>
         Private Shared Function Split(text As String, separators As Char()) As List(Of String)
             Dim parts As New List(Of String)
@@ -612,9 +621,9 @@ Namespace System.Management.Automation
             Dim quote As Char = Nothing
             For Each c In text
                 If quote <> Nothing Then
-                    If c = quote Then quote = Nothing
+                    If c = quote OrElse (SingleQuotes.Contains(quote) AndAlso SingleQuotes.Contains(c)) Then quote = Nothing
                     sb.Append(c)
-                ElseIf c = """"c OrElse c = "'"c Then
+                ElseIf c = """"c OrElse SingleQuotes.Contains(c) Then
                     quote = c
                     sb.Append(c)
                 ElseIf separators.Contains(c) Then
