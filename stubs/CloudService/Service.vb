@@ -150,15 +150,20 @@ Module Service
         Return child.InnerText
     End Function
 
-    ''' <summary>The texts of the items of an array element (string[] on the wire).</summary>
+    ''' <summary>
+    ''' The items of a string array, sent either as one element holding an element per item or as
+    ''' one element per item.
+    ''' </summary>
     Private Function Values(ByVal parent As XmlElement, ByVal name As String) As String()
         Dim list As New List(Of String)
-        Dim child = ChildElement(parent, name)
-        If child IsNot Nothing Then
-            For Each item As XmlNode In child.ChildNodes
-                If item.NodeType = XmlNodeType.Element Then list.Add(item.InnerText)
+        For Each child As XmlNode In parent.ChildNodes
+            If child.NodeType <> XmlNodeType.Element OrElse child.LocalName <> name Then Continue For
+            Dim items = child.SelectNodes("*")
+            If items.Count = 0 AndAlso child.InnerText.Length > 0 Then list.Add(child.InnerText)
+            For Each item As XmlNode In items
+                list.Add(item.InnerText)
             Next
-        End If
+        Next
         Return list.ToArray
     End Function
 
