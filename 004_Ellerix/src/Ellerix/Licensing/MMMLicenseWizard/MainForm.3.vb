@@ -105,7 +105,7 @@ Namespace Ellerix.Licensing.MMMLicenseWizard
 
                                         If Me.licComponents.ComponentExists(CStr(compName(0))) Then
 
-                                            Dim clc As Components.ComponentLicense = Me.licComponents.Item(CStr(compName(0)))
+                                            Dim clc As Components.ComponentLicense = Me.licComponents(CStr(compName(0)))
                                             ' The flags are copied even when the suffix is not
                                             ' ADD, SUBTRACT or SET. Such a suffix leaves the count
                                             ' unchanged.
@@ -222,7 +222,7 @@ Namespace Ellerix.Licensing.MMMLicenseWizard
 
                             If Me.licComponents.ComponentExists(CStr(compName(0))) Then
 
-                                Dim clc As Components.ComponentLicense = Me.licComponents.Item(CStr(compName(0)))
+                                Dim clc As Components.ComponentLicense = Me.licComponents(CStr(compName(0)))
                                 clc.IsEval = nc.IsEval
                                 clc.IsUnlimited = nc.IsUnlimited
 

@@ -312,6 +312,7 @@ Partial Public Class MainForm
             Else
                 grpAdjustQuantity.Text = "Select Export Quantity"
                 cboComponentExport.Hide()
+                curLicCount = licComponents.GetVar("TS_KEYDATA_01")
                 txtAvailableQuantity.Text = curLicCount
                 If Integer.TryParse(curLicCount, scrollQuantity.Maximum) Then
                     scrollQuantity.LargeChange = CInt(scrollQuantity.Maximum * 0.1)

@@ -3,7 +3,7 @@ Option Strict On
 
 
 Imports PureComponents.EntrySet.Controls
-Imports Ellerix.Licensing.ЛИСЭНСЬ.Components
+Imports ЛИСЭНСЬ.Components
 Imports PureComponents.EntrySet
 
 Namespace Ellerix.Licensing.MMMLicenseWizard
@@ -26,7 +26,7 @@ Partial Public Class MainForm
     ''' This is created by a field initializer, which runs at the start of Sub New, so the store
     ''' already exists when the constructor body reads from it.
     ''' </summary>
-    Private licComponents As ЛИСЭНСЬ.Components = New Ellerix.Licensing.ЛИСЭНСЬ.Components
+    Private licComponents As ЛИСЭНСЬ.Components = New ЛИСЭНСЬ.Components
 
     Private curLicCount As String
     Private machineID As String
