@@ -105,21 +105,20 @@ Module Service
     Private Sub WriteMail(ByVal operation As XmlElement)
         Directory.CreateDirectory(MailFolder)
         Dim baseName As String = Path.Combine(MailFolder, Now.ToString("yyyyMMdd-HHmmss") & "-" & Guid.NewGuid.ToString("N").Substring(0, 8))
-        Dim mail As New StringBuilder
-        mail.AppendLine("To: " & String.Join(", ", Values(operation, "Tolist")))
-        mail.AppendLine("Cc: " & String.Join(", ", Values(operation, "CcList")))
-        mail.AppendLine("Bcc: " & String.Join(", ", Values(operation, "BccList")))
-        mail.AppendLine("Subject: " & If(Value(operation, "Subject"), Value(operation, "subject")))
-        mail.AppendLine("Content-Type: " & If(Value(operation, "IsHTML") = "true", "text/html", "text/plain") & "; charset=utf-8")
+        Dim headers As New List(Of String)
+        headers.Add("To: " & String.Join(", ", Values(operation, "Tolist")))
+        headers.Add("Cc: " & String.Join(", ", Values(operation, "CcList")))
+        headers.Add("Bcc: " & String.Join(", ", Values(operation, "BccList")))
+        headers.Add("Subject: " & If(Value(operation, "Subject"), Value(operation, "subject")))
+        headers.Add("Content-Type: " & If(Value(operation, "IsHTML") = "true", "text/html", "text/plain") & "; charset=utf-8")
         Dim attachment As String = Value(operation, "Attachment")
         If Not String.IsNullOrEmpty(attachment) Then
             Dim attachmentFile As String = baseName & "-" & Path.GetFileName(If(Value(operation, "AttachmentName"), "attachment"))
             File.WriteAllBytes(attachmentFile, Convert.FromBase64String(attachment))
-            mail.AppendLine("X-Attachment: " & Path.GetFileName(attachmentFile))
+            headers.Add("X-Attachment: " & Path.GetFileName(attachmentFile))
         End If
-        mail.AppendLine()
-        mail.Append(Value(operation, "Message"))
-        File.WriteAllText(baseName & ".eml", mail.ToString)
+        Dim mail As String = String.Join(vbCrLf, headers) & vbCrLf & vbCrLf & Value(operation, "Message")
+        File.WriteAllText(baseName & ".eml", mail)
     End Sub
 
     ''' <summary>The stored transfers, by file, whose address and password match.</summary>

@@ -107,7 +107,7 @@ Namespace Infragistics.Win.UltraWinEditors
 
         Public Property Appearance As Appearance
             Get
-                If _appearance Is Nothing Then Appearance = New Appearance
+                If _appearance Is Nothing Then Me.Appearance = New Appearance
                 Return _appearance
             End Get
             Set(ByVal value As Appearance)

@@ -216,6 +216,7 @@ Partial Public Class MainForm
                 Else
 
                     'Else do the old way. Just a zipped data files.
+                    sReader.Seek(0, SeekOrigin.Begin)
                     licenseData = New BinaryReader(sReader).ReadBytes(CType(sReader.Length, Integer))
 
                 End If
