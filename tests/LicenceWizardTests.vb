@@ -8,9 +8,15 @@ Imports Ellerix.Licensing.MMMLicenseWizard
 Imports Xunit
 
 ' The licence wizard's jobs, driven through MainForm's own handlers on an STA thread (under Xvfb),
-' against the licence server stand-in (which refuses) and the cloud service stand-in.
+' against the licence server stand-in (which refuses) and the cloud service stand-in. They run
+' alone: Windows Forms on Mono keeps some state for the whole process.
+<Collection("Licence wizard")>
 Public Class LicenceWizardTests
     Implements IClassFixture(Of LicenceWizardTests.CloudService)
+
+    <CollectionDefinition("Licence wizard", DisableParallelization:=True)>
+    Public Class Serial
+    End Class
 
     ''' <summary>Runs stubs/CloudService from the output folder for the tests of this class.</summary>
     Public Class CloudService
