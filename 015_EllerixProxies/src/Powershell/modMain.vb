@@ -1,5 +1,5 @@
 Imports Ellerix.CommonClasses
-Imports Ellerix.CommonClasses.MailSlots
+Imports Ellerix.Proxies.ЛИСЭНСЬ
 Imports System.Management.Automation.Runspaces
 Imports System.Management.Automation
 Imports System.IO
@@ -93,14 +93,13 @@ Module modMain
             End If
 
             _trayIconEvent = New ManualResetEvent(False)
-            If Environment.UserInteractive Then
-                ' If a user is logged into this system, show the proxy in the tray
-                Dim trayThread As New Threading.Thread(AddressOf StartTrayIcon)
-                trayThread.IsBackground = True
-                trayThread.Name = "TrayIconMessagePump"
-                trayThread.Start()
-                trayThread = Nothing
-            End If
+            ' The tray is always started: the wait below and every method call use it, so a
+            ' proxy without it would never open its mailslot.
+            Dim trayThread As New Threading.Thread(AddressOf StartTrayIcon)
+            trayThread.IsBackground = True
+            trayThread.Name = "TrayIconMessagePump"
+            trayThread.Start()
+            trayThread = Nothing
             Threading.Thread.Sleep(100)       ' Wait for the thread to start.  If it crashes, the main app will terminate too, if set to do so.
 
             If Not SetupMethodQueues() Then
@@ -372,7 +371,7 @@ Module modMain
                             Try
                                 Directory.CreateDirectory(CStr(mkvp.Value))
                             Catch ex As Exception
-                                ret = New [Return](GetType(System.Exception), HttpStatusCode.NotFound, method.MethodID, Guid.Empty, ex)
+                                ret = New [Return](GetType(System.Exception), HttpStatusCode.NotFound, method.MethodID, Guid.Empty, CType(ex, CoreType))
                             End Try
                         End If
 
@@ -452,6 +451,11 @@ Module modMain
 
         SyncLock _disconnectedCallers
             _disconnectedCallers.Add(method.CallerID)
+        End SyncLock
+
+        ' A caller that has disconnected no longer holds the proxy open.
+        SyncLock _callerPIDs
+            _callerPIDs.Remove(method.CallerID)
         End SyncLock
 
         ret = New [Return](GetType(String), HttpStatusCode.OK, method.MethodID, Guid.Empty, "Caller disconnect completed.")
@@ -549,7 +553,7 @@ Module modMain
                                 m.MethodParameters("cmdlets") = Nothing
                             End If
 
-                            sess.ConnectExchangePowershell(m.MethodParameters("exchangeserver"), m.MethodParameters("usessl"), m.MethodParameters("authtype"), m.MethodParameters("cmdlets"))
+                            sess.ConnectExchangePowershell(m.MethodParameters("exchangeserver"), m.MethodParameters("usessl"), m.MethodParameters("authtype"), CType(m.MethodParameters("cmdlets"), String()))
 
                             SyncLock _exchPS
                                 If Not _exchPS.ContainsKey(m.CallerID) Then
@@ -594,7 +598,7 @@ Module modMain
                                 m.MethodParameters("cmdlets") = Nothing
                             End If
 
-                            sess.ConnectOffice365Powershell(m.MethodParameters("exchangeserver"), m.MethodParameters("cmdlets"))
+                            sess.ConnectOffice365Powershell(m.MethodParameters("exchangeserver"), CType(m.MethodParameters("cmdlets"), String()))
 
                             SyncLock _exchPS
                                 If Not _exchPS.ContainsKey(m.CallerID) Then
@@ -686,7 +690,7 @@ Module modMain
                                 End If
                             Catch ex As Exception
                                 Trace.TraceError(ex.ToString())
-                                ret = New [Return](GetType(System.Exception), HttpStatusCode.InternalServerError, m.MethodID, m.SessionID, New System.Exception(ex.ToString()))
+                                ret = New [Return](GetType(System.Exception), HttpStatusCode.InternalServerError, m.MethodID, m.SessionID, CType(New System.Exception(ex.ToString()), CoreType))
                             End Try
                         End If
                     End SyncLock
@@ -839,14 +843,15 @@ Module modMain
 
             Trace.TraceError(ex.ToString)
 
+            ' Each exception travels itself, wrapped in a CoreType, as the callers read it back.
             Dim rex As System.Management.Automation.RemoteException = TryCast(ex, System.Management.Automation.RemoteException)
             Dim mex As MultipleErrorsException = TryCast(ex, MultipleErrorsException)
 
             If rex IsNot Nothing Then
                 If rex.ErrorRecord IsNot Nothing Then
-                    ret = New [Return](GetType(PowerShellException), HttpStatusCode.InternalServerError, m.MethodID, m.SessionID, New PowerShellException(ex.Message, rex.ErrorRecord.CategoryInfo.Activity, rex.ErrorRecord.CategoryInfo.Category.ToString(), rex.ErrorRecord.CategoryInfo.Reason, rex.ErrorRecord.CategoryInfo.TargetName, rex.ErrorRecord.CategoryInfo.TargetType))
+                    ret = New [Return](GetType(PowerShellException), HttpStatusCode.InternalServerError, m.MethodID, m.SessionID, CType(New PowerShellException(ex.Message, rex.ErrorRecord.CategoryInfo.Activity, rex.ErrorRecord.CategoryInfo.Category.ToString(), rex.ErrorRecord.CategoryInfo.Reason, rex.ErrorRecord.CategoryInfo.TargetName, rex.ErrorRecord.CategoryInfo.TargetType), CoreType))
                 Else
-                    ret = New [Return](GetType(System.Exception), HttpStatusCode.InternalServerError, m.MethodID, m.SessionID, New Exception(ex.Message))
+                    ret = New [Return](GetType(System.Exception), HttpStatusCode.InternalServerError, m.MethodID, m.SessionID, CType(New Exception(ex.Message), CoreType))
                 End If
             ElseIf mex IsNot Nothing Then
                 Dim mexs As New List(Of Exception)
@@ -868,9 +873,9 @@ Module modMain
 
                 Dim errs As New MultipleErrorsException(ex.Message, mexs)
 
-                ret = New [Return](GetType(MultipleErrorsException), HttpStatusCode.InternalServerError, m.MethodID, m.SessionID, errs)
+                ret = New [Return](GetType(MultipleErrorsException), HttpStatusCode.InternalServerError, m.MethodID, m.SessionID, CType(errs, CoreType))
             Else
-                ret = New [Return](GetType(System.Exception), HttpStatusCode.InternalServerError, m.MethodID, m.SessionID, New Exception(ex.Message))
+                ret = New [Return](GetType(System.Exception), HttpStatusCode.InternalServerError, m.MethodID, m.SessionID, CType(New Exception(ex.Message), CoreType))
             End If
         End Try
 
@@ -1228,7 +1233,7 @@ Module modMain
             ' Start the MSOL proxy process unless its inbound mailslot is already there
             Do Until MailSlotWriter.SlotExists(MSOLOutSlotName) OrElse _msolProcess IsNot Nothing
                 Dim msolProxyPath As String = String.Empty
-                msolProxyPath = Path.GetDirectoryName(Me.GetType().Assembly.Location) & "\MSOLProxy.exe"
+                msolProxyPath = Path.Combine(Path.GetDirectoryName(Me.GetType().Assembly.Location), "MSOLProxy.exe")
 
                 _msolProcess = Process.Start(msolProxyPath, "/msolInstanceID=" & SessionID.ToString())
                 _msolProcess.EnableRaisingEvents = True
@@ -1535,7 +1540,7 @@ Module modMain
                             Return New [Return](GetType(Boolean), HttpStatusCode.OK, m.MethodID, m.SessionID, True)
                         End If
 
-                        Return New [Return](GetType(System.Exception), HttpStatusCode.InternalServerError, m.MethodID, m.SessionID, ex)
+                        Return New [Return](GetType(System.Exception), HttpStatusCode.InternalServerError, m.MethodID, m.SessionID, CType(ex, CoreType))
                     End Try
 
                     If m.MethodType = Method.Methods.ShutdownProxy Then
