@@ -1,0 +1,134 @@
+Imports System.IO
+Imports System.Text.RegularExpressions
+Imports System.Threading
+Imports Ellerix.MSOL
+Imports Ellerix.Proxies.Powershell
+Imports Ellerix.Proxies.ЛИСЭНСЬ
+Imports Xunit
+
+<CollectionDefinition("Proxy", DisableParallelization:=True)>
+Public Class ProxyCollection
+End Class
+
+''' <summary>
+''' 006's PowershellProxyInstance as a program uses it: it starts the proxy exe in out/ (015), which
+''' runs the Exchange commands in the PowerShell stand-in and the MSOnline ones in MSOLProxy.exe.
+''' Each test disconnects at its end, so the tray's "Shutdown Proxy" may end the proxy at any time.
+''' </summary>
+<Collection("Proxy")>
+Public Class ProxyTests
+    Implements IClassFixture(Of ProxyTests.Tenant)
+
+    Private Const Admin As String = "Administrator@source.example"
+    Private Const AdminPassword As String = "Source#Pass1"
+
+    ''' <summary>The windows there were before the proxy started; its tray icon's window is not among them.</summary>
+    Private Shared _otherWindows As String()
+
+    ''' <summary>
+    ''' Points the MSOnline and directory stand-ins at copies of their files and Exchange Online at
+    ''' the directory's Exchange server; ends a proxy still running at the end through its tray menu.
+    ''' </summary>
+    Public Class Tenant
+        Implements IDisposable
+
+        Public Sub New()
+            _otherWindows = Windows(False)
+            For Each data As String() In {({"ELLERIX_MSOL", "msol.xml"}), ({"ELLERIX_DIRECTORY", "directory.xml"})}
+                Dim copy As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & "-" & data(1))
+                File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, data(1)), copy)
+                Environment.SetEnvironmentVariable(data(0), copy)
+            Next
+            Environment.SetEnvironmentVariable("EllerixO365Endpoint", "SRCEX1")
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            If MailSlotWriter.SlotExists("Powershell.Proxy.SlotIn.v1.0.0.0") Then ClickShutdownProxy()
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub RunsAnExchangeCmdletThroughTheProxy()
+        Dim proxy As New PowershellProxyInstance()
+        Try
+            Dim mailbox As Office365Mailbox = proxy.GetMailbox(Admin, AdminPassword, New Dictionary(Of String, String) From {{"Identity", "aadams"}})
+            Assert.Equal("Alice Adams", mailbox.DisplayName)
+
+            ' A failing cmdlet (not a script) is reported by its name and status only.
+            Dim failed As ProxyException = Assert.Throws(Of ProxyException)(Sub() proxy.GetMailbox(Admin, AdminPassword, New Dictionary(Of String, String) From {{"Identity", "nobody"}}))
+            Assert.Equal("Failed to call cmdlet 'get-Mailbox': [500] InternalServerError", failed.Message)
+        Finally
+            proxy.CloseDownProxy()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RunsAnMSOnlineCallThroughTheProxy()
+        Dim proxy As New PowershellProxyInstance()
+        Try
+            Dim user As MsolUser = proxy.GetMsolUser(Admin, AdminPassword, "jane.doe@target.example")
+            Assert.Equal("Jane Doe", user.DisplayName)
+            Assert.True(user.IsLicensed)
+            Assert.Equal({"SMTP:jane.doe@target.example", "smtp:jane.doe@ellerixdemo.onmicrosoft.com"}, user.ProxyAddresses)
+            Assert.Equal("ellerixdemo:ENTERPRISEPACK", user.Licenses.Single().AccountSkuId)
+            Assert.Equal("EXCHANGE_S_ENTERPRISE", user.Licenses.Single().ServiceStatus(0).serviceplan.ServiceName)
+        Finally
+            proxy.CloseDownProxy()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AFailingCommandComesBackAsPowerShellException()
+        Dim proxy As New PowershellProxyInstance()
+        Try
+            Dim failed As PowerShellException = Assert.Throws(Of PowerShellException)(Sub() proxy.GetMsolUser(Admin, AdminPassword, "nobody@target.example"))
+            Assert.Equal("nobody@target.example", failed.Target)
+        Finally
+            proxy.CloseDownProxy()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TrayShutdownEndsTheProxyOnceNoCallerIsLeft()
+        Dim proxy As New PowershellProxyInstance()
+        Dim exited As New ManualResetEvent(False)
+        AddHandler proxy.ProxyExited, Sub() exited.Set()
+
+        proxy.CloseDownProxy()
+        ClickShutdownProxy()
+
+        Assert.True(exited.WaitOne(30000), "The proxy did not end.")
+    End Sub
+
+    ''' <summary>
+    ''' Right-clicks the proxy's windows, newest first, until one opens a menu (the tray icon's),
+    ''' then clicks that menu's first item, "Shutdown Proxy".
+    ''' </summary>
+    Private Shared Sub ClickShutdownProxy()
+        Xdo("mousemove 300 300")
+        For Each window As String In Windows(False).Except(_otherWindows).Reverse()
+            Dim shown As String() = Windows(True)
+            Xdo("click --window " & window & " 3")
+            Thread.Sleep(500)
+            Dim menu As String = Windows(True).Except(shown).FirstOrDefault()
+            If menu IsNot Nothing Then
+                Dim position As Match = Regex.Match(Xdo("getwindowgeometry " & menu), "Position: (\d+),(\d+)")
+                Xdo("mousemove " & (CInt(position.Groups(1).Value) + 20) & " " & (CInt(position.Groups(2).Value) + 10) & " click 1")
+                Return
+            End If
+        Next
+    End Sub
+
+    Private Shared Function Windows(ByVal onlyVisible As Boolean) As String()
+        Return Xdo("search " & If(onlyVisible, "--onlyvisible", "--all") & " --name """"").Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
+    End Function
+
+    Private Shared Function Xdo(ByVal arguments As String) As String
+        Dim start As New ProcessStartInfo("xdotool", arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Using p As Process = Process.Start(start)
+            Dim output As String = p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+            Return output
+        End Using
+    End Function
+End Class
