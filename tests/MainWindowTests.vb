@@ -27,9 +27,19 @@ Public Class MainWindowTests
     Private ReadOnly Dialogs As New List(Of String)
     Private ReadOnly Main As New FrmMainUI
 
+    ''' <summary>
+    ''' The licence check of the program's start. Under Mono a process that ends while the licence
+    ''' client looks for a running server makes ProcessName throw, so the check is tried again.
+    ''' </summary>
     Private Shared Function StartApplication() As Object
         Dim Application As Object = GetType(FrmMainUI).Assembly.GetType("StagingMainUI.My.MyProject").GetProperty("Application", Any).GetValue(Nothing)
-        Application.GetType.GetMethod("MyApplication_Startup", Any).Invoke(Application, {Nothing, Nothing})
+        For Attempt As Integer = 1 To 5
+            Try
+                Application.GetType.GetMethod("MyApplication_Startup", Any).Invoke(Application, {Nothing, Nothing})
+                Exit For
+            Catch ex As TargetInvocationException When TypeOf ex.InnerException Is InvalidOperationException AndAlso Attempt < 5
+            End Try
+        Next
         Return Application
     End Function
 
