@@ -3,6 +3,9 @@ Imports System.IO
 Imports System.Net
 Imports Ellerix.CommonClasses.LDAP
 Imports Ellerix.CommonClasses.SolutionSettingsManager
+Imports Ellerix.MMMCommon
+Imports Ellerix.MMMCommon.Directory
+Imports Ellerix.MMMCommon.DomainObjects
 Imports ExchangeAutoDiscover.Ellerix.Exchange
 Imports Xunit
 
@@ -13,7 +16,7 @@ End Class
 ''' <summary>
 ''' The directory libraries as their callers use them, on a copy of the seed directory (source
 ''' forest at 127.0.0.1, target forest at 127.0.0.2): 003's settings store, 010's discovery and
-''' Exchange topology, 008's Autodiscover.
+''' Exchange topology, 013's user matching and DN parser, 008's Autodiscover.
 ''' </summary>
 <Collection("DirectoryLibs")>
 Public Class DirectoryLibTests
@@ -66,6 +69,27 @@ Public Class DirectoryLibTests
         Assert.Equal(4, database.MailboxCount)
     End Sub
 
+    <Fact>
+    Public Sub MatchesASourceUserToItsTargetAccount()
+        Dim source As New ADEnvironment With {.DomainController = New EllerixDomainController("127.0.0.1", "389", "Administrator", "SOURCE", "Source#Pass1", False)}
+        Dim target As New ADEnvironment With {.DomainController = New EllerixDomainController("127.0.0.2", "389", "Administrator", "TARGET", "Target#Pass1", False)}
+        Dim migrated As New DirectoryEntry("LDAP://127.0.0.2/OU=Migrated,DC=target,DC=example", "TARGET\Administrator", "Target#Pass1")
+        EllerixADHelperClass.EllerixADHelper.CreateAccount(migrated, "Alice Adams", "aadams", False)
+
+        Dim alice = Selection("Alice Adams", "aadams", "alice.adams@source.example")
+        Assert.True(EllerixADHelperClass.EllerixADHelper.MatchUser(False, source, target, alice, False))
+        Assert.Equal("CN=Alice Adams,OU=Migrated,DC=target,DC=example", alice.TargetRecipient.TargetDN)
+        Assert.False(EllerixADHelperClass.EllerixADHelper.MatchUser(False, source, target, Selection("Bob Brown", "bbrown", "bob.brown@source.example"), False))
+    End Sub
+
+    Private Shared Function Selection(displayName As String, samAccountName As String, mail As String) As MigrationSelection
+        Dim result As New MigrationSelection
+        result.SourceRecipient.DisplayName = displayName
+        result.SourceRecipient.SamAccountName = samAccountName
+        result.SourceRecipient.PrimarySmtp = "SMTP:" & mail
+        Return result
+    End Function
+
     ''' <summary>
     ''' The seed's Exchange 2010 server gets the address and virtual directories an installed server
     ''' has; Autodiscover then answers from them for the SMTP domain's directory.
@@ -96,6 +120,36 @@ Public Class DirectoryLibTests
         Assert.Equal("14.03.0123.004", cas.CasVersion)
         Assert.Equal("/o=Source Org/ou=Exchange Administrative Group (FYDIBOHF23SPDLT)/cn=Recipients/cn=aadams", cas.UserDN)
         Assert.Equal({"nobody@source.example"}, failed)
+    End Sub
+
+    <Theory>
+    <InlineData("CN=Smith\, John,OU=Sales,DC=contoso,DC=com", "CN=Smith\, John,OU=Sales,DC=contoso,DC=com")>
+    <InlineData("CN=""Smith, John"",OU=Sales;DC=x", "CN=Smith\, John,OU=Sales,DC=x")>
+    <InlineData("cn=Jane+sn=Doe,dc=x", "cn=Jane+sn=Doe,dc=x")>
+    <InlineData("1.3.6.1.4.1.1466.0=#04024869,O=Test", "1.3.6.1.4.1.1466.0=#04024869,O=Test")>
+    <InlineData("CN=Before\0DAfter,O=Test", "CN=Before\0DAfter,O=Test")>
+    <InlineData("CN=Lu\C4\8Di\C4\87", "CN=Lučić")>
+    Public Sub ParsesAndEscapesRfc2253Names(input As String, expected As String)
+        Assert.Equal(expected, New DistinguishedName(input).ToString())
+    End Sub
+
+    <Theory>
+    <InlineData("CN=a\", "cannot end the name")>
+    <InlineData("CN=""abc", "unterminated quoted string")>
+    <InlineData("CN=a=b", "'=' must be escaped")>
+    <InlineData("CN=#zz", "invalid escape sequence")>
+    <InlineData("=x", "attribute name")>
+    Public Sub RefusesMalformedNames(input As String, reason As String)
+        Dim ex = Assert.Throws(Of ArgumentException)(Function() New DistinguishedName(input))
+        Assert.Contains(reason, ex.Message)
+    End Sub
+
+    <Fact>
+    Public Sub ComparesNamesAndTheirHierarchyWithoutCase()
+        Dim user As New DistinguishedName("CN=Jane,OU=Sales,DC=x")
+        Assert.Equal(New DistinguishedName("ou=sales,dc=X"), user.Parent)
+        Assert.True(New DistinguishedName("DC=x").ContainsChild(user))
+        Assert.False(New DistinguishedName("OU=Sales,DC=y").ContainsChild(user))
     End Sub
 
 End Class
