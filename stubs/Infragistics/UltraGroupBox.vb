@@ -64,6 +64,14 @@ Namespace Infragistics.Win.Misc
             End Set
         End Property
 
+        ''' <summary>Without a caption the content fills the box, less its content padding.</summary>
+        Public Overrides ReadOnly Property DisplayRectangle As Rectangle
+            Get
+                If Text <> String.Empty Then Return MyBase.DisplayRectangle
+                Return New Rectangle(ContentPadding.Left, ContentPadding.Top, Width - ContentPadding.Left - ContentPadding.Right, Height - ContentPadding.Top - ContentPadding.Bottom)
+            End Get
+        End Property
+
         Public Overridable Sub BeginInit() Implements ISupportInitialize.BeginInit
         End Sub
 

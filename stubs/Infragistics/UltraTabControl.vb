@@ -185,6 +185,14 @@ Namespace Infragistics.Win.UltraWinTabControl
             End Set
         End Property
 
+        ''' <summary>The wizard style's pages fill the whole control.</summary>
+        Public Overrides ReadOnly Property DisplayRectangle As Rectangle
+            Get
+                If _style = UltraTabControlStyle.Wizard Then Return ClientRectangle
+                Return MyBase.DisplayRectangle
+            End Get
+        End Property
+
         Public Shadows Property SelectedTab As UltraTab
             Get
                 Dim page As UltraTabPageControl = TryCast(MyBase.SelectedTab, UltraTabPageControl)
@@ -274,8 +282,10 @@ Namespace Infragistics.Win.UltraWinTabControl
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit
         End Sub
 
+        ''' <summary>The shared controls, added to their page after the tabs, join the selected page.</summary>
         Public Sub EndInit() Implements ISupportInitialize.EndInit
             ShowPages()
+            ShowSharedControls()
         End Sub
     End Class
 
