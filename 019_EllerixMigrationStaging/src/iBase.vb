@@ -141,6 +141,21 @@ Public Interface iBase
         extensionAttribute13 = 13
         extensionAttribute14 = 14
         extensionAttribute15 = 15
+        ''' <summary>
+        ''' Further attributes the agreement wizard offers, each named as the attribute itself.
+        ''' </summary>
+        Department = 16
+        MailNickName = 17
+        EmployeeNumber = 18
+        Comment = 19
+        c = 20
+        cn = 21
+        l = 22
+        DisplayName = 23
+        mail = 24
+        MsDSCloudExtensionAttribute1 = 25
+        physicalDeliveryOfficeName = 26
+        sn = 27
         Custom = 222
         None = 0
     End Enum

@@ -8,7 +8,7 @@ Partial Public Class FrmWiz
     Private _Options As Ellerix.Migration.Staging.options
 
 #Region "Mmm or rational exception"
-    Public Shared ReadOnly STR_ScriptDialogFilter As String
+    Public Shared ReadOnly STR_ScriptDialogFilter As String = "Active Server Page(*.asp)|*.asp|Batch Processing(*.bat)|*.bat|DOS CP/M Command file, Command file for Windows NT(*.cmd)|*.cmd|Command (*.com)|*.com|csh Script(*.csh)|*.csh|Executable file(*.exe)|*.exe|Microsoft Management Consol Snap-in Control File|*.msc|Windows Explorer Command(*.scf)|*.scf|Internet Location(*.url)|*.url|VBScript File or Any Visual Basic Source(*.vb)|*.vb|VBScript Encoded Script File(*.vbe)|*.vbe|VBScript Script File,Visual Basic For Applications Script(*.vbs)|*.vbs|Windows Script File(*.ws)|*.ws|Windows Script Component(*.wsc)|*.wsc|Windows Script File(*.wsf)|*.wsf|Windows Script Host Setting File(*.wsh)|*.wsh"
 #End Region
 
     'Required by the Windows Form Designer

@@ -9,7 +9,6 @@ Imports WUG = WindowsEnvironmentPickers.UserPickers
 Imports WUGL = WindowsEnvironmentPickers.UserPickers.UserPicker
 Imports Ellerix
 Imports Ellerix.Migration.Staging
-Imports Ellerix.Migration.Staging.iBase
 Imports IWshRuntimeLibrary
 
 Partial Public Class FrmWiz
@@ -52,29 +51,29 @@ Partial Public Class FrmWiz
 
             Select Case _Options.TargetObjectType
 
-                Case iBase.ObjectType.User
+                Case iBase.ObjectType.MailboxEnabledUser
 
                     cboTargetObjectType.SelectedIndex = 0
                     ' Tag is set after SelectedIndex so it wins over whatever the
                     ' SelectedIndexChanged handler wrote while the index moved from -1 after
                     ' Items.Clear.
-                    cboTargetObjectType.Tag = iBase.ObjectType.User
+                    cboTargetObjectType.Tag = iBase.ObjectType.MailboxEnabledUser
 
-                Case iBase.ObjectType.Contact
+                Case iBase.ObjectType.MailEnabledContact
 
                     cboTargetObjectType.SelectedIndex = 1
-                    cboTargetObjectType.Tag = iBase.ObjectType.Contact
+                    cboTargetObjectType.Tag = iBase.ObjectType.MailEnabledContact
 
-                Case iBase.ObjectType.MailUser
+                Case iBase.ObjectType.MailEnabledUser
 
                     cboTargetObjectType.SelectedIndex = 2
-                    cboTargetObjectType.Tag = iBase.ObjectType.MailUser
+                    cboTargetObjectType.Tag = iBase.ObjectType.MailEnabledUser
 
 
-                Case iBase.ObjectType.InetOrgPerson
+                Case iBase.ObjectType.MailboxEnabledUserLinked
 
                     cboTargetObjectType.SelectedIndex = 3
-                    cboTargetObjectType.Tag = iBase.ObjectType.InetOrgPerson
+                    cboTargetObjectType.Tag = iBase.ObjectType.MailboxEnabledUserLinked
 
 
             End Select
@@ -85,7 +84,7 @@ Partial Public Class FrmWiz
             ' SelectedIndexChanged, whose handler writes ObjectType.User for index 0. Assigning
             ' here afterwards leaves Group in place for group mode.
             cboTargetObjectType.SelectedIndex = 0
-            cboTargetObjectType.Tag = iBase.ObjectType.Group
+            cboTargetObjectType.Tag = iBase.ObjectType.MailEnabledGroup
 
         End If
 
@@ -157,14 +156,14 @@ Partial Public Class FrmWiz
                     ' Case numbers follow the combo's item order. Only the custom filter leaves
                     ' the text box editable; the other entries fill it with a generated string and
                     ' lock it.
-                    cboSourceSearchType.Tag = [Migration].Staging.iBase.FilterSearchType.CUSTOM_FILTER
+                    cboSourceSearchType.Tag = [Migration].Staging.iBase.FilterSearchType.Custom
 
                 Case 1
 
                     txtSourceLDAPQueryString.Enabled = False
                     txtSourceLDAPQueryString.ReadOnly = True
-                    txtSourceLDAPQueryString.Text = GetSearchString(Migration.Staging.iBase.FilterSearchType.GROUP_EMAIL)
-                    cboSourceSearchType.Tag = [Migration].Staging.iBase.FilterSearchType.CONTACTS
+                    txtSourceLDAPQueryString.Text = GetSearchString(Migration.Staging.iBase.FilterSearchType.MailEnabledGroup)
+                    cboSourceSearchType.Tag = [Migration].Staging.iBase.FilterSearchType.MailEnabledGroup
 
             End Select
 
@@ -179,27 +178,27 @@ Partial Public Class FrmWiz
 
                     txtSourceLDAPQueryString.Enabled = True
                     txtSourceLDAPQueryString.ReadOnly = False
-                    cboSourceSearchType.Tag = [Migration].Staging.iBase.FilterSearchType.CUSTOM_FILTER
+                    cboSourceSearchType.Tag = [Migration].Staging.iBase.FilterSearchType.Custom
 
                 Case 1
 
                     txtSourceLDAPQueryString.Enabled = False
                     txtSourceLDAPQueryString.ReadOnly = True
-                    txtSourceLDAPQueryString.Text = GetSearchString(Migration.Staging.iBase.FilterSearchType.CONTACTS)
-                    cboSourceSearchType.Tag = [Migration].Staging.iBase.FilterSearchType.CONTACTS
+                    txtSourceLDAPQueryString.Text = GetSearchString(Migration.Staging.iBase.FilterSearchType.MailEnabledContact)
+                    cboSourceSearchType.Tag = [Migration].Staging.iBase.FilterSearchType.MailEnabledContact
 
                 Case 2
                     txtSourceLDAPQueryString.Enabled = False
                     txtSourceLDAPQueryString.ReadOnly = True
-                    txtSourceLDAPQueryString.Text = GetSearchString(Migration.Staging.iBase.FilterSearchType.USERSHAVINGMAILBOXES)
-                    cboSourceSearchType.Tag = [Migration].Staging.iBase.FilterSearchType.USERSHAVINGMAILBOXES
+                    txtSourceLDAPQueryString.Text = GetSearchString(Migration.Staging.iBase.FilterSearchType.MailboxEnabledUser)
+                    cboSourceSearchType.Tag = [Migration].Staging.iBase.FilterSearchType.MailboxEnabledUser
 
                 Case 3
 
                     txtSourceLDAPQueryString.Enabled = False
                     txtSourceLDAPQueryString.ReadOnly = True
-                    txtSourceLDAPQueryString.Text = GetSearchString(Migration.Staging.iBase.FilterSearchType.MAILUSERS)
-                    cboSourceSearchType.Tag = [Migration].Staging.iBase.FilterSearchType.MAILUSERS
+                    txtSourceLDAPQueryString.Text = GetSearchString(Migration.Staging.iBase.FilterSearchType.MailEnabledUser)
+                    cboSourceSearchType.Tag = [Migration].Staging.iBase.FilterSearchType.MailEnabledUser
 
             End Select
 
@@ -366,7 +365,7 @@ Partial Public Class FrmWiz
 
         ' With a custom filter the text box is the whole filter, so an empty string is rejected
         ' before any bind.
-        If CInt(cboSourceSearchType.Tag) = FilterSearchType.CUSTOM_FILTER Then
+        If CInt(cboSourceSearchType.Tag) = iBase.FilterSearchType.Custom Then
 
             If txtSourceLDAPQueryString.Text = String.Empty Then
 
@@ -550,7 +549,7 @@ Partial Public Class FrmWiz
 
                 Case 6
 
-                    If _Options.LinkAttribute <> Migration.Staging.iBase.LinkAttrib.I Then AllowedToChange = True
+                    If _Options.LinkAttribute <> Migration.Staging.iBase.LinkAttrib.l Then AllowedToChange = True
 
 
                 Case 7
@@ -639,7 +638,7 @@ Partial Public Class FrmWiz
 
             Case 6
 
-                cboLinkAttribute.Tag = [Migration].Staging.iBase.LinkAttrib.I
+                cboLinkAttribute.Tag = [Migration].Staging.iBase.LinkAttrib.l
 
             Case 7
 
@@ -684,19 +683,19 @@ Partial Public Class FrmWiz
 
             Case 0
 
-                cboTargetObjectType.Tag = iBase.ObjectType.User
+                cboTargetObjectType.Tag = iBase.ObjectType.MailboxEnabledUser
 
             Case 1
 
-                cboTargetObjectType.Tag = iBase.ObjectType.Contact
+                cboTargetObjectType.Tag = iBase.ObjectType.MailEnabledContact
 
             Case 2
 
-                cboTargetObjectType.Tag = iBase.ObjectType.MailUser
+                cboTargetObjectType.Tag = iBase.ObjectType.MailEnabledUser
 
             Case 3
 
-                cboTargetObjectType.Tag = iBase.ObjectType.InetOrgPerson
+                cboTargetObjectType.Tag = iBase.ObjectType.MailboxEnabledUserLinked
 
         End Select
 
@@ -872,7 +871,7 @@ Partial Public Class FrmWiz
 
 #End Region
 
-    Private Sub FrmWiz_HelpRequested(ByVal sender As System.Object, ByVal hlpevent As System.Windows.Forms.HelpEventArgs)
+    Private Sub FrmWiz_HelpRequested(ByVal sender As System.Object, ByVal hlpevent As System.Windows.Forms.HelpEventArgs) Handles MyBase.HelpRequested
         Try
 
             System.Diagnostics.Process.Start("http://download.vendor.example/docs/collaborationsuite.pdf")
@@ -886,7 +885,7 @@ Partial Public Class FrmWiz
 
     End Sub
 
-    Private Sub FrmWiz_Load(sender As System.Object, e As System.EventArgs)
+    Private Sub FrmWiz_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
 
         Try
 
