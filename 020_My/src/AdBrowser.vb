@@ -111,7 +111,7 @@ Public Class AdBrowser
     Try
       AddTreeNodes(RootUltraTreeNode, alAllowedObjectClasses, Authpackage, False, alExceptions, AllowedObjects)
     Catch ex As Exception
-      Throw New Exception("An error occurred: " & ex.InnerException.ToString())
+      Throw New Exception("An error occurred: " & If(ex.InnerException, ex).ToString())
     End Try
     ' Extended multi-selection is turned on only for mail-enabled user browsing.
     If AllowedObjects = AllowedObjectTypes.OnlyMailEnabledUsers And allowMultiSelection Then
@@ -271,7 +271,7 @@ Public Class AdBrowser
         adh.GetChildEntries(CStr(node.Tag), AllowedObject, AuthPackage, alexceptions, mode)
       End If
     Catch ex As Exception
-      Throw New Exception("Error connecting: " & ex.InnerException.ToString())
+      Throw New Exception("Error connecting: " & If(ex.InnerException, ex).ToString())
     End Try
     nodeIterator = adh.Children.GetEnumerator()
     oChildren = New ArrayList

@@ -98,7 +98,7 @@ Public Class EllerixADStorageGroupBrowser
 
     ''' <summary>
     ''' Fills the tree with the organisation and its servers, showing only those matching
-    ''' TargetVersion ("2000", "2003", "2007", "2010" or "2013"). The directory lookups use the
+    ''' TargetVersion ("2000", "2003", "2007", "2010", "2013", "2016" or "2019"). The directory lookups use the
     ''' given domain controller, port and optional credentials.
     ''' </summary>
     Public Sub InitializeBrowser(ByVal domainController As String, ByVal TargetVersion As String, _
@@ -237,6 +237,22 @@ Public Class EllerixADStorageGroupBrowser
                                             xn.Enabled = False
                                             xn.Visible = False
                                         End If
+                                    Case "2016"
+                                        If server.ServerIs2016 Then
+                                            xn.Nodes.Add(DummyNode.Clone)
+                                        Else
+                                            xn.Override.NodeAppearance.AlphaLevel = 75
+                                            xn.Enabled = False
+                                            xn.Visible = False
+                                        End If
+                                    Case "2019"
+                                        If server.ServerIs2019 Then
+                                            xn.Nodes.Add(DummyNode.Clone)
+                                        Else
+                                            xn.Override.NodeAppearance.AlphaLevel = 75
+                                            xn.Enabled = False
+                                            xn.Visible = False
+                                        End If
                                 End Select
                             End If
                         End If
@@ -319,7 +335,7 @@ Public Class EllerixADStorageGroupBrowser
                                 GetExchangeStorageGroups(
                                 DirectCast(e.TreeNode.Tag, EXServerInfo),
                                 pDomainController, pLdapPort, pDomain, pUsername, pPassword,
-                                e.TreeNode.Tag.ServerIs2010 Or e.TreeNode.Tag.serveris2013)
+                                e.TreeNode.Tag.ServerIs2010 Or e.TreeNode.Tag.serveris2013 Or e.TreeNode.Tag.ServerIs2016 Or e.TreeNode.Tag.ServerIs2019)
                                 If Not IsNothing(StorageGroups) Then
                                     For Each oSG As EXStorageGroup In StorageGroups
                                         Dim xn As New UltraTreeNode
@@ -346,7 +362,7 @@ Public Class EllerixADStorageGroupBrowser
                                 GetExchangeStores(
                                 DirectCast(e.TreeNode.Tag, EXStorageGroup),
                                 pDomainController, pLdapPort, pDomain, pUsername, pPassword,
-                                e.TreeNode.Parent.Tag.ServerIs2010 Or e.TreeNode.Parent.Tag.ServerIs2013)
+                                e.TreeNode.Parent.Tag.ServerIs2010 Or e.TreeNode.Parent.Tag.ServerIs2013 Or e.TreeNode.Parent.Tag.ServerIs2016 Or e.TreeNode.Parent.Tag.ServerIs2019)
                                     If Not IsNothing(Stores) Then
                                         For Each oStore As EXStore In Stores
                                             Dim xn As New UltraTreeNode
