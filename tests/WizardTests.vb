@@ -13,6 +13,7 @@ Imports Xunit
 ''' target forest with an Exchange 2016 server at 127.0.0.2 (TARGET\Administrator). Message boxes
 ''' are answered and recorded; the dialogs the wizard opens are worked as a person would.
 ''' </summary>
+<Collection("Directory")>
 Public Class WizardTests
 
     Private ReadOnly Messages As New List(Of String)

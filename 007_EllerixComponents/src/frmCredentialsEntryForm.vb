@@ -1,4 +1,4 @@
-Partial Class frmCredentialsEntryForm
+Partial Public Class frmCredentialsEntryForm
 
     ''' <summary>
     ''' Controls exist only after InitializeComponent runs; Use and Cancel then close the dialog as

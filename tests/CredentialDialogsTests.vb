@@ -1,0 +1,60 @@
+Imports System.Windows.Forms
+Imports Ellerix.Components
+Imports Xunit
+
+''' <summary>
+''' The credential dialogs of 007 (Ellerix.Components) under Xvfb, against the directory stand-in.
+''' </summary>
+<Collection("Directory")>
+Public Class CredentialDialogsTests
+
+    <Fact>
+    Public Sub NewCredential_IsSavedInTheStore()
+        Dim server As String = "dc-" & Guid.NewGuid.ToString
+        Using store As New frmCredentials
+            ' New opens the new credential dialog; Use there adds the credential to the store.
+            Dim timer As New Timer With {.Interval = 50}
+            AddHandler timer.Tick, Sub()
+                                       Dim entry As frmNewCreds = Application.OpenForms.OfType(Of frmNewCreds).FirstOrDefault
+                                       If entry Is Nothing OrElse Not entry.Visible Then Return
+                                       timer.Stop()
+                                       entry.ConnectionEditor1.Server = server
+                                       entry.ConnectionEditor1.Username = "SOURCE\Administrator"
+                                       entry.ConnectionEditor1.Password = "Source#Pass1"
+                                       entry.btnOk.PerformClick()
+                                   End Sub
+            store.Show()
+            timer.Start()
+            store.btnNew.PerformClick()
+            timer.Dispose()
+            Assert.Equal(server, store.lvCredentials.Items(store.lvCredentials.Items.Count - 1).Value)
+        End Using
+        Dim saved As clsCredentials = clsCredentials.Load
+        Dim credential As Connection = saved.Single(Function(c) c.Server = server)
+        Assert.Equal("Source#Pass1", credential.Password)
+        saved.Remove(credential)
+        saved.Save()
+    End Sub
+
+    <Fact>
+    Public Sub Connect_ListsTheDomainControllers()
+        Using entry As New frmCredentialsEntryForm
+            Dim connected As Connection = Nothing
+            AddHandler entry.creds.Connected, Sub(c) connected = c
+            entry.Show()
+            entry.creds.Server = "localhost"
+            entry.creds.Account = "SOURCE\Administrator"
+            entry.creds.Password = "Source#Pass1"
+            entry.creds.Connect()
+            Assert.Equal("Administrator", connected.Username.Split("\"c)(1))
+            Assert.Equal("srcdc1.source.example", entry.creds.txtDC.ComboBoxItems(0).ToString)
+            ' A wrong password is reported, not connected.
+            Dim failed As Exception = Nothing
+            AddHandler entry.creds.ConnectError, Sub(ex) failed = ex
+            entry.creds.Password = "wrong"
+            entry.creds.Connect()
+            Assert.NotNull(failed)
+        End Using
+    End Sub
+
+End Class
