@@ -104,9 +104,9 @@ Public Class WizardTests
         ClickNext(wiz)
         Assert.True(wiz.IsDisposed)
         If folder Is Nothing Then folder = Directory.GetDirectories(Common.ConnectionAgreementDir).Except(before).Single
-        Assert.True(File.Exists(Path.Combine(folder, "options.dat")) AndAlso File.Exists(Path.Combine(folder, "Props.dat")))
+        Assert.True(File.Exists(Path.Combine(folder, "options.dat")) AndAlso File.Exists(Path.Combine(folder, "props.dat")))
         Dim props As New PropsCollection
-        props.DeSerializeFromFile(Path.Combine(folder, "Props.dat"))
+        props.DeSerializeFromFile(Path.Combine(folder, "props.dat"))
         Assert.NotEmpty(props)
         Return folder
     End Function
@@ -185,8 +185,18 @@ Public Class WizardTests
         For tab As Integer = 5 To 7
             ClickNext(wiz, tab)
         Next
+        wiz.ChkExecuteNow.Checked = True
         Dim folder As String = Finish(wiz)
         Try
+            ' Executed now: the engine runs on the saved agreement and stops at the licence check.
+            Dim log As String = Nothing
+            Dim until As Date = Now.AddSeconds(60)
+            While log Is Nothing AndAlso Now < until
+                Threading.Thread.Sleep(500)
+                If Directory.Exists(Path.Combine(folder, "logs")) Then log = Directory.GetFiles(Path.Combine(folder, "logs"), "*.Synch.log").FirstOrDefault
+            End While
+            Threading.Thread.Sleep(1000)
+            Assert.Contains("The current license has expired", File.ReadAllText(log))
             Dim options As options = options.DeSerializeFromFile(Path.Combine(folder, "options.dat"))
             Assert.True(options.IsGroupMode)
             Assert.Equal(iBase.FilterSearchType.MailEnabledGroup, options.SourceFilter.SearchType)
@@ -209,7 +219,7 @@ Public Class WizardTests
                 .LinkAttribute = iBase.LinkAttrib.extensionAttribute2}
             agreement.SourceFilter.SearchRootDN = "OU=Staff,DC=source,DC=example"
             agreement.SerializeToFile(Path.Combine(folder, "options.dat"))
-            Logic.GetSchemaAttributes(agreement.SourceCreds, "user").SerializeToFile(Path.Combine(folder, "Props.dat"))
+            Logic.GetSchemaAttributes(agreement.SourceCreds, "user").SerializeToFile(Path.Combine(folder, "props.dat"))
 
             Dim wiz As FrmWiz = OpenWizard(folder)
             Assert.Equal("Before", wiz.txtAgreementName.Text)

@@ -269,7 +269,7 @@ Partial Public Class FrmWiz
     End Sub
 
     ''' <summary>
-    ''' Writes options.dat and Props.dat into the agreement folder (a new folder under the
+    ''' Writes options.dat and props.dat into the agreement folder (a new folder under the
     ''' connection agreement folder for a new agreement), the RunAgreement.lnk shortcut that runs
     ''' the engine on it, then starts the engine when asked and closes the wizard.
     ''' </summary>
@@ -280,11 +280,11 @@ Partial Public Class FrmWiz
                 ' A new agreement synchronises the source schema's attributes of its object class.
                 _Props = GetSchemaAttributes(_Options.SourceCreds, If(_Options.IsGroupMode, "group", "user"))
                 SetDefaultSynchProps(_Props, _Options.IsOffice365BasedTarget)
-                AgreementPath = Directory.CreateDirectory(Ellerix.Migration.Staging.Common.ConnectionAgreementDir & "\CA-" & Guid.NewGuid.ToString).FullName
+                AgreementPath = Directory.CreateDirectory(Path.Combine(Ellerix.Migration.Staging.Common.ConnectionAgreementDir, "CA-" & Guid.NewGuid.ToString)).FullName
             End If
             _Options.AgreementFileSystemLocation = AgreementPath
-            _Options.SerializeToFile(AgreementPath & "\options.dat")
-            _Props.SerializeToFile(AgreementPath & "\Props.dat")
+            _Options.SerializeToFile(Path.Combine(AgreementPath, "options.dat"))
+            _Props.SerializeToFile(Path.Combine(AgreementPath, "props.dat"))
             CreateShortCut(AgreementPath, _Options.AgreementDescription)
         Catch ex As Exception
             MsgBox("The agreement could not be saved. The error was: " & ex.Message, MsgBoxStyle.Critical, "Error saving agreement")
@@ -293,7 +293,7 @@ Partial Public Class FrmWiz
 
         If ChkExecuteNow.Checked Then
             Try
-                Process.Start(My.Application.Info.DirectoryPath & "\Ellerix.Staging.Engine.exe", """" & AgreementPath & """")
+                Process.Start(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Ellerix.Staging.Engine.exe"), """" & AgreementPath & """")
             Catch ex As Exception
                 MsgBox("Error starting the SynchEngine to execute the agreement now. The error was: " & ex.Message, MsgBoxStyle.Critical, "Cant execute now")
             End Try
