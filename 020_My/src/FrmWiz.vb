@@ -45,7 +45,7 @@ Partial Public Class FrmWiz
 
         ' The indices below must follow the order the items were added above, and
         ' cboTargetObjectType_SelectedIndexChanged must use the same mapping. Index 3, the linked
-        ' mailbox entry, maps to InetOrgPerson and is only added when the target is not Office 365
+        ' mailbox entry, maps to MailboxEnabledUserLinked and is only added when the target is not Office 365
         ' based.
         If RdoUsers.Checked Then
 
@@ -81,7 +81,7 @@ Partial Public Class FrmWiz
         Else
 
             ' Tag is assigned after SelectedIndex because changing the index raises
-            ' SelectedIndexChanged, whose handler writes ObjectType.User for index 0. Assigning
+            ' SelectedIndexChanged, whose handler writes ObjectType.MailboxEnabledUser for index 0. Assigning
             ' here afterwards leaves Group in place for group mode.
             cboTargetObjectType.SelectedIndex = 0
             cboTargetObjectType.Tag = iBase.ObjectType.MailEnabledGroup
