@@ -141,7 +141,7 @@ Partial Public Class frmAccountPicker : Inherits ComponentFactory.Krypton.Toolki
 		Try
 			System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
-			Dim additionsParanThing As String = _types(_PublicItems.AdditionalFilter)
+			Dim additionsParanThing As String = _types.FilterString(_PublicItems.AdditionalFilter)
 			Dim insertAdditions = Not additionsParanThing.StartsWith("(")
 
 			If Not String.IsNullOrEmpty(txtFilter.Text) Then
@@ -150,7 +150,7 @@ Partial Public Class frmAccountPicker : Inherits ComponentFactory.Krypton.Toolki
 				' Wraps each part in parentheses when it lacks them and ANDs them. For
 				' example, type filter T (already parenthesised) and text "cn=a*" give
 				' "(&T(cn=a*))".
-				_dss.Filter = "(&" & IIf(insertAdditions, "(", "") & _types("") & IIf(insertAdditions, ")", "") & IIf(insertedFilterNeedsParen, "(", "") & txtFilter.Text & IIf(insertedFilterNeedsParen, ")", "") & IIf(String.IsNullOrEmpty(AdditonalFilter), "", IIf(insertAdditionalFilterNeedsParen, "(", "") & AdditonalFilter & IIf(insertAdditionalFilterNeedsParen, ")", "")) & ")"
+				_dss.Filter = "(&" & IIf(insertAdditions, "(", "") & _types.FilterString("") & IIf(insertAdditions, ")", "") & IIf(insertedFilterNeedsParen, "(", "") & txtFilter.Text & IIf(insertedFilterNeedsParen, ")", "") & IIf(String.IsNullOrEmpty(AdditonalFilter), "", IIf(insertAdditionalFilterNeedsParen, "(", "") & AdditonalFilter & IIf(insertAdditionalFilterNeedsParen, ")", "")) & ")"
 			Else
 				If String.IsNullOrEmpty(AdditonalFilter) Then
 					' With no text and no extra filter, the type filter is used exactly as
@@ -158,7 +158,7 @@ Partial Public Class frmAccountPicker : Inherits ComponentFactory.Krypton.Toolki
 					_dss.Filter = additionsParanThing
 				Else
 					Dim insertAdditionalFilterNeedsParen = Not AdditonalFilter.StartsWith("(")
-					_dss.Filter = "(&" & IIf(insertAdditions, "(", "") & _types("") & IIf(insertAdditions, ")", "") & IIf(insertAdditionalFilterNeedsParen, "(", "") & AdditonalFilter & IIf(insertAdditionalFilterNeedsParen, ")", "") & ")"
+					_dss.Filter = "(&" & IIf(insertAdditions, "(", "") & _types.FilterString("") & IIf(insertAdditions, ")", "") & IIf(insertAdditionalFilterNeedsParen, "(", "") & AdditonalFilter & IIf(insertAdditionalFilterNeedsParen, ")", "") & ")"
 				End If
 			End If
 

@@ -21,7 +21,7 @@ Partial Public Class frmAccountPicker
         ''' <summary>
         ''' Gets a data source holding the requested properties of the rows selected in the grid
         ''' </summary>
-        Default Public ReadOnly Property SelectedRows(ByVal ParamArray PropsToRetrieve() As String) As UltraDataSource
+        Public ReadOnly Property SelectedRows(ByVal ParamArray PropsToRetrieve() As String) As UltraDataSource
             Get
                 Dim arSelected As New List(Of SelectedItem)
                 Dim dsResultSet As UltraDataSource

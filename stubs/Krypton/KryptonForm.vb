@@ -10,6 +10,7 @@ Namespace ComponentFactory.Krypton.Toolkit
 
         Public ReadOnly Property StateCommon As PaletteState
         Public Property PaletteMode As PaletteMode
+        Public Property TextExtra As String
     End Class
 
 End Namespace
