@@ -22,7 +22,7 @@ Public Class AdBrowser
     ''' Set by DoFill or for the root node. It stays Nothing when no selected node carries an
     ''' iObject.
     ''' </summary>
-    Private _SelectedObject As iObject = Nothing
+    Private _SelectedObject As ADHelper.iObject = Nothing
     Public oSelectedNodesCollection As Infragistics.Win.UltraWinTree.SelectedNodesCollection
     ''' <summary>
     ''' Replaced on every selection change. In the background path it fills while the worker runs,
@@ -298,7 +298,7 @@ Public Class AdBrowser
         End Try
         Return returnValue
     End Function
-    ReadOnly Property SelectedObject() As iObject
+    ReadOnly Property SelectedObject() As ADHelper.iObject
         Get
             Return _SelectedObject
         End Get
@@ -335,7 +335,7 @@ Public Class AdBrowser
 
         While myenumerator.MoveNext()
             Dim child As New UltraTreeNode(CStr(myenumerator.Key))
-            Dim io As iObject = myenumerator.Value
+            Dim io As ADHelper.iObject = myenumerator.Value
             ' Entries named SYSTEM, in any letter case, are never shown.
             If io.ObjectName.ToUpper.Equals("SYSTEM") Then Continue While
             child.Text = io.ObjectName
@@ -441,7 +441,7 @@ Public Class AdBrowser
             'ADD parent of selection
             If e.NewSelections.Count = 1 AndAlso e.NewSelections(0) Is Me.treeview2.TopNode Then
 
-                _SelectedObject = New iObject
+                _SelectedObject = New ADHelper.iObject
                 With _SelectedObject
                     .DN = e.NewSelections(0).Text
                     .ObjectPath = CType(e.NewSelections(0).Tag, String)
@@ -471,8 +471,8 @@ Public Class AdBrowser
         Try
             For i As Integer = 0 To oSelectedNodesCollection.Count - 1
 
-                If TypeOf oSelectedNodesCollection(i).Tag Is iObject Then
-                    _SelectedObject = CType(oSelectedNodesCollection(i).Tag, iObject)
+                If TypeOf oSelectedNodesCollection(i).Tag Is ADHelper.iObject Then
+                    _SelectedObject = CType(oSelectedNodesCollection(i).Tag, ADHelper.iObject)
                     ' Each user is read from the directory once. HasFilled stays False if
                     ' FillSelection cannot get the entry, so that user is retried on the next
                     ' selection.
@@ -491,7 +491,7 @@ Public Class AdBrowser
         End Try
     End Sub
 
-    Private Sub FillSelection(ByVal IO As iObject)
+    Private Sub FillSelection(ByVal IO As ADHelper.iObject)
         Dim myad As DirectoryEntry = Nothing
 
         If IO.ObjectClass = "user" Then

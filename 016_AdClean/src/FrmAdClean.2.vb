@@ -36,15 +36,15 @@ Partial Public Class FrmAdClean
         ' A non-empty PowerShellHostOverride setting wins over the discovered Exchange servers. A
         ' failure to create the administration object then throws instead of falling back to
         ' discovery.
-        If Common.ObtainAppSetting("PowerShellHostOverride", Common.AppSettingType.Application, "Control", False, "") <> String.Empty Then
+        If Ellerix.Migration.Staging.Common.ObtainAppSetting("PowerShellHostOverride", Ellerix.Migration.Staging.Common.AppSettingType.STRINGTYPE, "Control", False, "") <> String.Empty Then
             Try
                 Dim _TypesInThisAssembly As Reflection.Assembly = Reflection.Assembly.LoadFrom(My.Application.Info.DirectoryPath & "\Ellerix.Staging.Ex2010PowerShell.dll")
                 'First attempt to load an overridden server name.
-                Dim _Ass As Object = _TypesInThisAssembly.CreateInstance("Ellerix.Migration.Staging.Exchange2010.Exchange2010Administration", True, Reflection.BindingFlags.Public Or Reflection.BindingFlags.CreateInstance Or Reflection.BindingFlags.Instance, Nothing, New Object() {String.Format("http://{0}/PowerShell/?serializationLevel=Full", Common.ObtainAppSetting("PowerShellHostOverride", Common.AppSettingType.Application, "Control", False, "")), TempDc}, Nothing, Nothing)
+                Dim _Ass As Object = _TypesInThisAssembly.CreateInstance("Ellerix.Migration.Staging.Exchange2010.Exchange2010Administration", True, Reflection.BindingFlags.Public Or Reflection.BindingFlags.CreateInstance Or Reflection.BindingFlags.Instance, Nothing, New Object() {String.Format("http://{0}/PowerShell/?serializationLevel=Full", Ellerix.Migration.Staging.Common.ObtainAppSetting("PowerShellHostOverride", Ellerix.Migration.Staging.Common.AppSettingType.STRINGTYPE, "Control", False, "")), TempDc}, Nothing, Nothing)
                 ' Assembly.CreateInstance returns Nothing when the type cannot be found, which is
                 ' treated here as an unusable host.
                 If _Ass Is Nothing Then
-                    Throw New NotSupportedException("The 'PowerShellHostOverride' host name " & Common.ObtainAppSetting("PowerShellHostOverride", Common.AppSettingType.Application, "Control", False, "") & " is not a valid Exchange PowersShell host.")
+                    Throw New NotSupportedException("The 'PowerShellHostOverride' host name " & Ellerix.Migration.Staging.Common.ObtainAppSetting("PowerShellHostOverride", Ellerix.Migration.Staging.Common.AppSettingType.STRINGTYPE, "Control", False, "") & " is not a valid Exchange PowersShell host.")
                 Else
                     Return _Ass
                 End If
@@ -74,8 +74,8 @@ Partial Public Class FrmAdClean
         Dim ofr As New Ellerix.Classes.ADObjectBrowser.frmAccountPicker(False)
         ofr._PublicItems.ChangeServerButton = False
         ofr._PublicItems.SetRoot(String.Concat(Me.txtTarget_DC.Text, ":", TxtTaget_LDAP.Value.ToString), String.Concat(Me.txtTarget_Domain.Text, "\", Me.txtTarget_UserName.Text), Me.txtTarget_password.Text, "", False)
-        ofr._PublicItems.EnabledObjectTypes = Ellerix.Classes.ADObjectBrowser.frmObjectTypes.DefaultType.MailContact
-        ofr._PublicItems.AvailableObjectTypes = Ellerix.Classes.ADObjectBrowser.frmObjectTypes.DefaultType.User Or Ellerix.Classes.ADObjectBrowser.frmObjectTypes.DefaultType.InetOrg Or Ellerix.Classes.ADObjectBrowser.frmObjectTypes.DefaultType.MailContact
+        ofr._PublicItems.EnabledObjectTypes = Ellerix.Classes.ADObjectBrowser.frmObjectTypes.DefaultType.Contacts
+        ofr._PublicItems.AvailableObjectTypes = Ellerix.Classes.ADObjectBrowser.frmObjectTypes.DefaultType.Users Or Ellerix.Classes.ADObjectBrowser.frmObjectTypes.DefaultType.MailUsers Or Ellerix.Classes.ADObjectBrowser.frmObjectTypes.DefaultType.Contacts
         ofr.ShowDialog(Me)
         If Not ofr._PublicItems.SelectedCount = 0 Then
             Dim tmpcur As Cursor = Cursor.Current

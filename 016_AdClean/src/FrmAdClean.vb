@@ -181,10 +181,10 @@ Partial Public Class FrmAdClean
                     ' ex.Message as the title.
                     _TargetOrg = Ellerix.Migration.Staging.Logic.GetExchangeOrgInfoFromForest(Me.txtTarget_DC.Text, CInt(Me.TxtTaget_LDAP.Value.ToString), Me.txtTarget_Domain.Text, Me.txtTarget_UserName.Text, Me.txtTarget_password.Text)
 
-                    ' Only the exact strings "2010" and "2013" are accepted. Any other version
-                    ' string falls to Case Else and blocks moving next.
+                    ' Only the exact strings "2010", "2013", "2016" and "2019" are accepted. Any
+                    ' other version string falls to Case Else and blocks moving next.
                     Select Case _TargetOrg.ExchangeVersionString
-                        Case "2010", "2013"
+                        Case "2010", "2013", "2016", "2019"
                             'now we start a remote shell for the functions to run against the target Exchange server.
                             Dim NewRunspace As Object = Nothing
                             Try

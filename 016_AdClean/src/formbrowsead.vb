@@ -250,7 +250,7 @@ Public Class FormBrowseAD
                 Exit Sub
             End If
         End If
-        Dim o As iObject = AdBrowser1.SelectedObject
+        Dim o As ADHelper.iObject = AdBrowser1.SelectedObject
         If Not oAllowMultiSelection Then
             LblSelection.Text = o.ObjectName & " (" & o.ObjectClass & ")"
         Else
@@ -272,7 +272,7 @@ Public Class FormBrowseAD
     ''' When the object has no DN, one is built from its path with Common.ExtractDN, and the path is
     ''' kept too.
     ''' </summary>
-    Private Sub ReturnSelected(ByVal Sel As iObject)
+    Private Sub ReturnSelected(ByVal Sel As ADHelper.iObject)
         If Sel.DN = String.Empty Then
             'Convert DC string to old style AD Distinguished name
             Dim dcpath As String = Sel.ObjectPath
@@ -313,7 +313,7 @@ Public Class FormBrowseAD
                         Beep()
                         Exit Sub
                     End If
-                Case "Top"
+                Case "TOP"
                     ' we probably selected the ad root
                     If Not AllowContainerSelection Then
                         Beep()
@@ -335,7 +335,7 @@ Public Class FormBrowseAD
                 ' leaves SelectedRecipients replaced.
                 SelectedRecipients = AdBrowser1.MultiSelection
             End If
-            Dim Obj As New iObject
+            Dim Obj As New ADHelper.iObject
             For i As Integer = 0 To SelectedRecipients.Count - 1
                 Obj = SelectedRecipients(i)
                 If Not IsNothing(Obj) Then
