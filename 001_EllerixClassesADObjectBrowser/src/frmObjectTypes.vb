@@ -210,7 +210,7 @@ Public Class frmObjectTypes
                     If sel.Text.StartsWith("Option:") = True Then
                         sOptionFilter.Append(sel.Values.ExtraText)
                     Else
-                        filter.Append("(").Append(sel.Values.ExtraText).Append(")")
+                        filter.Append(sel.Values.ExtraText)
                     End If
                 End If
             Next

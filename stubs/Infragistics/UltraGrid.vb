@@ -236,7 +236,8 @@ Namespace Infragistics.Win.UltraWinGrid
         ''' <summary>True when the grid's data source has a column of this key.</summary>
         Public ReadOnly Property IsBound As Boolean
             Get
-                Return GridColumn IsNot Nothing
+                ' The grid makes its own columns only once it is shown; the data source has them from the start.
+                Return GridColumn IsNot Nothing OrElse (Grid IsNot Nothing AndAlso Grid.Source IsNot Nothing AndAlso Grid.Source.Band.Columns(Key) IsNot Nothing)
             End Get
         End Property
 
@@ -565,9 +566,10 @@ Namespace Infragistics.Win.UltraWinGrid
             _row = row
         End Sub
 
+        ''' <summary>The cell of a column key, in any letter case.</summary>
         Default Public ReadOnly Property Item(ByVal key As String) As UltraGridCell
             Get
-                Return New UltraGridCell(_row, _row.DataGridView.Columns(key).Name)
+                Return New UltraGridCell(_row, _row.DataGridView.Columns.Cast(Of DataGridViewColumn).First(Function(c) String.Equals(c.Name, key, StringComparison.OrdinalIgnoreCase)).Name)
             End Get
         End Property
 

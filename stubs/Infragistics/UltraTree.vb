@@ -345,9 +345,10 @@ Namespace Infragistics.Win.UltraWinTree
             End Get
         End Property
 
+        ''' <summary>The selected node; until one is selected, the first node is the active one.</summary>
         Public ReadOnly Property ActiveNode As UltraTreeNode
             Get
-                Return TryCast(SelectedNode, UltraTreeNode)
+                Return If(TryCast(SelectedNode, UltraTreeNode), TopNode)
             End Get
         End Property
 

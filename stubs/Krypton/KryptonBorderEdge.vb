@@ -5,6 +5,8 @@ Namespace ComponentFactory.Krypton.Toolkit
         Inherits Control
 
         Public Sub New()
+            ' The forms give the edge a transparent colour.
+            SetStyle(ControlStyles.SupportsTransparentBackColor, True)
             BackColor = SystemColors.ControlDark
             StateCommon = New PaletteState(Me)
             Size = New Size(50, 1)
