@@ -29,7 +29,7 @@ Public Class ContactCleanupTests
         Dim doc = XDocument.Load(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "directory.xml"))
         doc.Root.Elements("forest").Last().Add(<object dn=<%= Ou.Substring(1) %> class="organizationalUnit"/>,
             Contact("Fred Foreign", "ffreign"), Contact("Gina Guest", "gguest", <a n="msExchHideFromAddressLists">TRUE</a>), Contact("Hank Admin", "administrator"),
-            <object dn=<%= "CN=Partners" & Ou %> class="group" sAMAccountName="partners" groupType="8"><a n="member"><%= "CN=Fred Foreign" & Ou %></a></object>)
+            <object dn=<%= "CN=Partners" & Ou %> class="group" sAMAccountName="partners" displayName="Partners" groupType="8"><a n="member"><%= "CN=Fred Foreign" & Ou %></a></object>)
         doc.Save(_directoryFile)
         Environment.SetEnvironmentVariable("ELLERIX_DIRECTORY", _directoryFile)
         ' The wizard loads 018 from its own folder, where the build puts it beside the wizard.
@@ -188,6 +188,45 @@ Public Class ContactCleanupTests
         Answering(Sub() wiz.cmdExportSelectionList.PerformClick(), SaveAs(selection))
         Assert.Contains("Gina Guest" & vbTab & "partner.example" & vbTab & "SMTP:gguest@partner.example" & vbTab & "CN=Gina Guest" & Ou, File.ReadAllLines(selection))
         wiz.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub ThePickersTypeListPastedNamesAndConnectAsChangeWhatItLists()
+        Dim picker As New frmAccountPicker(False)
+        picker._PublicItems.SetRoot("127.0.0.2:389", "TARGET\Administrator", "Target#Pass1", "", False)
+        picker._PublicItems.EnabledObjectTypes = frmObjectTypes.DefaultType.Contacts
+        picker._PublicItems.AvailableObjectTypes = frmObjectTypes.DefaultType.Groups Or frmObjectTypes.DefaultType.Contacts
+        Dim listed = Function() picker.dsMain.Rows.Cast(Of Infragistics.Win.UltraWinDataSource.UltraDataRow).Select(Function(r) CStr(r("DisplayName"))).OrderBy(Function(n) n).ToArray()
+        Answering(Sub() picker.ShowDialog(),
+                  Sub(f)
+                      picker.btnShowTree.PerformClick()
+                      picker.AdTree.TopNode.Nodes.Cast(Of UltraTreeNode).First(Function(n) n.Text = "Contacts").Selected = True
+                      picker.popTree.Close()
+                      Assert.Equal({"Fred Foreign", "Gina Guest", "Hank Admin"}, listed())
+                      Answering(Sub() picker.btnShowTypes.PerformClick(),
+                                Sub(t)
+                                    CType(t, frmObjectTypes).panelMain.Controls.OfType(Of ComponentFactory.Krypton.Toolkit.KryptonCheckBox).Single(Function(c) c.Text = "Groups").Checked = True
+                                    CType(t, frmObjectTypes).btnOK.PerformClick()
+                                End Sub)
+                      Assert.Equal("Contacts, Groups", picker.lblTypes.Text)
+                      Assert.Contains("Partners", listed())
+                      Answering(Sub() picker.btnLoadListFromClipboard.PerformClick(),
+                                Sub(c)
+                                    CType(c, frmLoadFromClipboard).txtDetails.Text = "Fred;Gina"
+                                    CType(c, frmLoadFromClipboard).btnOK.PerformClick()
+                                End Sub)
+                      Assert.Equal({"Fred Foreign", "Gina Guest"}, listed())
+                      Answering(Sub() picker.btnConnectAs.PerformClick(),
+                                Sub(c)
+                                    CType(c, frmConnectAs).txtUsername.Text = "TARGET\Administrator"
+                                    CType(c, frmConnectAs).txtPassword.Text = "Target#Pass1"
+                                    CType(c, frmConnectAs).KryptonButton1.PerformClick()
+                                End Sub)
+                      ' Connecting again starts over at the top of the directory.
+                      Assert.Equal("DC=target,DC=example", picker.AdTree.SelectedNode.DistinguishedName)
+                      Assert.Empty(listed())
+                      picker.btnCancel.PerformClick()
+                  End Sub)
     End Sub
 
     <Fact>

@@ -119,8 +119,11 @@ Namespace Infragistics.Win.UltraWinTree
             _nodes.Remove(node)
         End Sub
 
+        ''' <summary>Removes the nodes; those of them that were selected are no longer.</summary>
         Public Sub Clear()
+            Dim tree As UltraTree = If(_nodes.Count = 0, Nothing, TryCast(_nodes(0).TreeView, UltraTree))
             _nodes.Clear()
+            If tree IsNot Nothing Then tree.SelectedNodes.Where(Function(n) n.TreeView Is Nothing).ToList().ForEach(Function(n) tree.SelectedNodes.Remove(n))
         End Sub
 
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
@@ -348,7 +351,8 @@ Namespace Infragistics.Win.UltraWinTree
         ''' <summary>The selected node; until one is selected, the first node is the active one.</summary>
         Public ReadOnly Property ActiveNode As UltraTreeNode
             Get
-                Return If(TryCast(SelectedNode, UltraTreeNode), TopNode)
+                Dim node As UltraTreeNode = TryCast(SelectedNode, UltraTreeNode)
+                Return If(node IsNot Nothing AndAlso node.TreeView Is Me, node, TopNode)
             End Get
         End Property
 
