@@ -32,9 +32,6 @@ Public Class ContactCleanupTests
             <object dn=<%= "CN=Partners" & Ou %> class="group" sAMAccountName="partners" displayName="Partners" groupType="8"><a n="member"><%= "CN=Fred Foreign" & Ou %></a></object>)
         doc.Save(_directoryFile)
         Environment.SetEnvironmentVariable("ELLERIX_DIRECTORY", _directoryFile)
-        ' The wizard loads 018 from its own folder, where the build puts it beside the wizard.
-        Dim exchange = Path.Combine(Path.GetDirectoryName(GetType(FrmAdClean).Assembly.Location), "Ellerix.Staging.Ex2010PowerShell.dll")
-        If Not File.Exists(exchange) Then File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Ellerix.Staging.Ex2010PowerShell.dll"), exchange)
     End Sub
 
     Private Shared Function Contact(name As String, mailAlias As String, ParamArray extra As XElement()) As XElement
