@@ -142,7 +142,7 @@ Public Class ContactCleanupTests
         ClickNext(wiz, 4)
         Answering(Sub() wiz.ButBrowseForNewTargetContiner.PerformClick(),
                   Sub(f)
-                      Dim browser = CType(f, FormBrowseAD)
+                      Dim browser = CType(f, AdClean.FormBrowseAD)
                       browser.AdBrowser1.treeview2.Nodes(0).Nodes.Cast(Of UltraTreeNode).First(Function(n) n.Text = "Migrated").Selected = True
                       browser.CmdSelect.PerformClick()
                   End Sub)
