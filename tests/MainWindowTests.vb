@@ -40,15 +40,22 @@ Public Class MainWindowTests
             Catch ex As TargetInvocationException When TypeOf ex.InnerException Is InvalidOperationException AndAlso Attempt < 5
             End Try
         Next
+        ' The test host's own agreement folder starts empty, as a run stopped midway leaves its agreements there.
+        For Each Folder In Directory.GetDirectories(Common.ConnectionAgreementDir, "CA-*")
+            Directory.Delete(Folder, True)
+        Next
         Return Application
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Licensed = False
-        Main.Dispose()
-        For Each Folder In Folders.Where(Function(f) Directory.Exists(f))
-            Directory.Delete(Folder, True)
-        Next
+        Try
+            Main.Dispose()
+        Finally
+            For Each Folder In Folders.Where(Function(f) Directory.Exists(f))
+                Directory.Delete(Folder, True)
+            Next
+        End Try
     End Sub
 
     Private Shared Property Licensed As Boolean
@@ -94,20 +101,19 @@ Public Class MainWindowTests
     End Sub
 
     ''' <summary>
-    ''' Runs Job; each modal dialog it opens is noted, and answered: a message box with Yes, any
-    ''' other form by Answer, which closes it.
+    ''' Runs Job; each modal dialog it opens is noted once shown, and answered on its own thread: a
+    ''' message box with Yes (until it closes), any other form by Answer, which closes it. A watcher
+    ''' thread looks for the dialogs, as the job's thread is held by them.
     ''' </summary>
     Private Sub Run(Job As Action, Optional Answer As Action(Of Form) = Nothing)
         Dim Seen As New HashSet(Of Form)
         Dim Failure As Exception = Nothing
-        Using Watch As New Timer With {.Interval = 50}
-            AddHandler Watch.Tick, Sub()
-                                       For Each Dialog As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal AndAlso Seen.Add(f)).ToArray
+        Dim Reply As Action(Of Form) = Sub(Dialog)
                                            Dim Text As FieldInfo = Dialog.GetType.GetField("msgbox_text", Any)
                                            If Text IsNot Nothing Then
-                                               Dialogs.Add(Dialog.Text & ": " & CStr(Text.GetValue(Dialog)))
+                                               If Seen.Add(Dialog) Then Dialogs.Add(Dialog.Text & ": " & CStr(Text.GetValue(Dialog)))
                                                Dialog.DialogResult = DialogResult.Yes
-                                           Else
+                                           ElseIf Seen.Add(Dialog) Then
                                                Dialogs.Add(Dialog.GetType.Name)
                                                Try
                                                    Answer(Dialog)
@@ -116,11 +122,26 @@ Public Class MainWindowTests
                                                    Dialog.Close()
                                                End Try
                                            End If
-                                       Next
-                                   End Sub
-            Watch.Start()
+                                       End Sub
+        Dim Watching As Boolean = True
+        Dim Watcher As New Threading.Thread(Sub()
+                                                While Watching
+                                                    Threading.Thread.Sleep(50)
+                                                    Try
+                                                        For Each Dialog As Form In Application.OpenForms.Cast(Of Form).ToArray.Where(Function(f) f.Modal AndAlso f.Visible AndAlso f.IsHandleCreated)
+                                                            Dialog.BeginInvoke(Reply, Dialog)
+                                                        Next
+                                                    Catch ex As Exception
+                                                    End Try
+                                                End While
+                                            End Sub) With {.IsBackground = True}
+        Watcher.Start()
+        Try
             Job()
-        End Using
+        Finally
+            Watching = False
+            Watcher.Join()
+        End Try
         If Failure IsNot Nothing Then Throw New Exception("In a dialog: " & Failure.Message, Failure)
     End Sub
 
@@ -499,6 +520,7 @@ Public Class MainWindowTests
         Handler("CopyToolStripMenuItem_Click")
         SelectAgreement("Target")
         Run(Sub() Handler("PasteAgreementSchemaToolStripMenuItem_Click"))
+        Assert.Equal({"Confirm paste"}, Dialogs.Select(Function(d) d.Split(":"c)(0)))
         Assert.Equal(File.ReadAllBytes(Source), File.ReadAllBytes(Target))
         Assert.Equal("old schema", File.ReadAllText(Target & ".bak"))
     End Sub
