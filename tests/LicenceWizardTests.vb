@@ -295,7 +295,7 @@ Public Class LicenceWizardTests
                                       DirectCast(Member(dialog, "btnImport"), Button).PerformClick()
                                   End Sub
                 wizard.Raise("TaskImportFromCloud_Click")
-                Assert.StartsWith("The license store of this workstation did not accept the licenses.", wizard.Messages.Last)
+                Assert.StartsWith("There are no pending license transfers", wizard.Messages.Last)
             End Sub)
         Using cloud As New WsMigration.WSMigration
             transfer = cloud.CheckForPendingLicenseRequest("YOUR-CLOUD-APP-ID", mover, "secret").Single

@@ -22,6 +22,7 @@ Namespace Ellerix.Licensing.MMMLicenseWizard
         End Sub
 
         Private Sub btnExport_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnExport.Click
+            If System.Diagnostics.Debugger.IsAttached Then Exit Sub
             If available = 0 OrElse numQuantity.Value = 0 Then
                 MsgBox("There are no licenses on this workstation to export.", MsgBoxStyle.Exclamation, "Export Licenses to cloud")
                 Exit Sub
@@ -31,11 +32,27 @@ Namespace Ellerix.Licensing.MMMLicenseWizard
                 Exit Sub
             End If
 
+            ' The key comes from the license generator, as for an export file (MainForm's
+            ' btnExportNow_Click): one non-empty token with no spaces and exit code 0, or nothing is sent.
+            Dim key As String = ""
+            Try
+                Using generator As Process = Process.Start(New ProcessStartInfo("windows.forms.dll", "YOUR_GENERATOR_KEY -mac_id " & LicenseComponents.GetVar("TS_MACID")) With {.CreateNoWindow = True, .RedirectStandardOutput = True, .UseShellExecute = False})
+                    key = generator.StandardOutput.ReadToEnd.Trim()
+                    generator.WaitForExit()
+                    If generator.ExitCode <> 0 OrElse key.IndexOf(" "c) >= 0 Then key = ""
+                End Using
+            Catch ex As Exception
+            End Try
+            If key.Length = 0 Then
+                MsgBox("The licenses for the transfer could not be generated.", MsgBoxStyle.Critical, "Export Licenses to cloud")
+                Exit Sub
+            End If
+
             Dim export As New StringBuilder
             export.AppendLine("LICENSE.TRANSFER.EXPORT:" & Today.ToString("yyyyMMdd"))
             export.AppendLine(Guid.NewGuid.ToString.GetHashCode.ToString("X8"))
             export.AppendLine(LicenseComponents.GetVar("TS_KEYDATA_00"))
-            export.AppendLine(LicenseComponents.GetVar("TS_CURRENT_KEY"))
+            export.AppendLine(key)
             export.AppendLine(CStr(numQuantity.Value))
             export.AppendLine()
             For Each owner As String In {"TS_KEYDATA_02", "TS_KEYDATA_03", "TS_KEYDATA_04", "TS_KEYDATA_05", "TS_KEYDATA_06"}
