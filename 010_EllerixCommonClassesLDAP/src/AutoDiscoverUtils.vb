@@ -15,8 +15,8 @@ Namespace Global
         Private Const ResponseSchema As String = "http://schemas.microsoft.com/exchange/autodiscover/outlook/responseschema/2006a"
 
         ''' <summary>
-        ''' The modern-auth token cache. It lives in the MAPI library above this one, which hands it
-        ''' in; it is called late bound.
+        ''' The modern-auth token cache, called late bound. Nothing in this code base sets it; the
+        ''' Office 365 modern-auth branch of 012's Profile that calls it needs Outlook 15 or later.
         ''' </summary>
         Public Shared RC As Object
 

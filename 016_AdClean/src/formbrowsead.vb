@@ -313,7 +313,7 @@ Public Class FormBrowseAD
                         Beep()
                         Exit Sub
                     End If
-                Case "TOP"
+                Case "Top"
                     ' we probably selected the ad root
                     If Not AllowContainerSelection Then
                         Beep()

@@ -35,7 +35,6 @@ Partial Public Class FrmWiz
     Private Sub cmdNext_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdNext.Click
 
         Dim CurrentTab As Integer = CType(UltraTab1.SelectedTab.Tag, Integer)
-        moveNext = True
 
         Select Case CurrentTab
             Case 0
@@ -134,13 +133,11 @@ Partial Public Class FrmWiz
                 Exit Sub
         End Select
 
-        If moveNext Then
-            AllowTabChange = True
-            UltraTab1.SelectedTab = UltraTab1.Tabs(CurrentTab + 1)
-            AllowTabChange = False
-            CmdBack.Enabled = True
-            ShowTabOptions(CurrentTab + 1)
-        End If
+        AllowTabChange = True
+        UltraTab1.SelectedTab = UltraTab1.Tabs(CurrentTab + 1)
+        AllowTabChange = False
+        CmdBack.Enabled = True
+        ShowTabOptions(CurrentTab + 1)
 
     End Sub
 

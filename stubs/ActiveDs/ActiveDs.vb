@@ -1,6 +1,6 @@
 ' Stand-in for the Active DS Type Library (COM interop "ActiveDs"): the security descriptor, its
 ' access control list and entries, and the ADS_* values that the project calls; plain objects that
-' hold what is set on them, so a directory can hand a descriptor out and take it back.
+' hold what is set on them. The directory stand-in hands out no nTSecurityDescriptor.
 Namespace ActiveDs
 
     Public Enum ADS_RIGHTS_ENUM
@@ -25,23 +25,12 @@ Namespace ActiveDs
     End Class
 
     Public Class AccessControlList
-        Implements IEnumerable
 
         Private ReadOnly _aces As New List(Of Object)
 
         Public Sub AddAce(ByVal ace As Object)
             _aces.Add(ace)
         End Sub
-
-        Public ReadOnly Property AceCount As Integer
-            Get
-                Return _aces.Count
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return _aces.GetEnumerator()
-        End Function
     End Class
 
     Public Class SecurityDescriptor

@@ -58,9 +58,7 @@ Namespace Encryption
     Public Class Symmetric
         Public Enum Provider
             DES
-            RC2
             Rijndael
-            TripleDES
         End Enum
 
         Private ReadOnly _algorithm As SymmetricAlgorithm
@@ -68,8 +66,6 @@ Namespace Encryption
         Public Sub New(ByVal provider As Provider, Optional ByVal useDefaultInitializationVector As Boolean = True)
             Select Case provider
                 Case Provider.DES : _algorithm = New DESCryptoServiceProvider()
-                Case Provider.RC2 : _algorithm = New RC2CryptoServiceProvider()
-                Case Provider.TripleDES : _algorithm = New TripleDESCryptoServiceProvider()
                 Case Else : _algorithm = New RijndaelManaged()
             End Select
             If useDefaultInitializationVector Then

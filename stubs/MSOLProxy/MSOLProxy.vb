@@ -64,18 +64,6 @@ Module MSOLProxy
                 Case Method.Methods.SetVariable
                     _variables(CStr(m.MethodParameters("varname"))) = m.MethodParameters("value")
                     Return New [Return](GetType(Boolean), HttpStatusCode.OK, m.MethodID, m.SessionID, True)
-                Case Method.Methods.GetVariable
-                    Dim value As Object = Nothing
-                    If Not _variables.TryGetValue(CStr(m.MethodParameters("varname")), value) Then value = m.MethodParameters("default")
-                    Return New [Return](If(value Is Nothing, Nothing, value.GetType()), HttpStatusCode.OK, m.MethodID, m.SessionID, TypelessObject.CreateFromObject(value))
-                Case Method.Methods.ClearVariable
-                    _variables(CStr(m.MethodParameters("varname"))) = Nothing
-                    Return New [Return](GetType(Boolean), HttpStatusCode.OK, m.MethodID, m.SessionID, True)
-                Case Method.Methods.ClearVariables
-                    For Each name As String In CType(m.MethodParameters("varnames"), String())
-                        _variables(name) = Nothing
-                    Next
-                    Return New [Return](GetType(Boolean), HttpStatusCode.OK, m.MethodID, m.SessionID, True)
                 Case Method.Methods.RemoveVariable
                     Return New [Return](GetType(Boolean), HttpStatusCode.OK, m.MethodID, m.SessionID, _variables.Remove(CStr(m.MethodParameters("varname"))))
                 Case Method.Methods.RunMSOnlinePowershellScript

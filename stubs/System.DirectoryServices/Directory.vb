@@ -67,7 +67,6 @@ Namespace System.DirectoryServices
     Friend NotInheritable Class DirServer
         Public Name As String
         Public DomainDn As String
-        Public SiteName As String
         Public ServerDn As String
         Public IsGlobalCatalog As Boolean
     End Class
@@ -145,8 +144,6 @@ Namespace System.DirectoryServices
                     Dim ref = o.Text("serverReference")
                     Dim at = ref.IndexOf("DC=", StringComparison.OrdinalIgnoreCase)
                     If at >= 0 Then s.DomainDn = DomainOf(ref.Substring(at))
-                    Dim parts = DnText.Split(o.Dn)
-                    If parts.Count > 2 Then s.SiteName = DnText.RdnValue(parts(2))
                     Dim ntds As DirObject = Nothing
                     If Index.TryGetValue(DnText.Normalize("CN=NTDS Settings," & o.Dn), ntds) Then
                         Dim options As Long

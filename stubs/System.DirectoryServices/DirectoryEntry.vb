@@ -186,18 +186,6 @@ Namespace System.DirectoryServices
             End Get
         End Property
 
-        Friend ReadOnly Property BindUser As String
-            Get
-                Return Username
-            End Get
-        End Property
-
-        Friend ReadOnly Property BindPassword As String
-            Get
-                Return GetPassword()
-            End Get
-        End Property
-
         Friend Function Resolve(forests As List(Of DirForest)) As Target
             Return DirectoryStore.Resolve(forests, _path, Username, GetPassword())
         End Function
@@ -445,10 +433,6 @@ Namespace System.DirectoryServices
             MoveTo(Parent, newName)
         End Sub
 
-        Public Sub MoveTo(newParent As DirectoryEntry)
-            MoveTo(newParent, Nothing)
-        End Sub
-
         Public Sub MoveTo(newParent As DirectoryEntry, newName As String)
             Dim newDn = Store.Write(
                 Function(forests)
@@ -551,10 +535,6 @@ Namespace System.DirectoryServices
                 End Function)
             child.Unbind()
         End Sub
-
-        Friend Function DnOfPath() As String
-            Return AdsPath.Parse(_path).Dn
-        End Function
 
         Public Sub Close()
             Unbind()
@@ -783,15 +763,6 @@ Namespace System.DirectoryServices
         Public Function Contains(value As Object) As Boolean
             Return InnerList.Contains(value)
         End Function
-
-        Public Function IndexOf(value As Object) As Integer
-            Return InnerList.IndexOf(value)
-        End Function
-
-        Public Sub Insert(index As Integer, value As Object)
-            InnerList.Insert(index, value)
-            Record("replace", InnerList.Cast(Of Object))
-        End Sub
 
         Public Sub Remove(value As Object)
             Dim at = InnerList.IndexOf(value)

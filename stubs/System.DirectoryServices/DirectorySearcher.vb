@@ -82,27 +82,11 @@ Namespace System.DirectoryServices
             Me.New(searchRoot, filter, Nothing, SearchScope.Subtree)
         End Sub
 
-        Public Sub New(searchRoot As DirectoryEntry, filter As String, propertiesToLoad As String())
-            Me.New(searchRoot, filter, propertiesToLoad, SearchScope.Subtree)
-        End Sub
-
-        Public Sub New(searchRoot As DirectoryEntry, filter As String, propertiesToLoad As String(), scope As SearchScope)
+        Private Sub New(searchRoot As DirectoryEntry, filter As String, propertiesToLoad As String(), scope As SearchScope)
             _searchRoot = searchRoot
             Me.Filter = filter
             If propertiesToLoad IsNot Nothing Then _propertiesToLoad.AddRange(propertiesToLoad)
             _scope = scope
-        End Sub
-
-        Public Sub New(filter As String)
-            Me.New(Nothing, filter, Nothing, SearchScope.Subtree)
-        End Sub
-
-        Public Sub New(filter As String, propertiesToLoad As String())
-            Me.New(Nothing, filter, propertiesToLoad, SearchScope.Subtree)
-        End Sub
-
-        Public Sub New(filter As String, propertiesToLoad As String(), scope As SearchScope)
-            Me.New(Nothing, filter, propertiesToLoad, scope)
         End Sub
 
         Public Property SearchRoot As DirectoryEntry

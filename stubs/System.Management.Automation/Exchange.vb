@@ -235,7 +235,7 @@ Namespace System.Management.Automation
             Dim dbs = Search(RootDse("configurationNamingContext"), "(&(objectClass=msExchPrivateMDB)(name=" & Escape(database) & "))")
             If dbs.Count = 0 Then Throw New ExchangeError("Couldn't find database """ & database & """. Make sure you have typed it correctly.")
             Dim owner = Search(CStr(dbs(0).Properties("msExchOwningServer")(0)), "(objectClass=*)").First()
-            Dim result = EnableRecipient(e, "UserMailbox", Text(parameters, "Alias"), "")
+            EnableRecipient(e, "UserMailbox", Text(parameters, "Alias"), "")
             e.Properties("homeMDB").Value = CStr(dbs(0).Properties("distinguishedName")(0))
             e.Properties("msExchHomeServerName").Value = CStr(owner.Properties("legacyExchangeDN")(0))
             e.Properties("msExchMailboxGuid").Value = Guid.NewGuid().ToByteArray()
@@ -300,7 +300,7 @@ Namespace System.Management.Automation
                     Dim serverName = CStr(sr.Properties("name")(0))
                     Return PSObject.Deserialized(TypeRoot & "ExchangeServer", New Dictionary(Of String, Object) From {
                         {"Identity", serverName}, {"Name", serverName}, {"Fqdn", serverName & "." & domain}, {"Domain", domain},
-                        {"Site", domain & "/Configuration/Sites/" & site.Split(","c)(0).Substring(3)}, {"Edition", "Standard"},
+                        {"Site", domain & "/Configuration/Sites/" & If(site = "", "", site.Split(","c)(0).Substring(3))}, {"Edition", "Standard"},
                         {"AdminDisplayVersion", version}, {"ExchangeLegacyDN", CStr(sr.Properties("legacyExchangeDN")(0))},
                         {"DistinguishedName", CStr(sr.Properties("distinguishedName")(0))}, {"IsValid", True},
                         {"IsE14OrLater", Not version.StartsWith("Version 8.") AndAlso Not version.StartsWith("Version 6.")},

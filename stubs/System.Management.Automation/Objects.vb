@@ -22,10 +22,6 @@ Namespace System.Management.Automation
             End Get
         End Property
 
-        Public Function ToBool() As Boolean
-            Return _isPresent
-        End Function
-
         Public Overrides Function ToString() As String
             Return _isPresent.ToString()
         End Function

@@ -194,11 +194,9 @@ Namespace System.Management.Automation.Runspaces
     ''' <summary>A session made by New-PSSession, over a remote runspace.</summary>
     Public NotInheritable Class PSSession
         Private ReadOnly _runspace As Runspace
-        Private ReadOnly _configurationName As String
 
-        Friend Sub New(runspace As Runspace, configurationName As String)
+        Friend Sub New(runspace As Runspace)
             _runspace = runspace
-            _configurationName = configurationName
         End Sub
 
         Public ReadOnly Property Runspace As Runspace
@@ -210,12 +208,6 @@ Namespace System.Management.Automation.Runspaces
         Public ReadOnly Property ComputerName As String
             Get
                 Return _runspace.ConnectionInfo.ComputerName
-            End Get
-        End Property
-
-        Public ReadOnly Property ConfigurationName As String
-            Get
-                Return _configurationName
             End Get
         End Property
 
@@ -489,7 +481,7 @@ Namespace System.Management.Automation
             Dim info As New WSManConnectionInfo(uri, Convert.ToString(Value(parameters, "ConfigurationName")), credential)
             Dim rs = RunspaceFactory.CreateRunspace(info)
             rs.Open()
-            Return New PSSession(rs, Convert.ToString(Value(parameters, "ConfigurationName")))
+            Return New PSSession(rs)
         End Function
 
         ''' <summary>Format-List | Out-String: "Name : Value" lines for each object.</summary>

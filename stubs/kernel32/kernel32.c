@@ -1,5 +1,5 @@
 /* Stand-in for the Windows kernel32.dll under Mono on Linux (libkernel32.so in out/): only the
-   functions that the licence client and the mailslot classes declare (014 and 004 _______/API.vb,
+   functions that the licence client and the mailslot classes call (014 and 004 _______/API.vb,
    014 _______/Components.vb).
 
    A mailslot is a Unix datagram socket bound in Linux's abstract namespace under the address
@@ -185,16 +185,6 @@ EXPORT int GetMailslotInfo(intptr_t handle, int *max_message_size, int *next_siz
     return 1;
 }
 
-EXPORT int SetMailslotInfo(intptr_t handle, int read_timeout)
-{
-    slot *s = handle_slot(handle);
-
-    if (!s || !s->reader)
-        return fail(ERROR_INVALID_HANDLE);
-    s->read_timeout = read_timeout;
-    return 1;
-}
-
 /* Reads the next whole message, waiting for one as long as the read timeout says. */
 EXPORT int ReadFile(intptr_t handle, void *buffer, int size, int *read, void *overlapped)
 {
@@ -278,35 +268,6 @@ EXPORT int CloseHandle(intptr_t handle)
     }
     pthread_mutex_destroy(&s->lock);
     free(s);
-    return 1;
-}
-
-/* BY_HANDLE_FILE_INFORMATION of the socket behind a mailslot handle. */
-EXPORT int GetFileInformationByHandle(intptr_t handle, uint32_t *info)
-{
-    slot *s = handle_slot(handle);
-    struct stat st;
-    const struct timespec *times[3];
-    uint64_t filetime;
-    int i;
-
-    if (!s || !info)
-        return fail(ERROR_INVALID_HANDLE);
-    if (fstat(s->fd, &st))
-        return fail(ERROR_GEN_FAILURE);
-    times[0] = &st.st_ctim, times[1] = &st.st_atim, times[2] = &st.st_mtim;
-    memset(info, 0, 13 * sizeof *info);
-    info[0] = 0x80; /* FILE_ATTRIBUTE_NORMAL */
-    for (i = 0; i < 3; i++) {
-        /* 100 ns ticks since 1601-01-01 */
-        filetime = ((uint64_t)times[i]->tv_sec + 11644473600ULL) * 10000000ULL + (uint64_t)times[i]->tv_nsec / 100;
-        info[1 + 2 * i] = (uint32_t)filetime;
-        info[2 + 2 * i] = (uint32_t)(filetime >> 32);
-    }
-    info[7] = (uint32_t)st.st_dev;
-    info[10] = (uint32_t)st.st_nlink;
-    info[11] = (uint32_t)((uint64_t)st.st_ino >> 32);
-    info[12] = (uint32_t)st.st_ino;
     return 1;
 }
 

@@ -16,24 +16,6 @@ Public Class RdnComponent
         Me._valueType = valueType
     End Sub
 
-    Public ReadOnly Property Type() As String
-        Get
-            Return _type
-        End Get
-    End Property
-
-    Public ReadOnly Property Value() As String
-        Get
-            Return _value
-        End Get
-    End Property
-
-    Public ReadOnly Property ValueType() As RdnValueType
-        Get
-            Return _valueType
-        End Get
-    End Property
-
     Public Overrides Function GetHashCode() As Integer
         Return Me._type.ToUpperInvariant().GetHashCode() Xor Me._value.ToUpperInvariant().GetHashCode()
     End Function

@@ -1,6 +1,3 @@
-Imports MAPI33
-Imports MAPI33.MapiTypes
-
 Namespace Ellerix.CommonClasses.Exchange
 
     ''' <summary>An object of a store that is opened by entry ID and released with Dispose.</summary>

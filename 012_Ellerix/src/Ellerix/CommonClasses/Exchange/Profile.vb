@@ -467,7 +467,7 @@ Partial Public Class Profile
                                                     Dim mAuthToken = AutoDiscoverUtils.RC.GetModernAuthToken(Creds?.UserName, Creds?.Password)
                                                     If mAuthToken IsNot Nothing Then
                                                         prov(StringTags.ModernAuthUpn, "|") = mAuthToken.UPN
-                                                        prov(1024917535) = ""
+                                                        prov.AddProperty("", 1024917535)
                                                         ' The "_ADAL" suffix is the marker
                                                         ' IsModernAuthProfile searches for.
                                                         prov(StringTags.ModernAuthObjectID, "|") = mAuthToken.OID & "_ADAL"

@@ -592,10 +592,6 @@ Namespace Ellerix.CommonClasses.Exchange
                     SetProperty(value)
                 End Set
             End Property
-            ''' <summary>A string given where a property is expected: a Unicode string value.</summary>
-            Public Shared Widening Operator CType(ByVal value As String) As PropertyClass
-                Return New PropertyClass(New MapiTypes.MapiUnicode(CType(&H1FUI, MAPI33.Tags), value), Nothing)
-            End Operator
             Friend Sub SetMapiValue(ByVal Value As MapiTypes.Value)
                 _value = Value
             End Sub

@@ -1,6 +1,3 @@
-Imports MAPI33
-Imports MAPI33.MapiTypes
-
 Namespace Ellerix.CommonClasses.Exchange
 
     ''' <summary>

@@ -1,5 +1,3 @@
-Imports MAPI33
-
 Namespace Ellerix.CommonClasses.Exchange
 
     Partial Public Class StoresClass

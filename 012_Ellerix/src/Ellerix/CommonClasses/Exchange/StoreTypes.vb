@@ -1,5 +1,3 @@
-Imports MAPI33
-
 Namespace Ellerix.CommonClasses.Exchange
 
     ''' <summary>A flag value with the name its enum gives it.</summary>

@@ -1,6 +1,3 @@
-Imports MAPI33
-Imports MAPI33.MapiTypes
-
 Namespace Ellerix.CommonClasses.Exchange
 
     ''' <summary>
@@ -170,20 +167,12 @@ Namespace Ellerix.CommonClasses.Exchange
 
         ''' <summary>The 6-byte global counter of a folder entry ID (bytes 38 to 43), as a number.</summary>
         Public Shared Function GetGlobalCounterFromFolderID(ByVal FolderID As MAPI33.ENTRYID) As Long
-            Return CounterAt(FolderID.ab, 38)
+            Return (New MapiNET.EIDs.ExchangeFolderEntryID With {.Bytes = FolderID.ab}).FolderGlobalCounter
         End Function
 
         ''' <summary>The 6-byte global counter of the message in a message entry ID (bytes 62 to 67).</summary>
         Public Shared Function GetGlobalCounterFromMessageID(ByVal MessageID As MAPI33.ENTRYID) As Long
-            Return CounterAt(MessageID.ab, 62)
-        End Function
-
-        Private Shared Function CounterAt(ByVal b As Byte(), ByVal offset As Integer) As Long
-            Dim c As Long
-            For i = 0 To 5
-                c = (c << 8) Or b(offset + i)
-            Next
-            Return c
+            Return (New MapiNET.EIDs.ExchangeMessageEntryID With {.Bytes = MessageID.ab}).MessageGlobalCounter
         End Function
 
         Public Shared Function HexStringToBytes(ByVal hex As String) As Byte()
