@@ -33,10 +33,6 @@ Namespace Infragistics.Win.UltraWinEditors
             Return Add(New ValueListItem(dataValue))
         End Function
 
-        Public Function Add(ByVal dataValue As Object, ByVal displayText As String) As ValueListItem
-            Return Add(New ValueListItem(dataValue, displayText))
-        End Function
-
         Public Sub AddRange(ByVal items As ValueListItem())
             _items.AddRange(items)
         End Sub
@@ -59,7 +55,6 @@ Namespace Infragistics.Win.UltraWinEditors
         Private _readOnly As Boolean
 
         Public Event SelectionChanged As EventHandler
-        Public Event ValueChanged As EventHandler
 
         Public Sub New()
             Items = New ValueListItemsCollection(MyBase.Items)
@@ -142,7 +137,6 @@ Namespace Infragistics.Win.UltraWinEditors
         Protected Overrides Sub OnSelectedIndexChanged(ByVal e As EventArgs)
             MyBase.OnSelectedIndexChanged(e)
             RaiseEvent SelectionChanged(Me, e)
-            RaiseEvent ValueChanged(Me, e)
         End Sub
 
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit

@@ -323,10 +323,6 @@ Namespace Infragistics.Win.UltraWinGrid
             End Get
         End Property
 
-        Public Function Exists(ByVal key As String) As Boolean
-            Return Item(key) IsNot Nothing
-        End Function
-
         Public Sub AddRange(ByVal columns As Object())
             For Each column As UltraGridColumn In columns
                 column.Grid = _band.Grid

@@ -79,12 +79,6 @@ Namespace Infragistics.Win.UltraWinTabControl
                 If Owner IsNot Nothing Then Owner.ShowPages()
             End Set
         End Property
-
-        Public ReadOnly Property Index As Integer
-            Get
-                Return If(Owner Is Nothing, -1, Owner.Tabs.IndexOf(Me))
-            End Get
-        End Property
     End Class
 
     Public Class UltraTabsCollection
@@ -128,16 +122,6 @@ Namespace Infragistics.Win.UltraWinTabControl
         Public ReadOnly Property Tab As UltraTab
     End Class
 
-    Public Class ActiveTabChangedEventArgs
-        Inherits EventArgs
-
-        Public Sub New(ByVal tab As UltraTab)
-            Me.Tab = tab
-        End Sub
-
-        Public ReadOnly Property Tab As UltraTab
-    End Class
-
     Public Class UltraTabControl
         Inherits TabControl
         Implements ISupportInitialize
@@ -146,7 +130,6 @@ Namespace Infragistics.Win.UltraWinTabControl
         Private _appearance As Appearance
 
         Public Event ActiveTabChanging As EventHandler(Of ActiveTabChangingEventArgs)
-        Public Event ActiveTabChanged As EventHandler(Of ActiveTabChangedEventArgs)
 
         Public Sub New()
             Tabs = New UltraTabsCollection(Me)
@@ -203,12 +186,6 @@ Namespace Infragistics.Win.UltraWinTabControl
             End Set
         End Property
 
-        Public ReadOnly Property ActiveTab As UltraTab
-            Get
-                Return SelectedTab
-            End Get
-        End Property
-
         ''' <summary>Puts the pages of the visible tabs in the tab control, in the tabs' order.</summary>
         Friend Sub ShowPages()
             Dim wanted As New List(Of TabPage)
@@ -250,7 +227,6 @@ Namespace Infragistics.Win.UltraWinTabControl
         Protected Overrides Sub OnSelectedIndexChanged(ByVal e As EventArgs)
             MyBase.OnSelectedIndexChanged(e)
             ShowSharedControls()
-            RaiseEvent ActiveTabChanged(Me, New ActiveTabChangedEventArgs(SelectedTab))
         End Sub
 
         ''' <summary>The shared controls page is kept aside, not shown as a tab.</summary>

@@ -10,13 +10,7 @@ Namespace Infragistics.Win
             Me.DataValue = dataValue
         End Sub
 
-        Public Sub New(ByVal dataValue As Object, ByVal displayText As String)
-            Me.DataValue = dataValue
-            Me.DisplayText = displayText
-        End Sub
-
         Public Property DataValue As Object
-        Public Property Tag As Object
 
         Private _displayText As String
 

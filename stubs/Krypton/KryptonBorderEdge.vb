@@ -14,7 +14,6 @@ Namespace ComponentFactory.Krypton.Toolkit
 
         Public ReadOnly Property StateCommon As PaletteState
         Public Property PaletteMode As PaletteMode
-        Public Overrides Property AutoSize As Boolean
     End Class
 
 End Namespace

@@ -385,21 +385,12 @@ Namespace __MAPI33__INTERNALS__
         End Function
 
         Public Function GetMessageStatus(ByVal eid As ENTRYID, ByRef status As MSGSTATUS) As [Error]
-            Return GetMessageStatus(eid, 0, status)
-        End Function
-        Public Function GetMessageStatus(ByVal eid As ENTRYID, ByVal flags As Object, ByRef status As MSGSTATUS) As [Error]
             Dim c = Store.CounterOf(eid.ab)
             If c < 0 OrElse Store.LoadObject(c) Is Nothing Then Return [Error].NotFound
             status = 0
             Return [Error].Success
         End Function
 
-        Public Function EmptyFolder(ByVal uiParam As Object, ByVal progress As Object, ByVal flags As Object) As [Error]
-            For Each m In Store.Children(Rec.Counter, StoreFiles.MessageObject)
-                Store.DeleteObject(m.Counter)
-            Next
-            Return [Error].Success
-        End Function
 
         Public Overrides Function OpenProperty(ByVal tag As Tags, ByVal iid As Guid, ByVal options As Object, ByVal flags As Object, ByRef obj As IUnknown) As [Error]
             If iid = IExchangeModifyTable.IID AndAlso (CUInt(tag) = CUInt(Tags.PR_ACL_TABLE) OrElse CUInt(tag) = CUInt(Tags.PR_RULES_TABLE)) Then
@@ -742,10 +733,6 @@ Namespace __MAPI33__INTERNALS__
             count = View.Count
             Return [Error].Success
         End Function
-        Public Function GetRowCount(ByVal flags As Object, ByRef count As Integer) As [Error]
-            count = View.Count
-            Return [Error].Success
-        End Function
         ''' <summary>Reads up to count rows from the cursor as values(row, column); missing values are
         ''' error values of the column's tag.</summary>
         Public Function QueryRows(ByVal count As Integer, ByVal flags As Object, ByRef rows As Value(,)) As [Error]
@@ -808,15 +795,6 @@ Namespace __MAPI33__INTERNALS__
         End Sub
         Public Function CreateMsgService(ByVal service As String, ByVal displayName As String, ByVal uiParam As Object, ByVal flags As Object) As [Error]
             Profiles.AddService(ProfileName, service, displayName)
-            Return [Error].Success
-        End Function
-        Public Function DeleteMsgService(ByVal uid As Guid) As [Error]
-            Dim f = Profiles.SectionFile(ProfileName, uid)
-            If Not IO.File.Exists(f) Then Return [Error].NotFound
-            For Each p In Profiles.Providers(ProfileName, uid)
-                IO.File.Delete(Profiles.SectionFile(ProfileName, New Guid(DirectCast(Raw(p.Props, Profiles.PR_PROVIDER_UID), Byte()))))
-            Next
-            IO.File.Delete(f)
             Return [Error].Success
         End Function
         Public Function GetMsgServiceTable(ByVal flags As Object, ByRef table As IMAPITable) As [Error]
@@ -971,10 +949,6 @@ Namespace __MAPI33__INTERNALS__
         Public Function GetTable(ByRef table As IMAPITable) As [Error]
             table = New IMAPITable(Rows, If(IsAcl, AclColumns, RuleColumns))
             Return [Error].Success
-        End Function
-
-        Public Function GetTable(ByVal flags As Object, ByRef table As IMAPITable) As [Error]
-            Return GetTable(table)
         End Function
 
         ''' <summary>Adds, changes or removes rows (by PR_MEMBER_ID or PR_RULE_ID); ROWLIST_REPLACE on the

@@ -40,88 +40,6 @@ Namespace MAPI33.MapiRestrictions
         End Function
     End Class
 
-    ''' <summary>Compares a property with a value by a relational operator.</summary>
-    <Serializable()> Public Class [Property]
-        Inherits Restriction
-        Public Enum RELOPS
-            LT = 0
-            LE = 1
-            GT = 2
-            GE = 3
-            EQ = 4
-            NE = 5
-        End Enum
-        Public RelOp As RELOPS
-        Public PropTag As Tags
-        Public Prop As Value
-        Public Sub New(ByVal relOp As RELOPS, ByVal propTag As Tags, ByVal prop As Value)
-            Me.RelOp = relOp : Me.PropTag = propTag : Me.Prop = prop
-        End Sub
-        Friend Overrides Function Matches(ByVal getProp As Func(Of Tags, Value)) As Boolean
-            Dim v = getProp(PropTag)
-            If v Is Nothing OrElse TypeOf v Is MapiTypes.MapiError Then Return False
-            Dim c As Integer
-            If TypeOf v.Raw Is Byte() Then
-                c = String.CompareOrdinal(BitConverter.ToString(DirectCast(v.Raw, Byte())), BitConverter.ToString(DirectCast(Prop.Raw, Byte())))
-            Else
-                c = Comparer.Default.Compare(v.Raw, Prop.Raw)
-            End If
-            Select Case RelOp
-                Case RELOPS.LT : Return c < 0
-                Case RELOPS.LE : Return c <= 0
-                Case RELOPS.GT : Return c > 0
-                Case RELOPS.GE : Return c >= 0
-                Case RELOPS.NE : Return c <> 0
-                Case Else : Return c = 0
-            End Select
-        End Function
-    End Class
-
-    <Serializable()> Public Class Exist
-        Inherits Restriction
-        Public PropTag As Tags
-        Public Sub New(ByVal propTag As Tags)
-            Me.PropTag = propTag
-        End Sub
-        Friend Overrides Function Matches(ByVal getProp As Func(Of Tags, Value)) As Boolean
-            Dim v = getProp(PropTag)
-            Return v IsNot Nothing AndAlso Not TypeOf v Is MapiTypes.MapiError
-        End Function
-    End Class
-
-    <Serializable()> Public Class [And]
-        Inherits Restriction
-        Public Restrictions As Restriction()
-        Public Sub New(ByVal ParamArray restrictions As Restriction())
-            Me.Restrictions = restrictions
-        End Sub
-        Friend Overrides Function Matches(ByVal getProp As Func(Of Tags, Value)) As Boolean
-            Return Restrictions.All(Function(r) r.Matches(getProp))
-        End Function
-    End Class
-
-    <Serializable()> Public Class [Or]
-        Inherits Restriction
-        Public Restrictions As Restriction()
-        Public Sub New(ByVal ParamArray restrictions As Restriction())
-            Me.Restrictions = restrictions
-        End Sub
-        Friend Overrides Function Matches(ByVal getProp As Func(Of Tags, Value)) As Boolean
-            Return Restrictions.Any(Function(r) r.Matches(getProp))
-        End Function
-    End Class
-
-    <Serializable()> Public Class [Not]
-        Inherits Restriction
-        Public Restriction As Restriction
-        Public Sub New(ByVal restriction As Restriction)
-            Me.Restriction = restriction
-        End Sub
-        Friend Overrides Function Matches(ByVal getProp As Func(Of Tags, Value)) As Boolean
-            Return Not Restriction.Matches(getProp)
-        End Function
-    End Class
-
 End Namespace
 
 Namespace MAPI33.MapiRuleActions
@@ -514,9 +432,6 @@ Namespace MAPI33
         Public Shared Function FromIUnknown(ByVal obj As IUnknown) As IExchangeModifyTable
             Return DirectCast(obj, IExchangeModifyTable)
         End Function
-    End Class
-    Public Class IExchangeManageStore3
-        Inherits __MAPI33__INTERNALS__.ExchangeManageStore3
     End Class
     Public Class IExchangeManageStore4
         Inherits __MAPI33__INTERNALS__.ExchangeManageStore4

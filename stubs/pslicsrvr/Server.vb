@@ -3,7 +3,6 @@
 ' every "get.<name>:<reply slot>" is answered with "<name>=" (an empty value) on
 ' \\.\mailslot\<reply slot>, every "set." is dropped and nothing is stored. It serves
 ' \\.\mailslot\pslicsvr until it is ended; a second one finds the slot taken and ends at once.
-Imports System.Text
 Imports pslicsrvr.ЛИСЭНСЬ
 
 Module Server
@@ -27,12 +26,14 @@ Module Server
         Dim separator = request.LastIndexOf(":"c)
         If Not request.StartsWith("get.", StringComparison.OrdinalIgnoreCase) OrElse separator < 4 OrElse separator = request.Length - 1 Then Return
 
-        Dim reply As New StringBuilder(request.Substring(4, separator - 4) + "=")
-        Dim slot = API.CreateFile(New SlotName(request.Substring(separator + 1)).ToString(), IO.FileAccess.Write, IO.FileShare.ReadWrite, IntPtr.Zero, IO.FileMode.Open, IO.FileAttributes.Normal, 0)
-        If slot = New IntPtr(-1) Then Return
-        Dim written As Integer
-        API.WriteFile(slot, reply, reply.Length, written, Nothing)
-        API.CloseHandle(slot)
+        Dim reply As MailSlotWriter
+        Try
+            reply = New MailSlotWriter(New SlotName(request.Substring(separator + 1)))
+        Catch ex As Exception
+            Return
+        End Try
+        reply.WriteData(request.Substring(4, separator - 4) & "=")
+        reply.CloseMailSlot()
     End Sub
 
 End Module

@@ -9,7 +9,6 @@ Namespace Ellerix.CommonClasses.Exchange
     Public Class FolderListItem
         Public Property EntryID As MAPI33.ENTRYID
         Public Property DisplayName As String
-        Public Property Depth As Integer
     End Class
 
     ''' <summary>A stream over one property of a MAPI object; disposing it commits what was written.</summary>
@@ -261,7 +260,7 @@ Namespace Ellerix.CommonClasses.Exchange
             Dim result As New List(Of FolderListItem)
             ProcessSubFolders(Sub(e As MAPI33.ENTRYID, p As Dictionary(Of MAPI33.Tags, PropertiesClass.PropertyClass), n As Integer, c As Integer, l As Integer, ByRef cancel As Boolean)
                                   Dim name As String = p(MAPI33.Tags.PR_DISPLAY_NAME).ValueAsString
-                                  If String.IsNullOrEmpty(NameFilter) OrElse name Like NameFilter Then result.Add(New FolderListItem With {.EntryID = e, .DisplayName = name, .Depth = l})
+                                  If String.IsNullOrEmpty(NameFilter) OrElse name Like NameFilter Then result.Add(New FolderListItem With {.EntryID = e, .DisplayName = name})
                               End Sub, Deep, New MAPI33.Tags() {MAPI33.Tags.PR_ENTRYID, MAPI33.Tags.PR_DISPLAY_NAME})
             Return result
         End Function

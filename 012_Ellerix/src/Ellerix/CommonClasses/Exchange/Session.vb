@@ -17,13 +17,6 @@ Namespace Ellerix.CommonClasses.Exchange
                     _results(hr) = n + 1
                 End SyncLock
             End Sub
-            Public ReadOnly Property Results As Dictionary(Of MAPI33.Error, Integer)
-                Get
-                    SyncLock _results
-                        Return New Dictionary(Of MAPI33.Error, Integer)(_results)
-                    End SyncLock
-                End Get
-            End Property
         End Class
 
         Public Shared ReadOnly CallResultsTracker As New MapiCallResultsTracker
