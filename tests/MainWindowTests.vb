@@ -411,11 +411,12 @@ Public Class MainWindowTests
     Public Sub RunsBehindTheGateStartTheEngineWithTheAgreementFolder()
         Dim Folder As String = MakeAgreement("Users", iBase.FilterSearchType.MailboxEnabledUser)
         Open()
-        SelectAgreement("Users")
         Licensed = True
         Dim Workers As List(Of Process) = Member(Of List(Of Process))(Main, "Workers")
         Dim Started As New List(Of String)
         For Each Item In {"RunAgreementToolStripMenuItem_Click", "RunAgreementWMergeToolStripMenuItem_Click", "RunAgreementInWhatIfModeToolStripMenuItem_Click"}
+            ' A worker's exit rebuilds the tree, so the agreement is selected again for each run.
+            SelectAgreement("Users")
             Run(Sub() Handler(Item))
             Started.AddRange(Workers.ToArray.Select(Function(p) Path.GetFileName(p.StartInfo.FileName.Replace("\", "/")) & " " & p.StartInfo.Arguments))
             EndWorkers()
