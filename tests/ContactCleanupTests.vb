@@ -97,8 +97,6 @@ Public Class ContactCleanupTests
 
     ''' <summary>Opens the wizard as its start does and connects it to the target forest.</summary>
     Private Function Connect(password As String) As FrmAdClean
-        ' The wizard's background workers report to the window's thread, as under Application.Run.
-        Threading.SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext)
         Dim wiz As New FrmAdClean
         wiz.Show()
         Application.DoEvents()

@@ -108,6 +108,10 @@ Public Class LicenceWizardTests
 
     ''' <summary>Opens the wizard on an STA thread, waits for the cloud to be ready, then runs the job.</summary>
     Private Shared Sub WithWizard(ByVal job As Action(Of Wizard))
+        ' Mono posts every WindowsFormsSynchronizationContext completion to the thread that first
+        ' made one. It is made here on the test thread, which pumps in the other window tests, not
+        ' on the wizard's thread, which ends.
+        Dim onTestThread As New WindowsFormsSynchronizationContext
         Dim failure As Exception = Nothing
         Dim thread As New Threading.Thread(
             Sub()

@@ -101,19 +101,20 @@ Public Class MainWindowTests
     End Sub
 
     ''' <summary>
-    ''' Runs Job; each modal dialog it opens is noted once shown, and answered on its own thread: a
-    ''' message box with Yes (until it closes), any other form by Answer, which closes it. A watcher
-    ''' thread looks for the dialogs, as the job's thread is held by them.
+    ''' Runs Job; each modal dialog it opens is noted, and answered: a message box with Yes, any
+    ''' other form by Answer, which closes it.
     ''' </summary>
     Private Sub Run(Job As Action, Optional Answer As Action(Of Form) = Nothing)
         Dim Seen As New HashSet(Of Form)
         Dim Failure As Exception = Nothing
-        Dim Reply As Action(Of Form) = Sub(Dialog)
+        Using Watch As New Timer With {.Interval = 50}
+            AddHandler Watch.Tick, Sub()
+                                       For Each Dialog As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal AndAlso Seen.Add(f)).ToArray
                                            Dim Text As FieldInfo = Dialog.GetType.GetField("msgbox_text", Any)
                                            If Text IsNot Nothing Then
-                                               If Seen.Add(Dialog) Then Dialogs.Add(Dialog.Text & ": " & CStr(Text.GetValue(Dialog)))
+                                               Dialogs.Add(Dialog.Text & ": " & CStr(Text.GetValue(Dialog)))
                                                Dialog.DialogResult = DialogResult.Yes
-                                           ElseIf Seen.Add(Dialog) Then
+                                           Else
                                                Dialogs.Add(Dialog.GetType.Name)
                                                Try
                                                    Answer(Dialog)
@@ -122,26 +123,11 @@ Public Class MainWindowTests
                                                    Dialog.Close()
                                                End Try
                                            End If
-                                       End Sub
-        Dim Watching As Boolean = True
-        Dim Watcher As New Threading.Thread(Sub()
-                                                While Watching
-                                                    Threading.Thread.Sleep(50)
-                                                    Try
-                                                        For Each Dialog As Form In Application.OpenForms.Cast(Of Form).ToArray.Where(Function(f) f.Modal AndAlso f.Visible AndAlso f.IsHandleCreated)
-                                                            Dialog.BeginInvoke(Reply, Dialog)
-                                                        Next
-                                                    Catch ex As Exception
-                                                    End Try
-                                                End While
-                                            End Sub) With {.IsBackground = True}
-        Watcher.Start()
-        Try
+                                       Next
+                                   End Sub
+            Watch.Start()
             Job()
-        Finally
-            Watching = False
-            Watcher.Join()
-        End Try
+        End Using
         If Failure IsNot Nothing Then Throw New Exception("In a dialog: " & Failure.Message, Failure)
     End Sub
 
