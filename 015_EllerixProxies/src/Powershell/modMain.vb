@@ -324,8 +324,10 @@ Module modMain
 
             If _shuttingDown Then Return
 
+            ' A method queued since the count above was read has already been pulsed, so it is not
+            ' waited for.
             SyncLock queue
-                Threading.Monitor.Wait(queue)
+                If queue.Count = 0 Then Threading.Monitor.Wait(queue)
             End SyncLock
         Loop
     End Sub
