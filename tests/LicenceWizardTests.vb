@@ -116,17 +116,7 @@ Public Class LicenceWizardTests
         Dim thread As New Threading.Thread(
             Sub()
                 Try
-                    ' Under Mono a process that ends while the licence client looks for a running
-                    ' server makes ProcessName throw, so the form is made again, as the main window
-                    ' tests do.
-                    Dim wizard As New Wizard
-                    For attempt As Integer = 1 To 5
-                        Try
-                            wizard.Main = New MainForm
-                            Exit For
-                        Catch ex As InvalidOperationException When attempt < 5
-                        End Try
-                    Next
+                    Dim wizard As New Wizard With {.Main = New MainForm}
                     ' Mono hands Windows Forms completions to the first UI thread of the process, so the
                     ' cloud's answers come on the thread pool here.
                     Threading.SynchronizationContext.SetSynchronizationContext(New Threading.SynchronizationContext)

@@ -27,19 +27,10 @@ Public Class MainWindowTests
     Private ReadOnly Dialogs As New List(Of String)
     Private ReadOnly Main As New FrmMainUI
 
-    ''' <summary>
-    ''' The licence check of the program's start. Under Mono a process that ends while the licence
-    ''' client looks for a running server makes ProcessName throw, so the check is tried again.
-    ''' </summary>
+    ''' <summary>The licence check of the program's start.</summary>
     Private Shared Function StartApplication() As Object
         Dim Application As Object = GetType(FrmMainUI).Assembly.GetType("StagingMainUI.My.MyProject").GetProperty("Application", Any).GetValue(Nothing)
-        For Attempt As Integer = 1 To 5
-            Try
-                Application.GetType.GetMethod("MyApplication_Startup", Any).Invoke(Application, {Nothing, Nothing})
-                Exit For
-            Catch ex As TargetInvocationException When TypeOf ex.InnerException Is InvalidOperationException AndAlso Attempt < 5
-            End Try
-        Next
+        Application.GetType.GetMethod("MyApplication_Startup", Any).Invoke(Application, {Nothing, Nothing})
         ' The test host's own agreement folder starts empty, as a run stopped midway leaves its agreements there.
         For Each Folder In Directory.GetDirectories(Common.ConnectionAgreementDir, "CA-*")
             Directory.Delete(Folder, True)

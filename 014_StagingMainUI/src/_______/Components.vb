@@ -38,9 +38,13 @@ Namespace ЛИСЭНСЬ
                 psoc = IO.Path.GetFileNameWithoutExtension(psoc)
             End If
             For Each p As Process In Process.GetProcesses
-                If p.ProcessName.Equals("pslicsrvr", StringComparison.OrdinalIgnoreCase) OrElse p.ProcessName.Equals(psoc) Then
-                    GoTo _started
-                End If
+                Try
+                    If p.ProcessName.Equals("pslicsrvr", StringComparison.OrdinalIgnoreCase) OrElse p.ProcessName.Equals(psoc) Then
+                        GoTo _started
+                    End If
+                Catch ex As InvalidOperationException
+                    ' The process has ended since the list was read, so it is not the server.
+                End Try
             Next
 
             ' The server is started only when no matching process was found. The one-second sleep
@@ -68,9 +72,13 @@ _started:
             End If
 
             For Each p As Process In Process.GetProcesses
-                If p.ProcessName.Equals("pslicsrvr", StringComparison.OrdinalIgnoreCase) OrElse p.ProcessName.Equals(psoc) Then
-                    GoTo _started
-                End If
+                Try
+                    If p.ProcessName.Equals("pslicsrvr", StringComparison.OrdinalIgnoreCase) OrElse p.ProcessName.Equals(psoc) Then
+                        GoTo _started
+                    End If
+                Catch ex As InvalidOperationException
+                    ' The process has ended since the list was read, so it is not the server.
+                End Try
             Next
 
             Process.Start(IO.Path.Combine(AppDomain.CurrentDomain.SetupInformation.ApplicationBase, "pslicsrvr.exe"))

@@ -58,6 +58,11 @@ Namespace Ellerix.Licensing.MMMLicenseWizard
             Dim before As Integer = LicenseComponents.SuiteLicenseCount
 
             LicenseComponents.SetVar("TS_CURRENT_KEY", lines(3))
+            ' As for an export file: the transfer goes on only while the store's installed list is unchanged.
+            If installed <> LicenseComponents.GetVar("TS_KEYDATA_99") Then
+                MsgBox("There is a problem with this license or with this installation.", MsgBoxStyle.Exclamation, "Import licenses from cloud")
+                Exit Sub
+            End If
             LicenseComponents.SetVar("TS_KEYDATA_01", CStr(before + count))
             If LicenseComponents.SuiteLicenseCount <> before + count Then
                 MsgBox("The license store of this workstation did not accept the licenses. The transfer stays in the cloud.", MsgBoxStyle.Exclamation, "Import licenses from cloud")
