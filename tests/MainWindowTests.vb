@@ -342,11 +342,14 @@ Public Class MainWindowTests
 
     <Fact>
     Public Sub LogsFolderIsOpenedAndPurged()
-        Dim Logs As String = Path.Combine(MakeAgreement("Users", iBase.FilterSearchType.MailboxEnabledUser), "Logs")
+        Dim Folder As String = MakeAgreement("Users", iBase.FilterSearchType.MailboxEnabledUser)
+        ' The engine writes a run's log to the agreement's logs folder.
+        Dim Logs As String = Directory.CreateDirectory(Path.Combine(Folder, "logs")).FullName
+        File.WriteAllText(Path.Combine(Logs, "run.Synch.log"), "log")
         Open()
         SelectAgreement("Users")
         Run(Sub() Handler("ViewLogsToolStripMenuItem_Click"))
-        File.WriteAllText(Path.Combine(Logs, "run.log"), "log")
+        Assert.Equal({"logs"}, Directory.GetDirectories(Folder).Select(Function(d) Path.GetFileName(d)))
         Run(Sub() Handler("PurgeAllLogsToolStripMenuItem_Click"))
         Assert.Empty(Directory.GetFiles(Logs))
         Assert.Contains(Dialogs, Function(d) d.StartsWith("Confirm delete: "))

@@ -74,8 +74,9 @@ Public Class FrmMainUI
                     (dirfiles.Contains(IO.Path.Combine(agreementdir, "options.dat")) AndAlso dirfiles.Contains(IO.Path.Combine(agreementdir, "Props.dat"))) Then
                         ' The folder name serves both as the dictionary key and as CAGuid. The props
                         ' file is named props.dat, as the schema editor and the engine name it, so a
-                        ' paste writes the file they read also where paths are case-sensitive.
-                        Dim CA As ConnectionAgreement = New ConnectionAgreement(String.Empty, agreementdir, IO.Path.GetFileName(agreementdir), agreementdir & "\options.dat", agreementdir & "\props.dat", agreementdir & "\Logs")
+                        ' paste writes the file they read also where paths are case-sensitive. The logs
+                        ' folder is likewise the engine's logs.
+                        Dim CA As ConnectionAgreement = New ConnectionAgreement(String.Empty, agreementdir, IO.Path.GetFileName(agreementdir), agreementdir & "\options.dat", agreementdir & "\props.dat", agreementdir & "\logs")
                         Try
                             If IO.File.Exists(agreementdir & "\name.dat") Then
                                 CA.CArEanme = IO.File.ReadAllText(agreementdir & "\name.dat")
