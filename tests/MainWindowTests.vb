@@ -246,9 +246,14 @@ Public Class MainWindowTests
             Sub(Report)
                 If TypeOf Report Is FrmGroupStatusReport Then
                     Assert.Equal({"Sales"}, Column(Report, "SourceDisplayNameDataGridViewTextBoxColumn"))
-                    Grid(Report).Rows(0).Selected = True
+                    ' A right-click on the group's row (press, then release) brings up the row's menu.
                     Report.BeginInvoke(New MethodInvoker(Sub()
-                                                             Handler("ShowIncompleteMembersReportToolStripMenuItem_Click", Report)
+                                                             Dim Cell As Drawing.Rectangle = Grid(Report).GetCellDisplayRectangle(0, 0, False)
+                                                             For Each Press In {"OnMouseDown", "OnMouseUp"}
+                                                                 GetType(DataGridView).GetMethod(Press, Any).Invoke(Grid(Report), {New MouseEventArgs(MouseButtons.Right, 1, Cell.X + 2, Cell.Y + 2, 0)})
+                                                             Next
+                                                             Dim Menu As ContextMenuStrip = Member(Of ContextMenuStrip)(Report, "ContextMenuStrip1")
+                                                             If Menu.Visible Then Menu.Items("ShowIncompleteMembersReportToolStripMenuItem").PerformClick()
                                                              Report.Close()
                                                          End Sub))
                 Else
