@@ -237,9 +237,14 @@ Public Class MainWindowTests
             Sub(Report)
                 If TypeOf Report Is FrmGroupStatusReport Then
                     Assert.Equal({"Sales"}, Column(Report, "SourceDisplayNameDataGridViewTextBoxColumn"))
-                    Grid(Report).Rows(0).Selected = True
+                    ' A right-click on the group's row (press, then release) brings up the row's menu.
                     Report.BeginInvoke(New MethodInvoker(Sub()
-                                                             Handler("ShowIncompleteMembersReportToolStripMenuItem_Click", Report)
+                                                             Dim Cell As Drawing.Rectangle = Grid(Report).GetCellDisplayRectangle(0, 0, False)
+                                                             For Each Press In {"OnMouseDown", "OnMouseUp"}
+                                                                 GetType(DataGridView).GetMethod(Press, Any).Invoke(Grid(Report), {New MouseEventArgs(MouseButtons.Right, 1, Cell.X + 2, Cell.Y + 2, 0)})
+                                                             Next
+                                                             Dim Menu As ContextMenuStrip = Member(Of ContextMenuStrip)(Report, "ContextMenuStrip1")
+                                                             If Menu.Visible Then Menu.Items("ShowIncompleteMembersReportToolStripMenuItem").PerformClick()
                                                              Report.Close()
                                                          End Sub))
                 Else
@@ -333,11 +338,14 @@ Public Class MainWindowTests
 
     <Fact>
     Public Sub LogsFolderIsOpenedAndPurged()
-        Dim Logs As String = Path.Combine(MakeAgreement("Users", iBase.FilterSearchType.MailboxEnabledUser), "Logs")
+        Dim Folder As String = MakeAgreement("Users", iBase.FilterSearchType.MailboxEnabledUser)
+        ' The engine writes a run's log to the agreement's logs folder.
+        Dim Logs As String = Directory.CreateDirectory(Path.Combine(Folder, "logs")).FullName
+        File.WriteAllText(Path.Combine(Logs, "run.Synch.log"), "log")
         Open()
         SelectAgreement("Users")
         Run(Sub() Handler("ViewLogsToolStripMenuItem_Click"))
-        File.WriteAllText(Path.Combine(Logs, "run.log"), "log")
+        Assert.Equal({"logs"}, Directory.GetDirectories(Folder).Select(Function(d) Path.GetFileName(d)))
         Run(Sub() Handler("PurgeAllLogsToolStripMenuItem_Click"))
         Assert.Empty(Directory.GetFiles(Logs))
         Assert.Contains(Dialogs, Function(d) d.StartsWith("Confirm delete: "))
