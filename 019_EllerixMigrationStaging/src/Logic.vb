@@ -49,8 +49,7 @@ Partial Public Class Logic
   End Function
 
   Public Shared Function getMMMAppPath() As String
-    Dim i As Int32 = (Reflection.Assembly.GetExecutingAssembly.Location.LastIndexOf("\") + 1)
-    Return Reflection.Assembly.GetExecutingAssembly.Location.Substring(0, i)
+    Return IO.Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly.Location) & "\"
   End Function
 
 
