@@ -36,7 +36,7 @@ Public Class ContactCleanupTests
 
     Private Shared Function Contact(name As String, mailAlias As String, ParamArray extra As XElement()) As XElement
         Return <object dn=<%= "CN=" & name & Ou %> class="contact" displayName=<%= name %> mailNickname=<%= mailAlias %>
-                   targetAddress=<%= "SMTP:" & mailAlias & "@partner.example" %> legacyExchangeDN=<%= "/o=Target Org/cn=Recipients/cn=" & mailAlias %>>
+                   targetAddress=<%= "SMTP:" & mailAlias & "@partner.example" %> legacyExchangeDN=<%= "/o=Target Org/ou=Exchange Administrative Group (FYDIBOHF23SPDLT)/cn=Recipients/cn=" & mailAlias %>>
                    <a n="proxyAddresses"><%= "SMTP:" & mailAlias & "@partner.example" %></a><%= extra %></object>
     End Function
 

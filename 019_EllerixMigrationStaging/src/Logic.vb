@@ -382,7 +382,7 @@ Partial Public Class Logic
     For Each addr As String In SecondaryAddresses
       If Not String.IsNullOrEmpty(addr) AndAlso addr.StartsWith("x5", StringComparison.CurrentCultureIgnoreCase) OrElse addr.StartsWith(My.Resources.Strings.Smtp, StringComparison.CurrentCultureIgnoreCase) Then
         If addr.Contains(":") AndAlso Not String.IsNullOrEmpty(addr.Split(":"c)(1)) Then
-          Dim objArray As String() = {"(proxyAddresses=" + addr + ")"}
+          Dim objArray As String() = {"(proxyAddresses=" + LDAP.Common.EscapeFilterValue(addr) + ")"}
           Dim Filter As String = String.Format(FilterTemplate, objArray)
           If SearchInSameForest Then
             Filter = String.Format(FilterTemplateSameF, Filter, ConvertGuidToOctectString(SourceDe.Guid.ToString))
