@@ -51,7 +51,8 @@ Namespace Global.SimpleWeb
                 If parts.Length = 2 Then fields(parts(0)) = WebUtility.UrlDecode(parts(1))
             Next
             RaiseEvent CredentialsReceived(fields("username"), _domain, fields("password"))
-            RaiseEvent CloseReady()
+            ' CloseReady closes the host: it is raised on another thread, so that this call returns and its reply goes first.
+            Threading.ThreadPool.QueueUserWorkItem(Sub() RaiseEvent CloseReady())
             Return HtmlPage("<html><body><p>Thank you, the credentials were sent.</p></body></html>")
         End Function
 
