@@ -57,4 +57,38 @@ Public Class CredentialDialogsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub WebRequest_FillsTheSelectorAndTheProgramGoesOn()
+        Using entry As New frmCredentialsEntryForm
+            entry.Show()
+            entry.creds.Server = "localhost"
+            ' The caching question is answered No.
+            Using timer As New Timer With {.Interval = 50}
+                AddHandler timer.Tick, Sub()
+                                           For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToArray
+                                               f.DialogResult = DialogResult.No
+                                           Next
+                                       End Sub
+                timer.Start()
+                entry.creds.btnStartURL.PerformClick()
+            End Using
+            Dim url As String = entry.creds.Controls.Find("lblURL", True)(0).Text
+            Dim reply = Threading.Tasks.Task.Run(Function()
+                                                     Using web As New Net.WebClient
+                                                         web.Headers(Net.HttpRequestHeader.ContentType) = "application/x-www-form-urlencoded"
+                                                         Return web.UploadString(url, "username=Administrator&password=Source%23Pass1")
+                                                     End Using
+                                                 End Function)
+            Dim until As Date = Now.AddSeconds(30)
+            While (Not reply.IsCompleted OrElse entry.creds.btnStartURL.Text <> "&Request Credentials") AndAlso Now < until
+                Application.DoEvents()
+            End While
+            Assert.Contains("Thank you", reply.Result)
+            Assert.Equal("localhost\Administrator", entry.creds.Account)
+            Assert.Equal("Source#Pass1", entry.creds.Password)
+            ' The request has ended and the selector is ready for another.
+            Assert.Equal("&Request Credentials", entry.creds.btnStartURL.Text)
+        End Using
+    End Sub
+
 End Class
