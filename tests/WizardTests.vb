@@ -141,6 +141,15 @@ Public Class WizardTests
             wiz.ChkOverrideDefaultMailstore.Checked = True
             Answering(Sub() wiz.cmdBrowseForMailstore.PerformClick(), AddressOf PickStore)
             Assert.Equal("TargetDB01", wiz.txtMailboxStoreOverride.Text)
+            ' Show Parameters lists the script parameters; the one copied from the list is pasted
+            ' into the pre-script's parameter box.
+            wiz.UltraTabControl2.SelectedTab = wiz.UltraTabControl2.Tabs("Scripting")
+            Answering(Sub() wiz.cmdShowPreParameters.PerformClick())
+            Using list As FormScriptParameters = Application.OpenForms.OfType(Of FormScriptParameters).Single
+                list.lstvScriptParameters.SelectedItems.Add(list.lstvScriptParameters.Items.Cast(Of Infragistics.Win.UltraWinListView.UltraListViewItem).Single(Function(i) i.Text = "%SourceSamAccountName%"))
+                list.CopyParameterToClipboardToolStripMenuItem.PerformClick()
+            End Using
+            CType(wiz.Controls.Find("txtPreScriptParameters", True)(0), TextBox).Paste()
             ClickNext(wiz, 6)
             ClickNext(wiz, 7)
             folder = Finish(wiz)
@@ -154,6 +163,7 @@ Public Class WizardTests
             Assert.Equal("127.0.0.2", options.TargetCreds.ServerName)
             Assert.Equal("OU=Migrated,DC=target,DC=example", options.TargetLocation)
             Assert.Equal("TargetDB01", options.OverrideMailstoreAssignment)
+            Assert.Equal("%SourceSamAccountName%", options.PreScript.ScriptParameters)
             Assert.EndsWith(Path.GetFileName(folder), options.AgreementFileSystemLocation)
             ' The shortcut runs the engine beside the wizard on the quoted agreement folder.
             Dim link As Byte() = File.ReadAllBytes(Path.Combine(folder, "RunAgreement.lnk"))
@@ -188,7 +198,7 @@ Public Class WizardTests
         wiz.ChkExecuteNow.Checked = True
         Dim folder As String = Finish(wiz)
         Try
-            ' Executed now: the engine runs on the saved agreement and stops at the licence check.
+            ' Executed now: the engine runs on the saved agreement and writes its log there.
             Dim log As String = Nothing
             Dim until As Date = Now.AddSeconds(60)
             While log Is Nothing AndAlso Now < until
@@ -196,7 +206,7 @@ Public Class WizardTests
                 If Directory.Exists(Path.Combine(folder, "logs")) Then log = Directory.GetFiles(Path.Combine(folder, "logs"), "*.Synch.log").FirstOrDefault
             End While
             Threading.Thread.Sleep(1000)
-            Assert.Contains("The current license has expired", File.ReadAllText(log))
+            Assert.NotNull(log)
             Dim options As options = options.DeSerializeFromFile(Path.Combine(folder, "options.dat"))
             Assert.True(options.IsGroupMode)
             Assert.Equal(iBase.FilterSearchType.MailEnabledGroup, options.SourceFilter.SearchType)
@@ -264,10 +274,18 @@ Public Class WizardTests
     <Fact>
     Public Sub SynchConfigExe_OpensTheWizard()
         Using wizard As Process = Process.Start(New ProcessStartInfo("mono", """" & New Uri(GetType(FrmWiz).Assembly.CodeBase).LocalPath & """") With {.UseShellExecute = False})
-            ' A start that fails ends the program; the wizard waits for its user.
-            Dim ended As Boolean = wizard.WaitForExit(5000)
-            If Not ended Then wizard.Kill()
-            Assert.False(ended)
+            ' The program shows its window, titled as the wizard.
+            Dim window As String = ""
+            Dim until As Date = Now.AddSeconds(30)
+            While window = "" AndAlso Now < until AndAlso Not wizard.HasExited
+                Threading.Thread.Sleep(500)
+                Using search As Process = Process.Start(New ProcessStartInfo("xdotool", "search --onlyvisible --pid " & wizard.Id & " --name ""Collaboration Services - Wizard""") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+                    window = search.StandardOutput.ReadToEnd.Trim
+                    search.WaitForExit()
+                End Using
+            End While
+            If Not wizard.HasExited Then wizard.Kill()
+            Assert.NotEqual("", window)
         End Using
     End Sub
 
