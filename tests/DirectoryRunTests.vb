@@ -137,6 +137,19 @@ Public Class DirectoryRunTests
     End Sub
 
     <Fact>
+    Public Sub ThePreScriptGetsTheSourceObjectsValuesForItsParameters()
+        Dim ca = NewAgreement("Script", False, False)
+        Dim script = Path.Combine(_work, "pre.sh"), seen = Path.Combine(_work, "seen.txt")
+        File.WriteAllText(script, "echo ""$@"" >> """ & seen & """" & vbLf)
+        Dim o = options.DeSerializeFromFile(Path.Combine(ca, "options.dat"))
+        o.PreScript = New ScriptOptions With {.RunScript = True, .WaitForScript = True, .ScriptFile = "/bin/sh",
+            .ScriptParameters = """" & script & """ %SourceSamAccountName% ""%SourceDN%"" %SourceProxyAddresses%"}
+        o.SerializeToFile(Path.Combine(ca, "options.dat"))
+        RunEngine(ca)
+        Assert.Contains("aadams CN=Alice Adams,OU=Staff,DC=source,DC=example SMTP:alice.adams@source.example|smtp:aadams@source.example", File.ReadAllLines(seen))
+    End Sub
+
+    <Fact>
     Public Sub AWrongTargetPasswordEndsTheRunWithTheDirectorysError()
         Dim log = RunEngine(NewAgreement("BadPassword", False, False, "wrong"))
         Assert.Contains("The user name or password is incorrect.", log)
