@@ -278,6 +278,7 @@ Namespace __MAPI33__INTERNALS__
             Dim eid = Raw(r.Props, StoreFiles.PR_ENTRYID)
             Put(d, &H10160102UI, eid)
             Put(d, &HFF60102UI, eid)
+            Put(d, &H66700102UI, eid)
             If CInt(Raw(r.Props, StoreFiles.PR_OBJECT_TYPE)) = StoreFiles.FolderObject Then
                 Put(d, &H36020003UI, Store.Children(r.Counter, StoreFiles.MessageObject).Count)
                 Put(d, &H360A000BUI, Store.Children(r.Counter, StoreFiles.FolderObject).Count > 0)
@@ -288,10 +289,16 @@ Namespace __MAPI33__INTERNALS__
             Return d
         End Function
 
+        ''' <summary>The contents rows, read from the store each time they are enumerated.</summary>
+        Private Iterator Function ContentsRows(ByVal associated As Boolean) As IEnumerable(Of Dictionary(Of UInteger, Value))
+            For Each r In Store.Children(Rec.Counter, StoreFiles.MessageObject)
+                If CBool(If(Raw(r.Props, StoreFiles.PR_ASSOCIATED), False)) = associated Then Yield Row(r)
+            Next
+        End Function
+
         Public Overrides Function GetContentsTable(ByVal flags As Object, ByRef table As IMAPITable) As [Error]
             Dim associated = (Flg(flags) And &H40UI) <> 0
-            Dim rows = Store.Children(Rec.Counter, StoreFiles.MessageObject).Where(Function(r) CBool(If(Raw(r.Props, StoreFiles.PR_ASSOCIATED), False)) = associated).Select(Function(r) Row(r)).ToList
-            table = New IMAPITable(rows, New Tags() {CType(StoreFiles.PR_ENTRYID, Tags), CType(&H37001FUI, Tags), CType(&H1A001FUI, Tags)})
+            table = New IMAPITable(ContentsRows(associated), New Tags() {CType(StoreFiles.PR_ENTRYID, Tags), CType(&H37001FUI, Tags), CType(&H1A001FUI, Tags)})
             Return [Error].Success
         End Function
 
@@ -654,7 +661,10 @@ Namespace __MAPI33__INTERNALS__
     ''' <summary>A table of rows: columns, restriction, sort order and a cursor.</summary>
     Public Class MAPITable
         Inherits Unknown
-        Private ReadOnly AllRows As List(Of Dictionary(Of UInteger, Value))
+        ' The rows are read again from their source at each query, so the table follows its
+        ' folder as MAPI's tables do (a message made after it was opened is seen).
+        Private ReadOnly Source As IEnumerable(Of Dictionary(Of UInteger, Value))
+        Private AllRows As List(Of Dictionary(Of UInteger, Value))
         Private View As List(Of Dictionary(Of UInteger, Value))
         Private Columns As Tags()
         Private Restriction As MapiRestrictions.Restriction
@@ -662,7 +672,7 @@ Namespace __MAPI33__INTERNALS__
         Private Cursor As Integer
 
         Friend Sub New(ByVal rows As IEnumerable(Of Dictionary(Of UInteger, Value)), ByVal columns As Tags())
-            AllRows = rows.ToList
+            Source = rows
             Me.Columns = columns
             Rebuild()
         End Sub
@@ -678,6 +688,7 @@ Namespace __MAPI33__INTERNALS__
         End Function
 
         Private Sub Rebuild()
+            AllRows = Source.ToList
             Dim q = AllRows.AsEnumerable
             If Restriction IsNot Nothing Then q = q.Where(Function(r) Restriction.Matches(Function(t) GetValue(r, t)))
             If Sort IsNot Nothing AndAlso Sort.Segments.Length > 0 Then
@@ -694,7 +705,6 @@ Namespace __MAPI33__INTERNALS__
                 q = ordered
             End If
             View = q.ToList
-            Cursor = 0
         End Sub
 
         Private Function ColumnsNow() As Tags()
@@ -717,25 +727,28 @@ Namespace __MAPI33__INTERNALS__
             Return [Error].Success
         End Function
         Public Function SortTable(ByVal sortSet As SortOrderSet, ByVal flags As Object) As [Error]
-            Sort = sortSet : Rebuild()
+            Sort = sortSet : Rebuild() : Cursor = 0
             Return [Error].Success
         End Function
         Public Function Restrict(ByVal restriction As MapiRestrictions.Restriction, ByVal flags As Object) As [Error]
-            Me.Restriction = restriction : Rebuild()
+            Me.Restriction = restriction : Rebuild() : Cursor = 0
             Return [Error].Success
         End Function
         Public Function SeekRow(ByVal bookmark As Object, ByVal rowCount As Integer, ByRef sought As Object) As [Error]
+            Rebuild()
             Cursor = Math.Max(0, Math.Min(View.Count, If(CInt(If(bookmark, 0)) = 2, View.Count, If(CInt(If(bookmark, 0)) = 1, Cursor, 0)) + rowCount))
             sought = rowCount
             Return [Error].Success
         End Function
         Public Function GetRowCount(ByRef count As Integer) As [Error]
+            Rebuild()
             count = View.Count
             Return [Error].Success
         End Function
         ''' <summary>Reads up to count rows from the cursor as values(row, column); missing values are
         ''' error values of the column's tag.</summary>
         Public Function QueryRows(ByVal count As Integer, ByVal flags As Object, ByRef rows As Value(,)) As [Error]
+            Rebuild()
             Dim cols = ColumnsNow()
             Dim n = Math.Max(0, Math.Min(count, View.Count - Cursor))
             rows = New Value(n - 1, cols.Length - 1) {}
