@@ -57,7 +57,7 @@ Namespace MAPI33.Storage
 
         Public Sub Save(ByVal file As String, ByVal rec As Record)
             SyncLock Locker
-                Directory.CreateDirectory(Path.GetDirectoryName(file))
+                Directory.CreateDirectory(Path.GetDirectoryName(Path.GetFullPath(file)))
                 IO.File.WriteAllBytes(file, ToBytes(rec))
             End SyncLock
         End Sub

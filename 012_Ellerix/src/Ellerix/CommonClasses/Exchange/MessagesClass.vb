@@ -786,19 +786,20 @@ Namespace Ellerix.CommonClasses.Exchange
                     ' new file.
                     Filename = Path.Combine(System.IO.Path.GetTempPath, Path.GetTempFileName)
                 End If
-                'Ensure that this name doesn't contain specific OS invalid path/filename characters 
-                Dim FileNameSB As New StringBuilder(Filename)
+                'Ensure that the file name (not its folder) doesn't contain specific OS invalid filename characters
+                Dim NameStart As Integer = Filename.LastIndexOf(Path.DirectorySeparatorChar) + 1
+                Dim FileNameSB As New StringBuilder(Filename.Substring(NameStart))
                 FileNameSB.Replace("/"c, "."c)
                 FileNameSB.Replace("|"c, "."c)
                 FileNameSB.Replace("<"c, "."c)
                 FileNameSB.Replace(">"c, "."c)
                 FileNameSB.Replace("?"c, "."c)
                 FileNameSB.Replace("*"c, "."c)
-                ' Colons from index 2 onward are replaced, which keeps a drive letter's colon.
-                ' Example: C:\a:b.msg becomes C:\a.b.msg. Filename must be at least two characters
-                ' long, or the count passed here is negative.
-                FileNameSB.Replace(":"c, "."c, 2, FileNameSB.Length - 2) 'Replace all Colons with periods excluding the VolumeLetter + Colon.
+                ' Only the name is cleaned, which keeps a drive letter's colon. Example: C:\a:b.msg
+                ' becomes C:\a.b.msg.
+                FileNameSB.Replace(":"c, "."c) 'Replace all Colons with periods.
                 FileNameSB.Replace(""""c, "."c)
+                FileNameSB.Insert(0, Filename.Substring(0, NameStart))
                 'If the file already exists and we've been told to overwrite it, then rename the existing one first.
                 Dim TempName As String
                 ' The existing file is moved aside under a GUID name rather than deleted, so it
