@@ -101,8 +101,8 @@ Namespace MAPI33.Helpers
                     result.MutuallyAuthenticate = (flags And PR_ROH_ENABLE_MUTUAL_AUTH) <> 0
                     result.HttpFirstOnFast = (flags And PR_ROH_HTTP_FIRST_ON_FAST) <> 0
                     result.HttpFirstOnSlow = (flags And PR_ROH_HTTP_FIRST_ON_SLOW) <> 0
-                    result.ProxyServer = CStr(Raw(sec.Props, &H6622001EUI))
-                    result.ProxyServerPrincipalName = CStr(Raw(sec.Props, &H6625001EUI))
+                    result.ProxyServer = CStr(If(Raw(sec.Props, &H6622001EUI), Raw(sec.Props, &H6622001FUI)))
+                    result.ProxyServerPrincipalName = CStr(If(Raw(sec.Props, &H6625001EUI), Raw(sec.Props, &H6625001FUI)))
                     result.ProxyAuthenticationFlags = CInt(If(Raw(sec.Props, &H66270003UI), 0))
                 Next
                 Return result

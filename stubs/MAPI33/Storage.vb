@@ -147,10 +147,10 @@ Namespace MAPI33.Storage
             Return Sections(profile).Where(Function(r) CInt(If(Raw(r.Props, KIND), 0)) = 2 AndAlso Hex(DirectCast(Raw(r.Props, PR_SERVICE_UID), Byte())) = key).ToList
         End Function
 
-        ''' <summary>Adds a provider section to a service.</summary>
+        ''' <summary>Adds a provider section to a service (to the section of that ID if there is one).</summary>
         Public Shared Function AddProvider(ByVal profile As String, ByVal serviceUid As Guid, ByVal name As String, ByVal resourceType As Integer, Optional ByVal uid As Guid = Nothing) As Record
             If uid = Guid.Empty Then uid = Guid.NewGuid
-            Dim rec As New Record
+            Dim rec = If(LoadSection(profile, uid), New Record)
             Put(rec.Props, KIND, 2)
             Put(rec.Props, PR_PROVIDER_UID, uid.ToByteArray)
             Put(rec.Props, PR_SERVICE_UID, serviceUid.ToByteArray)
@@ -161,8 +161,9 @@ Namespace MAPI33.Storage
             Return rec
         End Function
 
-        ''' <summary>Adds a message service; the Exchange service (MSEMS) comes with its global section,
-        ''' its mailbox store, public store and address book providers.</summary>
+        ''' <summary>Adds a message service; the Exchange service (MSEMS) comes with its global section
+        ''' (the profile's global section, as MAPI gives it), its mailbox store, public store and
+        ''' address book providers.</summary>
         Public Shared Function AddService(ByVal profile As String, ByVal serviceName As String, ByVal displayName As String) As Guid
             Dim uid = Guid.NewGuid
             Dim rec As New Record
@@ -171,7 +172,7 @@ Namespace MAPI33.Storage
             Put(rec.Props, PR_SERVICE_NAME, serviceName)
             Put(rec.Props, PR_DISPLAY_NAME, If(displayName, serviceName))
             If String.Equals(serviceName, "MSEMS", StringComparison.OrdinalIgnoreCase) Then
-                Dim globalUid = Guid.NewGuid
+                Dim globalUid = New Guid(WellKnownValues.ProfileSections.Global)
                 Put(rec.Props, PR_EMSMDB_SECTION_UID, globalUid.ToByteArray)
                 AddProvider(profile, uid, "Microsoft Exchange Transport", 36, globalUid)
                 Dim priv = AddProvider(profile, uid, "Microsoft Exchange Message Store", 33)

@@ -286,7 +286,7 @@ Partial Public Class Profile
     Public Property ROHSettings() As MAPI33.Helpers.Profile.RpcOnHttp
         Get
             Dim Result As New MAPI33.Helpers.Profile.RpcOnHttp
-            MAPI33.Helpers.Profile.RpcOnHttp.Get(_name)
+            Result = MAPI33.Helpers.Profile.RpcOnHttp.Get(_name)
             Return Result
         End Get
         Set(ByVal value As MAPI33.Helpers.Profile.RpcOnHttp)
@@ -835,6 +835,7 @@ Partial Public Class Profile
             End If
             Dim ThrowError As Boolean = False
             Utility.ThrowErrorOnFail(hr, "Failed to open the config section in the profile.", Nothing)
+            Return New PropertiesClass(x, Nothing)
         End Get
     End Property
 

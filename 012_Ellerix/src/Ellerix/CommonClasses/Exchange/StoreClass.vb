@@ -18,6 +18,7 @@ Namespace Ellerix.CommonClasses.Exchange
                 SyncLock OpenStoreLocker
                     Open()
                 End SyncLock
+                _displayName = Me(StringTags.PR_DISPLAY_NAME_W)
                 Dim provider As Byte() = Me(BinaryTags.PR_MDB_PROVIDER, 0)
                 If provider IsNot Nothing Then
                     _isPublicFolderStore = provider.SequenceEqual(MAPI33.WellKnownValues.PR_MDB_PROVIDER.PublicGuid)
