@@ -1156,7 +1156,7 @@ createNewFolder:
                 IO.File.AppendAllText(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\Folder Detail Logs\" & Me(StringTags.PR_MAILBOX_OWNER_NAME, "|").Replace("DRYRUNUSER_", "") & " - Folder Detail.log", Now.ToString("s") & ":: " & Process.GetCurrentProcess.ProcessName & " - " & msg & vbNewLine)
             End Sub
             ''' <summary>
-            ''' Copies the IPM subtree's entry ID and replaces the 6 bytes at offset 34 with the
+            ''' Copies the IPM subtree's entry ID and replaces the 6 bytes at offset 38 with the
             ''' counter. BitConverter gives little-endian bytes; after the reverse they are
             ''' big-endian, and bytes 2-7 hold the low 48 bits. Example: 0x1234 gives 00 00 00 00 12
             ''' 34. Bits above the 48th are dropped.
@@ -1167,7 +1167,7 @@ createNewFolder:
                 Dim binCounter() As Byte = BitConverter.GetBytes(GlobalCounter)
                 System.Array.Reverse(binCounter)
 
-                Buffer.BlockCopy(binCounter, 2, FolderEID.ab, 34, 6)
+                Buffer.BlockCopy(binCounter, 2, FolderEID.ab, 38, 6)
                 Return FolderEID
             End Function
             ''' <summary>
