@@ -70,6 +70,11 @@ Public Class TokenCache
             If IO.File.Exists("MapiRC.exe") Then
                 ' Launch MapiRC.exe - this won't work for remote instances, obviously
                 rcProcess = Process.Start("MapiRC.exe")
+                ' The new process sets its port and ID as it starts: they are read once it
+                ' listens on that port.
+                Do Until rcProcess.HasExited OrElse Net.NetworkInformation.IPGlobalProperties.GetIPGlobalProperties.GetActiveTcpListeners.Any(Function(e) e.Port.ToString = ProcessEnvironmentTable.ReadEnvironmentVariables(rcProcess)("ListenPort"))
+                    Threading.Thread.Sleep(50)
+                Loop
             End If
         End If
 

@@ -1,7 +1,8 @@
 ' Stand-in for MapiRC.exe, the modern-auth (sign-in) token helper of the MAPI library. It signs no
 ' one in: Get-ModernAuthToken and Refresh-ModernAuthToken answer with plainly fake tokens (marked
 ' "FAKE-"), over 011's HttpRpc server, to callers on this machine only. The port and the caller ID
-' come from the environment it is started with (ListenPort, MapiRCID), where TokenCache reads them.
+' come from the environment it is started with (ListenPort, MapiRCID), where TokenCache reads them;
+' started without them, it chooses them itself and carries them in its own environment.
 Imports System.Net
 Imports HttpRPC
 
@@ -15,7 +16,14 @@ Module MapiRC
         UShort.TryParse(Environment.GetEnvironmentVariable("ListenPort"), port)
         _authID = Environment.GetEnvironmentVariable("MapiRCID")
         If String.IsNullOrEmpty(_authID) OrElse port = 0 Then
-            Console.Error.WriteLine("MapiRC: ListenPort and MapiRCID must be set in the environment.")
+            ' Started without them (as TokenCache starts it): a free port and a new ID are chosen,
+            ' and the helper starts again in this same process with them in its environment.
+            Dim free As New Sockets.TcpListener(IPAddress.Loopback, 0)
+            free.Start() : port = CUShort(CType(free.LocalEndpoint, IPEndPoint).Port) : free.Stop()
+            Dim env = Environment.GetEnvironmentVariables.Keys.Cast(Of String).Where(Function(k) k <> "ListenPort" AndAlso k <> "MapiRCID").Select(Function(k) k & "=" & Environment.GetEnvironmentVariable(k))
+            Dim argv = IO.File.ReadAllText("/proc/self/cmdline").TrimEnd(ChrW(0)).Split(ChrW(0))
+            execve("/proc/self/exe", argv.Concat({Nothing}).ToArray, env.Concat({"ListenPort=" & port, "MapiRCID=" & Guid.NewGuid.ToString, Nothing}).ToArray)
+            Console.Error.WriteLine("MapiRC: could not start again with its port and ID.")
             Environment.Exit(2)
         End If
         Dim server As New HttpRPC.HttpRpc("MapiRC", New IPAddress() {IPAddress.Loopback}, True, port)
@@ -25,6 +33,8 @@ Module MapiRC
         Console.WriteLine("MapiRC listening on port " & port)
         Threading.Thread.Sleep(Threading.Timeout.Infinite)
     End Sub
+
+    Private Declare Ansi Function execve Lib "libc" (ByVal path As String, ByVal argv As String(), ByVal envp As String()) As Integer
 
     Private Sub OnConnect(ByVal clientTimeOffset As Single, ByVal caller As IPAddress, ByVal authID As String, ByRef accept As Boolean, ByRef exception As Exception)
         accept = String.Equals(authID, _authID, StringComparison.Ordinal)
