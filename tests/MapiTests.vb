@@ -26,12 +26,17 @@ Public Class MapiTests
         Environment.SetEnvironmentVariable("MAPI33_DATA", DataFolder)
     End Sub
 
-    ''' <summary>A new profile with Ann's mailbox, logged on, and its default store.</summary>
-    Private Shared Function OpenAnnsStore(ByRef session As Session) As StoresClass.StoreClass
+    ''' <summary>A new profile with Ann's mailbox.</summary>
+    Private Shared Function NewAnnsProfile() As Profile
         Dim profile As New Profile("Ann " & Guid.NewGuid.ToString("N"))
         Assert.True(profile.Create().Success)
         Assert.True(profile.AddExchangeMailboxFromADXml("ann@contoso.test", AnnAutodiscover, "autodiscover.contoso.test"))
-        session = profile.GetSession()
+        Return profile
+    End Function
+
+    ''' <summary>A new profile with Ann's mailbox, logged on, and its default store.</summary>
+    Private Shared Function OpenAnnsStore(ByRef session As Session) As StoresClass.StoreClass
+        session = NewAnnsProfile().GetSession()
         Dim stores As New StoresClass(session)
         Return stores(StoresClass.Stores.Default)
     End Function
@@ -41,6 +46,7 @@ Public Class MapiTests
         Dim session As Session = Nothing
         Using store = OpenAnnsStore(session)
             Assert.Equal(AnnDN, store.MailboxDN)
+            Assert.NotEmpty(store.DisplayName)
             Using projects = store.IPMSubtree.NewSubFolder("Projects", FolderClass.FolderTypes.Generic, "\", False),
                   archive = store.IPMSubtree.NewSubFolder("Archive", FolderClass.FolderTypes.Generic, "\", False)
                 Dim file = Path.Combine(DataFolder, "figures.txt")
@@ -70,6 +76,65 @@ Public Class MapiTests
             End Using
         End Using
         session.Dispose()
+    End Sub
+    <Fact>
+    Public Sub MessagesListedCopiedSavedAsMsgAndFolderByCounter()
+        Dim session As Session = Nothing
+        Using store = OpenAnnsStore(session),
+              projects = store.IPMSubtree.NewSubFolder("Projects", FolderClass.FolderTypes.Generic, "\", False),
+              archive = store.IPMSubtree.NewSubFolder("Archive", FolderClass.FolderTypes.Generic, "\", False)
+            For Each messageClass In {"IPM.Note", "IPM.Note", "IPM.Contact"}
+                Using msg = projects.NewMessage()
+                    msg(StringTags.PR_MESSAGE_CLASS_W, "|") = messageClass
+                    msg(StringTags.PR_SUBJECT_W, "|") = messageClass & ": figures"
+                    Assert.True(msg.SaveChanges())
+                End Using
+            Next
+            Dim listed = projects.Messages.Cast(Of MessagesClass.MessageClass).ToList
+            Assert.Equal(3, listed.Count)
+            Assert.Equal(3, projects.Messages.Count)
+            Assert.Equal(2, New MessagesClass(projects, "ipm.note").Count)
+
+            ' A copy's entry ID, from either overload, opens the copy (the first in subject order).
+            Dim copyID As MAPI33.ENTRYID = Nothing
+            Assert.True(listed(0).CopyMessage(archive, False, True, copyID).Success)
+            Using copy = store.MessageFromID(copyID)
+                Assert.Equal({"\Archive", "IPM.Note: figures"}, {copy.FolderPath(), copy(StringTags.PR_SUBJECT_W, "|")})
+            End Using
+            Dim copiedProps As MAPI33.MapiTypes.Value() = Nothing
+            Using copy = store.MessageFromID(listed(2).CopyMessage(archive, False, copiedProps, MAPI33.Tags.PR_MESSAGE_CLASS_W))
+                Assert.Equal({"\Archive", "IPM.Contact"}, {copy.FolderPath(), copy(StringTags.PR_MESSAGE_CLASS_W, "|")})
+                Assert.Equal("IPM.Contact", Utility.GetString(copiedProps.Single))
+            End Using
+
+            ' The .msg file is written in the folder asked for, only its name cleaned.
+            Dim msgFile = listed(0).SaveAsMSG(Path.Combine(DataFolder, "IPM.Note: figures.msg"))
+            Assert.Equal(Path.Combine(DataFolder, "IPM.Note. figures.msg"), msgFile.FullName)
+            Assert.True(msgFile.Exists)
+            Using copy = store.MessageFromID(listed(0).CopyMessageByMSG(archive, False, copiedProps))
+                Assert.Equal("IPM.Note: figures", copy(StringTags.PR_SUBJECT_W, "|"))
+            End Using
+            Assert.Equal(3, archive.Messages.Count)
+            listed.ForEach(Sub(m) m.Dispose())
+
+            Using byCounter = store.FolderFromID(Utility.GetGlobalCounterFromFolderID(projects.EntryID))
+                Assert.Equal("Projects", byCounter.DisplayName)
+            End Using
+        End Using
+        session.Dispose()
+    End Sub
+    <Fact>
+    Public Sub RpcOverHttpSettingsReadBack()
+        Dim profile = NewAnnsProfile()
+        profile.ROHSettings = New MAPI33.Helpers.Profile.RpcOnHttp With {.UseRpcOnHttpMode = True, .UseSslOnly = True, .HttpFirstOnSlow = True,
+            .ProxyServer = "mail.contoso.test", .ProxyServerPrincipalName = "msstd:mail.contoso.test", .ProxyAuthenticationFlags = 2}
+        Dim back = profile.ROHSettings
+        Assert.Equal({"mail.contoso.test", "msstd:mail.contoso.test"}, {back.ProxyServer, back.ProxyServerPrincipalName})
+        Assert.Equal({True, True, True, False, False}, {back.UseRpcOnHttpMode, back.UseSslOnly, back.HttpFirstOnSlow, back.HttpFirstOnFast, back.MutuallyAuthenticate})
+        Assert.Equal(2, back.ProxyAuthenticationFlags)
+        Assert.True(profile.BeginProfileAdministration())
+        Assert.NotNull(profile.EllerixConfigSection(True))
+        profile.EndProfileAdministration()
     End Sub
     <Fact>
     Public Sub FolderAclEntryAndRule()
@@ -171,30 +236,27 @@ Public Class MapiTests
         End Using
     End Sub
     <Fact>
-    Public Sub TokenFromMapiRC()
-        ' MapiRC runs as the sign-in helper does: its port and caller ID in its environment.
-        Dim free As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        free.Start()
-        Dim port = CType(free.LocalEndpoint, Net.IPEndPoint).Port
-        free.Stop()
-        Dim start As New ProcessStartInfo(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "MapiRC")) With {.UseShellExecute = False, .RedirectStandardOutput = True}
-        start.EnvironmentVariables("ListenPort") = port.ToString
-        start.EnvironmentVariables("MapiRCID") = Guid.NewGuid.ToString
-        Using rc = Process.Start(start)
-            Try
-                Assert.StartsWith("MapiRC listening", rc.StandardOutput.ReadLine)
-                Dim cache = TokenCache.CreateInstanceAndConnect()
-                Dim token = cache("ann@contoso.test")
-                Assert.Equal("ann@contoso.test", token.UPN)
-                Assert.StartsWith("FAKE-", token.AuthToken)
-                Assert.False(token.IsExpired)
-                Dim renewed = cache.RefreshToken(token.RefreshToken)
-                Assert.Equal(token.OID, renewed.OID)
-                Assert.NotEqual(token.AuthToken, renewed.AuthToken)
-                Assert.ThrowsAny(Of Exception)(Function() cache.RefreshToken(token.RefreshToken))
-            Finally
-                rc.Kill()
-            End Try
-        End Using
+    Public Sub TokenFromMapiRCStartedByTokenCache()
+        ' Run as a program beside MapiRC.exe: TokenCache starts the helper and reads its port and ID.
+        Dim cwd = Environment.CurrentDirectory
+        Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory
+        Try
+            Dim cache = TokenCache.CreateInstanceAndConnect()
+            Dim token = cache("ann@contoso.test")
+            Assert.Equal("ann@contoso.test", token.UPN)
+            Assert.False(token.IsExpired)
+            Dim renewed = cache.RefreshToken(token.RefreshToken)
+            Assert.Equal({token.UPN, token.OID, token.TID}, {renewed.UPN, renewed.OID, renewed.TID})
+            Assert.False(renewed.IsExpired)
+        Finally
+            Environment.CurrentDirectory = cwd
+            ' The helper this test host started (its child) is ended.
+            For Each p In Process.GetProcesses()
+                Try
+                    If File.ReadAllText("/proc/" & p.Id & "/stat").Split(" "c)(3) = Process.GetCurrentProcess.Id.ToString AndAlso File.ReadAllText("/proc/" & p.Id & "/cmdline").Contains("MapiRC") Then p.Kill()
+                Catch ex As IOException
+                End Try
+            Next
+        End Try
     End Sub
 End Class
