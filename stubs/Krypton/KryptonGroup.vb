@@ -21,6 +21,13 @@ Namespace ComponentFactory.Krypton.Toolkit
         Public Property GroupBackStyle As PaletteBackStyle
         Public Property GroupBorderStyle As PaletteBorderStyle
 
+        ''' <summary>The panel takes the group's inside at once, also while layout is suspended, as the
+        ''' controls the designer anchors in it are placed against that size.</summary>
+        Protected Overrides Sub OnSizeChanged(ByVal e As EventArgs)
+            MyBase.OnSizeChanged(e)
+            If Panel IsNot Nothing Then LayoutEngine.Layout(Me, New LayoutEventArgs(Panel, "Bounds"))
+        End Sub
+
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit
         End Sub
 

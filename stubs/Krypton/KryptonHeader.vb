@@ -59,6 +59,7 @@ Namespace ComponentFactory.Krypton.Toolkit
 
         Private ReadOnly _label As New Label With {.Dock = DockStyle.Fill, .TextAlign = ContentAlignment.MiddleLeft, .AutoEllipsis = True}
         Private ReadOnly _picture As New PictureBox With {.Dock = DockStyle.Left, .SizeMode = PictureBoxSizeMode.CenterImage, .Width = 0}
+        Private _headerStyle As HeaderStyle
 
         Public Sub New()
             Values = New HeaderValues(AddressOf ShowValues)
@@ -74,7 +75,17 @@ Namespace ComponentFactory.Krypton.Toolkit
         Public ReadOnly Property ButtonSpecs As ButtonSpecCollection(Of ButtonSpecAny)
         Public ReadOnly Property StateCommon As PaletteState
         Public Property PaletteMode As PaletteMode
+
+        ''' <summary>A primary header is the tall one; a secondary or form header is one line of text high.</summary>
         Public Property HeaderStyle As HeaderStyle
+            Get
+                Return _headerStyle
+            End Get
+            Set(ByVal value As HeaderStyle)
+                _headerStyle = value
+                Height = If(value = HeaderStyle.Primary, 28, 20)
+            End Set
+        End Property
 
         Friend Sub Place(ByVal spec As ButtonSpec)
             Controls.Add(spec.Button)

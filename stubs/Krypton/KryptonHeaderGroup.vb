@@ -7,7 +7,7 @@ Namespace ComponentFactory.Krypton.Toolkit
         Implements ISupportInitialize
 
         Friend ReadOnly PrimaryHeader As New KryptonHeader With {.Dock = DockStyle.Top}
-        Friend ReadOnly SecondaryHeader As New KryptonHeader With {.Dock = DockStyle.Bottom}
+        Friend ReadOnly SecondaryHeader As New KryptonHeader With {.Dock = DockStyle.Bottom, .HeaderStyle = HeaderStyle.Secondary}
 
         Public Sub New()
             Panel = New KryptonPanel With {.Dock = DockStyle.Fill}
@@ -25,8 +25,26 @@ Namespace ComponentFactory.Krypton.Toolkit
         Public ReadOnly Property StateCommon As PaletteState
         Public ReadOnly Property StateNormal As PaletteState
         Public Property PaletteMode As PaletteMode
+
         Public Property HeaderStylePrimary As HeaderStyle
-        Public Property HeaderStyleSecondary As HeaderStyle = HeaderStyle.Secondary
+            Get
+                Return PrimaryHeader.HeaderStyle
+            End Get
+            Set(ByVal value As HeaderStyle)
+                PrimaryHeader.HeaderStyle = value
+                Fit()
+            End Set
+        End Property
+
+        Public Property HeaderStyleSecondary As HeaderStyle
+            Get
+                Return SecondaryHeader.HeaderStyle
+            End Get
+            Set(ByVal value As HeaderStyle)
+                SecondaryHeader.HeaderStyle = value
+                Fit()
+            End Set
+        End Property
 
         Public ReadOnly Property ValuesPrimary As HeaderValues
             Get
@@ -46,6 +64,7 @@ Namespace ComponentFactory.Krypton.Toolkit
             End Get
             Set(ByVal value As Boolean)
                 PrimaryHeader.Visible = value
+                Fit()
             End Set
         End Property
 
@@ -55,6 +74,7 @@ Namespace ComponentFactory.Krypton.Toolkit
             End Get
             Set(ByVal value As Boolean)
                 SecondaryHeader.Visible = value
+                Fit()
             End Set
         End Property
 
@@ -62,6 +82,17 @@ Namespace ComponentFactory.Krypton.Toolkit
             Dim location As HeaderLocation = CType(spec, ButtonSpecHeaderGroup).HeaderLocation
             If spec.Button.Parent IsNot Nothing Then spec.Button.Parent.Controls.Remove(spec.Button)
             If location = HeaderLocation.Secondary Then SecondaryHeader.Place(spec) Else PrimaryHeader.Place(spec)
+        End Sub
+
+        Protected Overrides Sub OnSizeChanged(ByVal e As EventArgs)
+            MyBase.OnSizeChanged(e)
+            Fit()
+        End Sub
+
+        ''' <summary>The panel takes the room the headers leave at once, also while layout is suspended,
+        ''' as the controls the designer anchors in it are placed against that size.</summary>
+        Private Sub Fit()
+            If Panel IsNot Nothing Then LayoutEngine.Layout(Me, New LayoutEventArgs(Panel, "Bounds"))
         End Sub
 
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit
