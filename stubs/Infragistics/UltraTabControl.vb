@@ -1,6 +1,7 @@
 ' Stand-in for Infragistics.Win.UltraWinTabControl (NetAdvantage WinForms tab control), on the
-' Windows Forms tab control: each UltraTab shows its page; the wizard style hides the tab headers
-' so that only code switches pages; the shared controls go along with the selected page.
+' Windows Forms tab control: each UltraTab shows its page; the wizard and ribbon styles hide the tab
+' headers (their pages are designed at the control's full size) so that only code switches pages;
+' the shared controls go along with the selected page, behind its own controls.
 Namespace Infragistics.Win.UltraWinTabControl
 
     Public Enum UltraTabControlStyle
@@ -153,14 +154,14 @@ Namespace Infragistics.Win.UltraWinTabControl
             End Set
         End Property
 
-        ''' <summary>The wizard style shows no tab headers.</summary>
+        ''' <summary>The wizard and ribbon styles show no tab headers.</summary>
         Public Property Style As UltraTabControlStyle
             Get
                 Return _style
             End Get
             Set(ByVal value As UltraTabControlStyle)
                 _style = value
-                If value = UltraTabControlStyle.Wizard Then
+                If value = UltraTabControlStyle.Wizard OrElse value = UltraTabControlStyle.Office2007Ribbon Then
                     MyBase.Appearance = TabAppearance.FlatButtons
                     SizeMode = TabSizeMode.Fixed
                     ItemSize = New Size(0, 1)
@@ -168,10 +169,10 @@ Namespace Infragistics.Win.UltraWinTabControl
             End Set
         End Property
 
-        ''' <summary>The wizard style's pages fill the whole control.</summary>
+        ''' <summary>The wizard and ribbon styles' pages fill the whole control.</summary>
         Public Overrides ReadOnly Property DisplayRectangle As Rectangle
             Get
-                If _style = UltraTabControlStyle.Wizard Then Return ClientRectangle
+                If _style = UltraTabControlStyle.Wizard OrElse _style = UltraTabControlStyle.Office2007Ribbon Then Return ClientRectangle
                 Return MyBase.DisplayRectangle
             End Get
         End Property
@@ -206,11 +207,13 @@ Namespace Infragistics.Win.UltraWinTabControl
             ShowSharedControls()
         End Sub
 
+        ''' <summary>The shared controls go behind the page's own, in their order, as the designer has
+        ''' them on a page: docked ones take their edges before a page's fill-docked control.</summary>
         Private Sub ShowSharedControls()
             If MyBase.SelectedTab Is Nothing Then Return
             For Each c As Control In SharedControls
                 MyBase.SelectedTab.Controls.Add(c)
-                c.BringToFront()
+                c.SendToBack()
             Next
         End Sub
 
