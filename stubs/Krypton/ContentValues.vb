@@ -1,5 +1,6 @@
 ' Stand-in for the Values of ComponentFactory Krypton Toolkit buttons, labels and check boxes:
-' the text and image go to the Windows Forms control; the extra text and state images are held.
+' the text and image go to the Windows Forms control; a label shows the extra text after its text;
+' elsewhere the extra text and the state images are held.
 Namespace ComponentFactory.Krypton.Toolkit
 
     Public Class ImageStates
@@ -10,12 +11,25 @@ Namespace ComponentFactory.Krypton.Toolkit
 
     Public Class ContentValues
         Private ReadOnly _owner As Control
+        Private _extraText As String
 
         Friend Sub New(ByVal owner As Control)
             _owner = owner
         End Sub
 
         Public Property ExtraText As String
+            Get
+                Return _extraText
+            End Get
+            Set(ByVal value As String)
+                _extraText = value
+                If TypeOf _owner Is KryptonLabel Then
+                    _owner.PerformLayout()
+                    _owner.Invalidate()
+                End If
+            End Set
+        End Property
+
         Public ReadOnly Property ImageStates As New ImageStates
 
         Public Property Text As String
