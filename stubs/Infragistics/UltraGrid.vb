@@ -852,6 +852,13 @@ Namespace Infragistics.Win.UltraWinGrid
             ShowColumns()
         End Sub
 
+        ''' <summary>The grid starts with no row selected; the binding done as the handle is made
+        ''' selects the first.</summary>
+        Protected Overrides Sub OnHandleCreated(ByVal e As EventArgs)
+            MyBase.OnHandleCreated(e)
+            ClearSelection()
+        End Sub
+
         Protected Overrides Sub OnColumnAdded(ByVal e As DataGridViewColumnEventArgs)
             MyBase.OnColumnAdded(e)
             If DisplayLayout.Bands.Count = 0 Then Return
