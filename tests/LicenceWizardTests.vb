@@ -237,6 +237,7 @@ Public Class LicenceWizardTests
                 Assert.Equal("Contoso", wizard.Text("txtLicenseCompanyName"))
                 Assert.Equal("License File Has Expired.  Cannot Install", wizard.Text("btnInstallLicense"))
                 Assert.False(DirectCast(wizard.Item("btnInstallLicense"), Control).Enabled)
+                Assert.Equal(Color.FromArgb(255, 155, 155), DirectCast(wizard.Item("txtLicenseFile"), Control).BackColor)
 
                 wizard.SetText("txtLicenseFile", LicenceFile(files, Today.AddYears(1), asXml:=False))
                 Assert.Equal("Suite:25  MMM:10", wizard.Text("txtLicenseCount"))

@@ -201,7 +201,7 @@ Namespace Infragistics.Win
     End Class
 
     Public Class Appearance
-        Private _backColor, _foreColor As Color
+        Private _backColor, _foreColor, _borderColor As Color
         Private _image As Object
         Private WithEvents _fontData As New FontData
 
@@ -213,7 +213,6 @@ Namespace Infragistics.Win
         Public Property BackColorAlpha As Alpha
         Public Property BackGradientStyle As GradientStyle
         Public Property BorderAlpha As Alpha
-        Public Property BorderColor As Color
         Public Property BorderColor2 As Color
         Public Property BorderColor3DBase As Color
         Public Property Cursor As Cursor
@@ -236,6 +235,17 @@ Namespace Infragistics.Win
             End Get
             Set(ByVal value As Color)
                 _backColor = value
+                RaiseEvent Changed(Me, EventArgs.Empty)
+            End Set
+        End Property
+
+        ''' <summary>The colour of the frame that an editor draws around itself.</summary>
+        Public Property BorderColor As Color
+            Get
+                Return _borderColor
+            End Get
+            Set(ByVal value As Color)
+                _borderColor = value
                 RaiseEvent Changed(Me, EventArgs.Empty)
             End Set
         End Property
@@ -305,13 +315,19 @@ Namespace Infragistics.Win
         End Sub
 
         ''' <summary>Gives the control the colours, font and image that are set. Empty colours are
-        ''' given too when includeEmpty is set, which brings back the control's own.</summary>
+        ''' given too when includeEmpty is set, which brings back the control's own. A see-through
+        ''' back colour that the control cannot take is laid over the control's own colour; the
+        ''' control is drawn again, with its border colour where it draws one.</summary>
         Friend Sub ApplyTo(ByVal target As Control, ByVal includeEmpty As Boolean)
             If target Is Nothing Then Return
             If includeEmpty OrElse Not BackColor.IsEmpty Then
                 Try
                     target.BackColor = BackColor
-                Catch ex As ArgumentException ' a control that takes no transparent colour keeps its own
+                Catch ex As ArgumentException ' a control that takes no transparent colour
+                    target.ResetBackColor()
+                    Dim under As Color = target.BackColor
+                    Dim a As Double = BackColor.A / 255
+                    target.BackColor = Color.FromArgb(CInt(BackColor.R * a + under.R * (1 - a)), CInt(BackColor.G * a + under.G * (1 - a)), CInt(BackColor.B * a + under.B * (1 - a)))
                 End Try
             End If
             If includeEmpty OrElse Not ForeColor.IsEmpty Then target.ForeColor = ForeColor
@@ -329,6 +345,7 @@ Namespace Infragistics.Win
                 End If
                 CType(target, ButtonBase).TextAlign = ContentAlignment(CType(target, ButtonBase).TextAlign)
             End If
+            target.Invalidate()
         End Sub
 
         ''' <summary>The text alignment set here, over the given one in a direction left at its default.</summary>

@@ -1,5 +1,6 @@
 ' Stand-in for Infragistics.Win.UltraWinEditors.UltraTextEditor and its editor buttons: a Windows
-' Forms text box with buttons on its right that raise EditorButtonClick.
+' Forms text box with buttons on its right that raise EditorButtonClick, framed in its appearance's
+' border colour when one is set.
 Namespace Infragistics.Win.UltraWinEditors
 
     ''' <summary>A button of a text editor, shown as a Windows Forms button inside the editor.</summary>
@@ -125,6 +126,15 @@ Namespace Infragistics.Win.UltraWinEditors
                 MyBase.BorderStyle = If(value = UIElementBorderStyle.None, System.Windows.Forms.BorderStyle.None, System.Windows.Forms.BorderStyle.FixedSingle)
             End Set
         End Property
+
+        ''' <summary>After the box has drawn itself, the appearance's border colour frames it.</summary>
+        Protected Overrides Sub WndProc(ByRef m As Message)
+            MyBase.WndProc(m)
+            If m.Msg <> &HF OrElse _appearance Is Nothing OrElse _appearance.BorderColor.IsEmpty Then Return
+            Using g As Graphics = CreateGraphics(), pen As New Pen(_appearance.BorderColor)
+                g.DrawRectangle(pen, 0, 0, ClientSize.Width - 1, ClientSize.Height - 1)
+            End Using
+        End Sub
 
         Friend Sub OnEditorButtonClick(ByVal e As EditorButtonEventArgs)
             RaiseEvent EditorButtonClick(Me, e)
