@@ -33,7 +33,7 @@ Namespace PureComponents.EntrySet.Controls
     Public Class TaskPanelItem
         Inherits Component
 
-        Friend ReadOnly Link As New LinkLabel With {.AutoSize = True, .ImageAlign = ContentAlignment.MiddleLeft, .TextAlign = ContentAlignment.MiddleLeft, .Margin = New Padding(3, 6, 3, 0)}
+        Friend ReadOnly Link As New LinkLabel With {.AutoSize = True, .TextAlign = ContentAlignment.MiddleLeft, .Margin = New Padding(3, 6, 3, 0)}
         Friend ReadOnly DescriptionLabel As New Label With {.AutoSize = True, .ForeColor = SystemColors.GrayText, .Margin = New Padding(25, 0, 3, 3)}
         Private _image As Image
 
@@ -61,14 +61,15 @@ Namespace PureComponents.EntrySet.Controls
             End Set
         End Property
 
+        ''' <summary>The image is drawn by the panel in the link's left margin: a Windows Forms link
+        ''' label moved off its left edge by padding cuts the start of its text.</summary>
         Public Property Image As Image
             Get
                 Return _image
             End Get
             Set(ByVal value As Image)
                 _image = value
-                Link.Image = value
-                Link.Padding = New Padding(If(value Is Nothing, 0, value.Width + 4), 0, 0, 0)
+                Link.Margin = New Padding(3 + If(value Is Nothing, 0, value.Width + 4), 6, 3, 0)
             End Set
         End Property
 
@@ -132,6 +133,14 @@ Namespace PureComponents.EntrySet.Controls
             BorderStyle = BorderStyle.FixedSingle
             Controls.Add(List)
             Controls.Add(_header)
+            AddHandler List.Paint, AddressOf PaintImages
+        End Sub
+
+        Private Sub PaintImages(ByVal sender As Object, ByVal e As PaintEventArgs)
+            For Each item As TaskPanelItem In Items
+                If item.Image Is Nothing OrElse item.Link.Parent Is Nothing Then Continue For
+                e.Graphics.DrawImage(item.Image, item.Link.Left - item.Image.Width - 4, item.Link.Top + (item.Link.Height - item.Image.Height) \ 2, item.Image.Width, item.Image.Height)
+            Next
         End Sub
 
         Public ReadOnly Property Items As TaskPanelItemCollection
