@@ -39,7 +39,7 @@ Namespace ComponentFactory.Krypton.Toolkit
             Dim after As Integer = Padding.Left + TextRenderer.MeasureText(e.Graphics, Text, Font).Width
             Dim room As New Rectangle(after, Padding.Top, Math.Max(0, ClientSize.Width - after), ClientSize.Height - Padding.Vertical)
             Dim row As TextFormatFlags = If(TextAlign >= ContentAlignment.BottomLeft, TextFormatFlags.Bottom, If(TextAlign >= ContentAlignment.MiddleLeft, TextFormatFlags.VerticalCenter, TextFormatFlags.Top))
-            TextRenderer.DrawText(e.Graphics, Values.ExtraText, Font, room, ForeColor, row Or TextFormatFlags.Left)
+            TextRenderer.DrawText(e.Graphics, Values.ExtraText, Font, room, If(Enabled, ForeColor, SystemColors.GrayText), row Or TextFormatFlags.Left)
         End Sub
 
         Public Overrides Function GetPreferredSize(ByVal proposedSize As Size) As Size
