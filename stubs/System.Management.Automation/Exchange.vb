@@ -1,11 +1,16 @@
-' Stand-in for Exchange 2010+ remote PowerShell (see PowerShell.vb): the cmdlets 018 and 016 run,
-' acting on the directory stand-in's objects through System.DirectoryServices with the session's
-' credential, and writing the attributes Exchange writes when it mail-enables a recipient.
+' Stand-in for Exchange 2010+ remote PowerShell and Exchange Online (see PowerShell.vb): the cmdlets
+' 018 and 016 run, and those 006 sends to Exchange Online, acting on the directory stand-in's objects
+' through System.DirectoryServices with the session's credential, and writing the attributes Exchange
+' writes when it creates, mail-enables or changes a recipient (permissions go to the security
+' descriptors msExchMailboxSecurityDescriptor and nTSecurityDescriptor, CAS settings to
+' protocolSettings). The first positional argument is -Identity, as in Exchange's cmdlets.
 ' Objects come back as deserialized Exchange objects; failures come back as error text, which
 ' the caller turns into error records.
 Imports System.DirectoryServices
 Imports System.Globalization
 Imports System.Management.Automation.Remoting
+Imports System.Security.AccessControl
+Imports System.Security.Principal
 
 Namespace System.Management.Automation
 
@@ -27,7 +32,20 @@ Namespace System.Management.Automation
             {"Enable-MailContact", {"Identity", "ExternalEmailAddress", "Alias"}},
             {"Enable-DistributionGroup", {"Identity", "Alias"}},
             {"New-MailContact", {"Name", "ExternalEmailAddress", "Alias", "OrganizationalUnit"}},
-            {"Get-Mailbox", {"Identity"}},
+            {"Get-Mailbox", {"Identity", "ResultSize", "SoftDeletedMailbox"}},
+            {"Get-MailUser", {"Identity", "Anr", "ResultSize"}},
+            {"Get-Recipient", {"Identity"}},
+            {"Get-DistributionGroup", {"Identity", "Anr", "ResultSize"}},
+            {"Get-OrganizationConfig", {}},
+            {"New-DistributionGroup", {"Name", "DisplayName", "Alias", "Type", "IgnoreNamingPolicy"}},
+            {"New-MailUser", {"Name", "DisplayName", "Alias", "ExternalEmailAddress", "MicrosoftOnlineServicesID", "Password", "RemotePowershellEnabled"}},
+            {"Remove-MailUser", {"Identity"}},
+            {"Add-DistributionGroupMember", {"Identity", "Member", "BypassSecurityGroupManagerCheck"}},
+            {"Update-DistributionGroupMember", {"Identity", "Members", "BypassSecurityGroupManagerCheck"}},
+            {"Add-MailboxPermission", {"Identity", "User", "AccessRights", "InheritanceType"}},
+            {"Add-RecipientPermission", {"Identity", "Trustee", "AccessRights"}},
+            {"Set-CASMailbox", {"Identity", "OWAEnabled", "PopEnabled", "ImapEnabled", "MAPIEnabled"}},
+            {"Set-MailboxRegionalConfiguration", {"Identity", "Language", "DateFormat", "TimeFormat", "LocalizeDefaultFolderName"}},
             {"Get-ExchangeServer", {"Identity"}},
             {"Get-GlobalAddressList", {"Identity"}},
             {"Update-GlobalAddressList", {"Identity"}},
@@ -46,6 +64,15 @@ Namespace System.Management.Automation
             {"CustomAttribute10", "extensionAttribute10"}, {"CustomAttribute11", "extensionAttribute11"}, {"CustomAttribute12", "extensionAttribute12"},
             {"CustomAttribute13", "extensionAttribute13"}, {"CustomAttribute14", "extensionAttribute14"}, {"CustomAttribute15", "extensionAttribute15"},
             {"EmailAddressPolicyEnabled", Nothing}, {"PrimarySmtpAddress", "mail"}}
+
+        ''' <summary>The mailbox rights in the order of their bits in a mailbox security descriptor's access mask.</summary>
+        Private Shared ReadOnly MailboxRights As String() = {"FullAccess", "SendAs", "ExternalAccount", "DeleteItem", "ReadPermission", "ChangePermission", "ChangeOwner"}
+        ''' <summary>-InheritanceType None, All, Descendents, SelfAndChildren, Children as ACE flags.</summary>
+        Private Shared ReadOnly Inheritance As String() = {"None", "All", "Descendents", "SelfAndChildren", "Children"}
+        Private Shared ReadOnly InheritanceFlags As AceFlags() = {AceFlags.None, AceFlags.ContainerInherit, AceFlags.ContainerInherit Or AceFlags.InheritOnly, AceFlags.ContainerInherit Or AceFlags.NoPropagateInherit, AceFlags.ContainerInherit Or AceFlags.NoPropagateInherit Or AceFlags.InheritOnly}
+        ''' <summary>The Set-CASMailbox switches and the protocolSettings entry ("OWA§0" off, "OWA§1" on) each one writes.</summary>
+        Private Shared ReadOnly CasProtocols As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase) From {{"OWAEnabled", "OWA"}, {"PopEnabled", "POP3"}, {"ImapEnabled", "IMAP4"}, {"MAPIEnabled", "MAPI"}}
+        Private Shared ReadOnly SendAsRight As New Guid("ab721a54-1e2f-11d0-9819-00aa0040529b")
 
         Private Sub New(dc As String, user As String, password As String)
             _dc = dc
@@ -73,8 +100,13 @@ Namespace System.Management.Automation
             Return Accepted.ContainsKey(name)
         End Function
 
-        Public Function Run(name As String, parameters As Dictionary(Of String, Object), errors As List(Of String)) As List(Of PSObject)
+        Public Function Run(name As String, parameters As Dictionary(Of String, Object), errors As List(Of KeyValuePair(Of String, String))) As List(Of PSObject)
             Dim allowed = Accepted(name)
+            Dim positional = parameters.Keys.FirstOrDefault(Function(k) k.StartsWith("__", StringComparison.Ordinal))
+            If positional IsNot Nothing AndAlso Not parameters.ContainsKey("Identity") Then
+                parameters("Identity") = parameters(positional)
+                parameters.Remove(positional)
+            End If
             For Each p In parameters.Keys
                 If Not allowed.Contains(p, StringComparer.OrdinalIgnoreCase) AndAlso Not Common.Contains(p, StringComparer.OrdinalIgnoreCase) AndAlso Not (name.StartsWith("Set-", StringComparison.OrdinalIgnoreCase) AndAlso SetAttributes.ContainsKey(p) AndAlso Not name.Equals("Set-AdServerSettings", StringComparison.OrdinalIgnoreCase)) Then
                     Throw New RuntimeException("A parameter cannot be found that matches parameter name '" & p & "'.")
@@ -90,16 +122,30 @@ Namespace System.Management.Automation
                     Case "enable-mailcontact" : output.Add(EnableRecipient(Find(Text(parameters, "Identity")), "MailContact", Text(parameters, "Alias"), Text(parameters, "ExternalEmailAddress")))
                     Case "enable-distributiongroup" : output.Add(EnableRecipient(Find(Text(parameters, "Identity")), "DistributionGroup", Text(parameters, "Alias"), ""))
                     Case "new-mailcontact" : output.Add(NewMailContact(parameters))
-                    Case "get-mailbox" : output.Add(GetMailbox(Text(parameters, "Identity")))
+                    ' Soft-deleted mailboxes live in the mailbox store, which the directory does not hold: there are none here.
+                    Case "get-mailbox" : output.AddRange(If(parameters.ContainsKey("SoftDeletedMailbox"), New List(Of PSObject), GetRecipients(parameters, "Mailbox", "UserMailbox")))
+                    Case "get-mailuser" : output.AddRange(GetRecipients(parameters, "MailUser", "MailUser"))
+                    Case "get-distributiongroup" : output.AddRange(GetRecipients(parameters, "DistributionGroup", "MailUniversalDistributionGroup", "MailUniversalSecurityGroup"))
+                    Case "get-recipient" : output.AddRange(GetRecipients(parameters, "ReducedRecipient", "UserMailbox", "MailUser", "MailContact", "MailUniversalDistributionGroup", "MailUniversalSecurityGroup"))
+                    Case "get-organizationconfig" : output.Add(GetOrganizationConfig())
+                    Case "new-distributiongroup" : output.Add(NewDistributionGroup(parameters))
+                    Case "new-mailuser" : output.Add(NewMailUser(parameters))
+                    Case "remove-mailuser" : Typed(Text(parameters, "Identity"), "MailUser").DeleteTree()
+                    Case "add-distributiongroupmember" : AddMember(parameters)
+                    Case "update-distributiongroupmember" : UpdateMembers(parameters)
+                    Case "add-mailboxpermission" : AddMailboxPermission(parameters)
+                    Case "add-recipientpermission" : AddRecipientPermission(parameters)
+                    Case "set-casmailbox" : SetCasMailbox(parameters)
+                    Case "set-mailboxregionalconfiguration" : SetRegionalConfiguration(parameters)
                     Case "get-exchangeserver" : output.AddRange(GetExchangeServers())
                     Case "get-globaladdresslist" : output.AddRange(GetGlobalAddressLists())
                     Case "update-globaladdresslist" : Find(Text(parameters, "Identity"))
                     Case Else : SetRecipient(name, parameters)
                 End Select
             Catch ex As ExchangeError
-                errors.Add(ex.Message)
+                errors.Add(New KeyValuePair(Of String, String)(ex.Message, ex.Reason))
             Catch ex As DirectoryServicesCOMException
-                errors.Add("Active Directory operation failed on " & _dc & ". " & ex.Message.Trim())
+                errors.Add(New KeyValuePair(Of String, String)("Active Directory operation failed on " & _dc & ". " & ex.Message.Trim(), Nothing))
             End Try
             Return output
         End Function
@@ -108,8 +154,12 @@ Namespace System.Management.Automation
         Private NotInheritable Class ExchangeError
             Inherits Exception
 
-            Public Sub New(message As String)
+            ''' <summary>The name of the exception Exchange raises for this error.</summary>
+            Public ReadOnly Reason As String
+
+            Public Sub New(message As String, Optional reason As String = Nothing)
                 MyBase.New(message)
+                Me.Reason = reason
             End Sub
         End Class
 
@@ -162,7 +212,8 @@ Namespace System.Management.Automation
             If Value(e, "homeMDB") <> "" Then Return "UserMailbox"
             If Value(e, "mailNickname") = "" Then Return ""
             If e.SchemaClassName = "contact" Then Return "MailContact"
-            If e.SchemaClassName = "group" Then Return "MailUniversalDistributionGroup"
+            ' A security group's groupType has its top bit set, so it reads as a negative number.
+            If e.SchemaClassName = "group" Then Return If(Value(e, "groupType").StartsWith("-"), "MailUniversalSecurityGroup", "MailUniversalDistributionGroup")
             Return "MailUser"
         End Function
 
@@ -208,7 +259,7 @@ Namespace System.Management.Automation
                 Case "DistributionGroup"
                     e.Properties("mail").Value = primary
                     addresses.Add("SMTP:" & primary)
-                    e.Properties("msExchRecipientTypeDetails").Value = 256L
+                    e.Properties("msExchRecipientTypeDetails").Value = If(Value(e, "groupType").StartsWith("-"), 1024L, 256L)
                     e.Properties("msExchRecipientDisplayType").Value = 1
                 Case "UserMailbox"
                     e.Properties("mail").Value = primary
@@ -264,10 +315,153 @@ Namespace System.Management.Automation
             Return EnableRecipient(contact, "MailContact", Text(parameters, "Alias"), Text(parameters, "ExternalEmailAddress"))
         End Function
 
-        Private Function GetMailbox(identity As String) As PSObject
+        ''' <summary>The recipient the identity names when it is of one of these types (as RecipientType names them).</summary>
+        Private Function Typed(identity As String, ParamArray types As String()) As DirectoryEntry
             Dim e = Find(identity)
-            If RecipientType(e) <> "UserMailbox" Then Throw New ExchangeError("The operation couldn't be performed because object '" & identity & "' couldn't be found on '" & _dc & "'.")
-            Return Recipient(e, "Mailbox")
+            If Not types.Contains(RecipientType(e)) Then Throw New ExchangeError("The operation couldn't be performed because object '" & identity & "' couldn't be found on '" & _dc & "'.")
+            Return e
+        End Function
+
+        ''' <summary>Get-Mailbox, Get-MailUser, Get-DistributionGroup, Get-Recipient: the recipient -Identity names, those
+        ''' -Anr finds, or all recipients of these types.</summary>
+        Private Function GetRecipients(parameters As Dictionary(Of String, Object), kind As String, ParamArray types As String()) As List(Of PSObject)
+            If parameters.ContainsKey("Identity") Then Return New List(Of PSObject) From {Recipient(Typed(Text(parameters, "Identity"), types), kind)}
+            Dim filter = If(parameters.ContainsKey("Anr"), "(&(mailNickname=*)(anr=" & Escape(Text(parameters, "Anr")) & "))", "(mailNickname=*)")
+            Return Search(Nothing, filter).Select(Function(r) Entry(CStr(r.Properties("distinguishedName")(0)))).Where(Function(e) types.Contains(RecipientType(e))).Select(Function(e) Recipient(e, kind)).ToList()
+        End Function
+
+        Private Function GetOrganizationConfig() As PSObject
+            Dim org = Entry(CStr(ExchangeOrg().Properties("distinguishedName")(0)))
+            Return PSObject.Deserialized(TypeRoot & "OrganizationConfig", New Dictionary(Of String, Object) From {
+                {"Identity", Value(org, "name")}, {"Name", Value(org, "name")}, {"Guid", org.Guid}, {"LegacyExchangeDN", Value(org, "legacyExchangeDN")},
+                {"DistinguishedName", Value(org, "distinguishedName")}, {"WhenCreatedUTC", org.Properties("whenCreated").Value}, {"WhenChangedUTC", org.Properties("whenChanged").Value}})
+        End Function
+
+        ''' <summary>A mail-enabled universal group in the domain's Users container; -Type Security makes it a security group.</summary>
+        Private Function NewDistributionGroup(parameters As Dictionary(Of String, Object)) As PSObject
+            Dim name = Text(parameters, "Name")
+            Dim group = Entry("CN=Users," & RootDse("defaultNamingContext")).Children.Add("CN=" & name.Replace(",", "\,"), "group")
+            group.Properties("sAMAccountName").Value = If(Text(parameters, "Alias") <> "", Text(parameters, "Alias"), name.Replace(" ", ""))
+            group.Properties("groupType").Value = If(Text(parameters, "Type").Equals("Security", StringComparison.OrdinalIgnoreCase), &H80000008, 8)
+            If Text(parameters, "DisplayName") <> "" Then group.Properties("displayName").Value = Text(parameters, "DisplayName")
+            group.CommitChanges()
+            Return EnableRecipient(group, "DistributionGroup", Text(parameters, "Alias"), "")
+        End Function
+
+        ''' <summary>A user in the domain's Users container that signs in with -MicrosoftOnlineServicesID and -Password,
+        ''' mail-enabled with its external address; -RemotePowershellEnabled $false goes to protocolSettings.</summary>
+        Private Function NewMailUser(parameters As Dictionary(Of String, Object)) As PSObject
+            Dim name = Text(parameters, "Name")
+            Dim user = Entry("CN=Users," & RootDse("defaultNamingContext")).Children.Add("CN=" & name.Replace(",", "\,"), "user")
+            user.Properties("sAMAccountName").Value = If(Text(parameters, "Alias") <> "", Text(parameters, "Alias"), name.Replace(" ", ""))
+            user.Properties("userPrincipalName").Value = Text(parameters, "MicrosoftOnlineServicesID")
+            If Text(parameters, "DisplayName") <> "" Then user.Properties("displayName").Value = Text(parameters, "DisplayName")
+            user.Properties("userAccountControl").Value = 512
+            If parameters.ContainsKey("RemotePowershellEnabled") AndAlso Not IsOn(parameters("RemotePowershellEnabled")) Then user.Properties("protocolSettings").Value = "RemotePowerShell§0"
+            user.CommitChanges()
+            Dim password = CommandRunner.Unwrap(parameters("Password"))
+            user.Invoke("SetPassword", If(TypeOf password Is Security.SecureString, New Net.NetworkCredential("", CType(password, Security.SecureString)).Password, Convert.ToString(password, CultureInfo.InvariantCulture)))
+            Return EnableRecipient(user, "MailUser", Text(parameters, "Alias"), Text(parameters, "ExternalEmailAddress"))
+        End Function
+
+        Private Sub AddMember(parameters As Dictionary(Of String, Object))
+            Dim group = Typed(Text(parameters, "Identity"), "MailUniversalDistributionGroup", "MailUniversalSecurityGroup")
+            Dim member = Value(Find(Text(parameters, "Member")), "distinguishedName")
+            If group.Properties("member").Contains(member) Then Throw New ExchangeError("The recipient """ & Text(parameters, "Member") & """ is already a member of the group """ & Value(group, "name") & """.", "MemberAlreadyExistsException")
+            group.Properties("member").Add(member)
+            group.CommitChanges()
+        End Sub
+
+        ''' <summary>Update-DistributionGroupMember: the members given replace the group's members.</summary>
+        Private Sub UpdateMembers(parameters As Dictionary(Of String, Object))
+            Dim group = Typed(Text(parameters, "Identity"), "MailUniversalDistributionGroup", "MailUniversalSecurityGroup")
+            Dim members = CommandRunner.Unwrap(parameters("Members"))
+            If Not TypeOf members Is IEnumerable OrElse TypeOf members Is String Then members = {members}
+            group.Properties("member").Value = CType(members, IEnumerable).Cast(Of Object).Select(Function(m) CObj(Value(Find(Convert.ToString(m, CultureInfo.InvariantCulture)), "distinguishedName"))).ToArray()
+            group.CommitChanges()
+        End Sub
+
+        ''' <summary>The rights for the user in the mailbox's msExchMailboxSecurityDescriptor; FullAccess also maps the
+        ''' mailbox into the user's Outlook (msExchDelegateListLink), as Exchange's default -AutoMapping does.</summary>
+        Private Sub AddMailboxPermission(parameters As Dictionary(Of String, Object))
+            Dim mailbox = Typed(Text(parameters, "Identity"), "UserMailbox")
+            Dim trustee = Find(Text(parameters, "User"))
+            Dim rights = EnumValue(parameters("AccessRights"), MailboxRights, "AccessRights", True)
+            Dim inherit = If(parameters.ContainsKey("InheritanceType"), InheritanceFlags(EnumValue(parameters("InheritanceType"), Inheritance, "InheritanceType", False)), AceFlags.ContainerInherit)
+            AddAce(mailbox, "msExchMailboxSecurityDescriptor", trustee, rights, inherit, Nothing)
+            If (rights And 1) <> 0 AndAlso trustee.SchemaClassName = "user" Then mailbox.Properties("msExchDelegateListLink").Add(Value(trustee, "distinguishedName"))
+            mailbox.CommitChanges()
+        End Sub
+
+        ''' <summary>The Send As extended right for the trustee in the recipient's nTSecurityDescriptor.</summary>
+        Private Sub AddRecipientPermission(parameters As Dictionary(Of String, Object))
+            If Not Text(parameters, "AccessRights").Equals("SendAs", StringComparison.OrdinalIgnoreCase) Then Throw New ExchangeError("Cannot process argument transformation on parameter 'AccessRights'. Cannot convert value """ & Text(parameters, "AccessRights") & """ to type ""RecipientAccessRight"".")
+            Dim recipient = Find(Text(parameters, "Identity"))
+            AddAce(recipient, "nTSecurityDescriptor", Find(Text(parameters, "Trustee")), &H100, AceFlags.None, SendAsRight)
+            recipient.CommitChanges()
+        End Sub
+
+        ''' <summary>An enum argument as the cmdlets take it: its number, or its names (several, separated by commas, for flags).</summary>
+        Private Shared Function EnumValue(v As Object, names As String(), parameter As String, isFlags As Boolean) As Integer
+            Dim text = Convert.ToString(CommandRunner.Unwrap(v), CultureInfo.InvariantCulture)
+            Dim n As Integer
+            If Integer.TryParse(text, n) AndAlso (isFlags OrElse (n >= 0 AndAlso n < names.Length)) Then Return n
+            n = 0
+            For Each part In text.Split(","c)
+                Dim i = Array.FindIndex(names, Function(x) x.Equals(part.Trim(), StringComparison.OrdinalIgnoreCase))
+                If i < 0 Then Throw New ExchangeError("Cannot process argument transformation on parameter '" & parameter & "'. Cannot convert value """ & text & """ to type """ & parameter & """.")
+                n = If(isFlags, n Or (1 << i), i)
+            Next
+            Return n
+        End Function
+
+        ''' <summary>Adds an ACE allowing the trustee's SID to the security descriptor the attribute holds (one owned by
+        ''' SELF when there is none yet); an extended right makes it an object ACE.</summary>
+        Private Shared Sub AddAce(e As DirectoryEntry, attribute As String, trustee As DirectoryEntry, mask As Integer, flags As AceFlags, extendedRight As Guid?)
+            Dim sidBytes = TryCast(trustee.Properties("objectSid").Value, Byte())
+            If sidBytes Is Nothing Then Throw New ExchangeError("The user """ & Value(trustee, "name") & """ isn't a security principal.")
+            Dim sid As New SecurityIdentifier(sidBytes, 0)
+            Dim old = TryCast(e.Properties(attribute).Value, Byte())
+            Dim sd = If(old Is Nothing, New RawSecurityDescriptor(ControlFlags.DiscretionaryAclPresent Or ControlFlags.SelfRelative, New SecurityIdentifier(WellKnownSidType.SelfSid, Nothing), Nothing, Nothing, New RawAcl(GenericAcl.AclRevisionDS, 1)), New RawSecurityDescriptor(old, 0))
+            Dim ace As GenericAce
+            If extendedRight.HasValue Then
+                ace = New ObjectAce(flags, AceQualifier.AccessAllowed, mask, sid, ObjectAceFlags.ObjectAceTypePresent, extendedRight.Value, Guid.Empty, False, Nothing)
+            Else
+                ace = New CommonAce(flags, AceQualifier.AccessAllowed, mask, sid, False, Nothing)
+            End If
+            sd.DiscretionaryAcl.InsertAce(sd.DiscretionaryAcl.Count, ace)
+            Dim bytes(sd.BinaryLength - 1) As Byte
+            sd.GetBinaryForm(bytes, 0)
+            e.Properties(attribute).Value = bytes
+        End Sub
+
+        Private Sub SetCasMailbox(parameters As Dictionary(Of String, Object))
+            Dim mailbox = Typed(Text(parameters, "Identity"), "UserMailbox")
+            Dim settings = mailbox.Properties("protocolSettings").Cast(Of Object).Select(Function(x) CStr(x)).ToList()
+            For Each kv In parameters.Where(Function(p) CasProtocols.ContainsKey(p.Key))
+                settings.RemoveAll(Function(x) x.StartsWith(CasProtocols(kv.Key) & "§", StringComparison.OrdinalIgnoreCase))
+                settings.Add(CasProtocols(kv.Key) & "§" & If(IsOn(kv.Value), "1", "0"))
+            Next
+            mailbox.Properties("protocolSettings").Value = settings.Cast(Of Object).ToArray()
+            mailbox.CommitChanges()
+        End Sub
+
+        ''' <summary>The language becomes the mailbox's msExchUserCulture; date and time formats must be ones of that
+        ''' language, as Exchange checks (the formats and folder names themselves live in the mailbox's store).</summary>
+        Private Sub SetRegionalConfiguration(parameters As Dictionary(Of String, Object))
+            Dim mailbox = Typed(Text(parameters, "Identity"), "UserMailbox")
+            Dim culture = CultureInfo.GetCultureInfo(Text(parameters, "Language"))
+            For Each setting In {"DateFormat", "TimeFormat"}
+                Dim valid = culture.DateTimeFormat.GetAllDateTimePatterns(If(setting = "DateFormat", "d"c, "t"c))
+                If Text(parameters, setting) <> "" AndAlso Not valid.Contains(Text(parameters, setting)) Then Throw New ExchangeError("The " & setting & " """ & Text(parameters, setting) & """ isn't valid for current language setting """ & culture.Name & """. Valid formats include """ & String.Join(", ", valid) & """.")
+            Next
+            mailbox.Properties("msExchUserCulture").Value = culture.Name
+            mailbox.CommitChanges()
+        End Sub
+
+        Private Shared Function IsOn(v As Object) As Boolean
+            If TypeOf v Is SwitchParameter Then Return CType(v, SwitchParameter).IsPresent
+            Return Convert.ToBoolean(CommandRunner.Unwrap(v), CultureInfo.InvariantCulture)
         End Function
 
         ''' <summary>Set-Mailbox, Set-MailUser, Set-MailContact, Set-DistributionGroup: each parameter writes its attribute.</summary>
@@ -326,13 +520,16 @@ Namespace System.Management.Automation
                 {"PrimarySmtpAddress", Value(e, "mail")}, {"RecipientTypeDetails", RecipientType(e)},
                 {"EmailAddresses", e.Properties("proxyAddresses").Cast(Of Object).Select(Function(a) CStr(a)).ToArray()},
                 {"LegacyExchangeDN", Value(e, "legacyExchangeDN")}}
+            ' What the Set- cmdlets write reads back under the same names.
+            For Each kv In SetAttributes.Where(Function(s) s.Value IsNot Nothing AndAlso Not values.ContainsKey(s.Key))
+                values(kv.Key) = e.Properties(kv.Value).Value
+            Next
             If kind = "Mailbox" Then
                 values("IsMailboxEnabled") = True
                 values("Database") = DnValue(Value(e, "homeMDB"))
                 Dim mailboxGuid = TryCast(e.Properties("msExchMailboxGuid").Value, Byte())
                 values("ExchangeGuid") = If(mailboxGuid Is Nothing, Guid.Empty, New Guid(mailboxGuid))
             End If
-            If kind = "MailUser" OrElse kind = "MailContact" Then values("ExternalEmailAddress") = Value(e, "targetAddress")
             Return PSObject.Deserialized(TypeRoot & kind, values)
         End Function
 

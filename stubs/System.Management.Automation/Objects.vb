@@ -285,7 +285,7 @@ Namespace System.Management.Automation
 
         Public ReadOnly Property Reason As String
             Get
-                Return _record.Exception.GetType().Name
+                Return If(_record.Reason, _record.Exception.GetType().Name)
             End Get
         End Property
 
@@ -356,6 +356,8 @@ Namespace System.Management.Automation
         Friend ReadOnly Category As ErrorCategory
         Private ReadOnly _targetObject As Object
         Friend Activity As String = ""
+        ''' <summary>The name of the exception the remote session raised, where the local one stands for it.</summary>
+        Friend Reason As String
         Private _invocationInfo As InvocationInfo
 
         Public Sub New(exception As Exception, errorId As String, errorCategory As ErrorCategory, targetObject As Object)

@@ -3,7 +3,8 @@
 ' (Exchange.vb) of the forest whose Exchange server the connection URI names, opened with the
 ' credential checked against that forest's directory. A local runspace runs the session cmdlets
 ' (New-PSSession, Import-PSSession, Remove-PSSession, New-PSSessionOption, Set-ExecutionPolicy),
-' the commands of imported sessions, and scripts of the plain form "[$v =] Cmd -Name value | ...".
+' ConvertTo-SecureString, the commands of imported sessions, and scripts of the plain form
+' "[$v =] Cmd -Name value | ..." and "$list | foreach {Cmd ... $_}".
 Imports System.Collections.ObjectModel
 Imports System.Globalization
 Imports System.Management.Automation.Host
@@ -440,6 +441,12 @@ Namespace System.Management.Automation
                             Return input
                         Case "out-string"
                             Return New List(Of PSObject) From {New PSObject(FormatList(input))}
+                        Case "convertto-securestring"
+                            Dim secure As New Security.SecureString
+                            For Each c In Convert.ToString(If(Value(parameters, "String"), Value(parameters, "__1")), CultureInfo.InvariantCulture)
+                                secure.AppendChar(c)
+                            Next
+                            Return New List(Of PSObject) From {New PSObject(secure)}
                     End Select
                 End If
                 Dim exchange = rs.Exchange
@@ -447,11 +454,12 @@ Namespace System.Management.Automation
                 If exchange Is Nothing OrElse Not exchange.Knows(name) Then
                     Throw New RuntimeException("The term '" & name & "' is not recognized as the name of a cmdlet, function, script file, or operable program. Check the spelling of the name, or if a path was included, verify that the path is correct and try again.")
                 End If
-                Dim errors As New List(Of String)
+                Dim errors As New List(Of KeyValuePair(Of String, String))
                 Dim output = exchange.Run(name, parameters, errors)
-                For Each message In errors
-                    Dim record As New ErrorRecord(New RemoteException(message), name, ErrorCategory.NotSpecified, Nothing)
+                For Each failure In errors
+                    Dim record As New ErrorRecord(New RemoteException(failure.Key), name, ErrorCategory.NotSpecified, Nothing) With {.Reason = failure.Value}
                     record.SetInvocation(info)
+                    CType(record.Exception, RemoteException).SetErrorRecord(record)
                     streams.Error.Add(record)
                 Next
                 Return output
@@ -541,9 +549,24 @@ Namespace System.Management.Automation
         End Function
 
         Private Function RunSegment(segment As String, input As List(Of PSObject), position As Integer, length As Integer, line As String) As List(Of PSObject)
+            ' "foreach {block}" runs the block once for each input object, that object being $_.
+            Dim block = RegularExpressions.Regex.Match(segment, "^foreach\s*\{(.*)\}$", RegularExpressions.RegexOptions.IgnoreCase Or RegularExpressions.RegexOptions.Singleline)
+            If block.Success Then
+                Dim output As New List(Of PSObject)
+                For Each item In input
+                    _runspace.Variables("_") = item
+                    output.AddRange(Run(block.Groups(1).Value, New List(Of PSObject)))
+                Next
+                Return output
+            End If
             Dim tokens = SplitTokens(segment)
             If tokens.Count = 0 Then Return input
-            If tokens(0).StartsWith("$") Then Return New List(Of PSObject) From {Wrap(Resolve(tokens(0)))}
+            If tokens(0).StartsWith("$") Then
+                ' A collection goes down the pipeline one element at a time.
+                Dim v = Resolve(tokens(0))
+                If TypeOf v Is IEnumerable AndAlso Not TypeOf v Is String Then Return CType(v, IEnumerable).Cast(Of Object).Select(Function(x) Wrap(x)).ToList()
+                Return New List(Of PSObject) From {Wrap(v)}
+            End If
             Dim parameters As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
             Dim i = 1
             While i < tokens.Count
