@@ -748,7 +748,7 @@ Partial Public Class PowershellProxyInstance
     ''' <returns>Office365MailUser</returns>
     Public Function NewMailUser(ByVal UserName As String, ByVal Password As String, ByVal DisplayName As String, ByVal Name As String, ByVal UserAlias As String, ByVal ExternalEmailAddress As String, ByVal UPN As String, ByVal MailUserPassword As String, Optional ByVal RemotePowerShellEnabled As Boolean = True, Optional Parameters As Dictionary(Of String, Object) = Nothing) As Office365MailUser Implements ImsOnLineProxy.NewMailUser
         DoConnections(UserName, Password)
-        Dim cResult As Proxies.Powershell.Return = _proxy.CallExchangePowershellScript(_exchSessionID, "ConvertTo-SecureString '" & Password.Replace("'", "''").Replace("‘", "‘‘").Replace("’", "’’") & "' -AsPlainText -Force", True)
+        Dim cResult As Proxies.Powershell.Return = _proxy.CallExchangePowershellScript(_exchSessionID, "ConvertTo-SecureString '" & MailUserPassword.Replace("'", "''").Replace("‘", "‘‘").Replace("’", "’’") & "' -AsPlainText -Force", True)
         ' Only a label is passed, so a failure message does not carry the script text.
         CheckReturnForErrors(cResult, "ConvertTo-SecureString")
         Dim cmdLet As New Powershell.CmdLet("new-MailUser")
