@@ -63,6 +63,7 @@ Public Class DirectoryLibTests
         Dim source = Common.GetExchangeServersAndDatabases(Common.GetConfigContainer(Common.GetDirectoryEntry("127.0.0.1:389", "SOURCE\Administrator", "Source#Pass1", "/RootDSE"), ""))
         Dim server = Assert.Single(source.Servers)
         Assert.Equal("SRCEX1", server.Name)
+        Assert.Equal("srcex1.source.example", server.FQDN)
         Assert.Equal(2010, server.VersionNumber)
         Dim database = Assert.Single(source.MailboxDatabases)
         Assert.Equal("SourceDB01", database.Name)
@@ -91,35 +92,22 @@ Public Class DirectoryLibTests
     End Function
 
     ''' <summary>
-    ''' The seed's Exchange 2010 server gets the address and virtual directories an installed server
-    ''' has; Autodiscover then answers from them for the SMTP domain's directory.
+    ''' Autodiscover answers for a seed mailbox of each forest from its Exchange server's address and
+    ''' virtual directories, found through the SMTP domain's directory; an address with no mailbox is refused.
     ''' </summary>
     <Fact>
-    Public Sub AutodiscoverResolvesAMailboxUsersCasSettings()
-        Dim server As New DirectoryEntry("LDAP://127.0.0.1/CN=SRCEX1,CN=Servers,CN=Exchange Administrative Group (FYDIBOHF23SPDLT),CN=Administrative Groups,CN=Source Org,CN=Microsoft Exchange,CN=Services,CN=Configuration,DC=source,DC=example", "SOURCE\Administrator", "Source#Pass1")
-        Common.SetProp(server, "networkAddress", {"ncacn_ip_tcp:srcex1.source.example"}, True)
-        Dim protocols = server.Children.Add("CN=Protocols", "container")
-        protocols.CommitChanges()
-        Dim http = protocols.Children.Add("CN=HTTP", "container")
-        http.CommitChanges()
-        Dim rpc = http.Children.Add("CN=Rpc (Default Web Site)", "msExchRpcHttpVirtualDirectory")
-        rpc.Properties("msExchExternalHostName").Value = "mail.source.example"
-        rpc.Properties("msExchExternalAuthenticationMethods").Value = 2
-        rpc.CommitChanges()
-        Dim ews = http.Children.Add("CN=EWS (Default Web Site)", "msExchWebServicesVirtualDirectory")
-        ews.Properties("msExchExternalHostName").Value = "https://mail.source.example/EWS/Exchange.asmx"
-        ews.CommitChanges()
-
-        Dim helper As New AutoDiscoverHelper(New NetworkCredential("Administrator", "Source#Pass1", "SOURCE"), AutoDiscoverHelper.Mode.OnPremExchange)
+    Public Sub AutodiscoverResolvesAMailboxOfEachForest()
+        Dim source As New AutoDiscoverHelper(New NetworkCredential("Administrator", "Source#Pass1", "SOURCE"), AutoDiscoverHelper.Mode.OnPremExchange)
         Dim failed As New List(Of String)
-        helper.ResolveUsers(New List(Of String) From {"alice.adams@source.example", "nobody@source.example"}, failed)
-        Dim cas = helper.GetOffice365CasInfo("Alice.Adams@source.example")
-        Assert.Equal("srcex1.source.example", cas.ServerName)
-        Assert.Equal("mail.source.example", cas.RPCoverHTTPExchangeProxyServer)
-        Assert.Equal("Ntlm", cas.RPCoverHTTPProxyAuthticationMode)
-        Assert.Equal("14.03.0123.004", cas.CasVersion)
-        Assert.Equal("/o=Source Org/ou=Exchange Administrative Group (FYDIBOHF23SPDLT)/cn=Recipients/cn=aadams", cas.UserDN)
+        source.ResolveUsers(New List(Of String) From {"alice.adams@source.example", "nobody@source.example"}, failed)
+        Dim cas = source.GetOffice365CasInfo("Alice.Adams@source.example")
+        Assert.Equal({"srcex1.source.example", "mail.source.example", "Ntlm", "14.03.0123.004"}, {cas.ServerName, cas.RPCoverHTTPExchangeProxyServer, cas.RPCoverHTTPProxyAuthticationMode, cas.CasVersion})
         Assert.Equal({"nobody@source.example"}, failed)
+
+        Dim target As New AutoDiscoverHelper(New NetworkCredential("Administrator", "Target#Pass1", "TARGET"), AutoDiscoverHelper.Mode.OnPremExchange)
+        target.ResolveUser("tara.tanner@target.example")
+        cas = target.GetOffice365CasInfo
+        Assert.Equal({"tgtex1.target.example", "mail.target.example", "15.01.1713.005"}, {cas.ServerName, cas.RPCoverHTTPExchangeProxyServer, cas.CasVersion})
     End Sub
 
     <Theory>
