@@ -77,6 +77,60 @@ Public Class ProxyTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' 006's Exchange Online methods on seed and new recipients: each change lands on the directory's
+    ''' objects, and the reads find them.
+    ''' </summary>
+    <Fact>
+    Public Sub AdministersExchangeRecipientsThroughTheProxy()
+        Dim proxy As New PowershellProxyInstance()
+        Try
+            Assert.Equal("Source Org", proxy.GetExchangeOrgDetails(Admin, AdminPassword).Name)
+            Assert.Equal(4, proxy.GetAllMailboxes(Admin, AdminPassword).Count)
+            Assert.Equal("moved", proxy.SetMailbox(Admin, AdminPassword, "bbrown", New Dictionary(Of String, Object) From {{"CustomAttribute5", "moved"}}).CustomAttribute5)
+            proxy.SetCASMailbox(Admin, AdminPassword, "bbrown", New Dictionary(Of String, Object) From {{"OWAEnabled", False}})
+            proxy.AddFullAccessMailboxPermission(Admin, AdminPassword, "bbrown", "cclark")
+
+            Assert.Equal("projectx@source.example", proxy.NewDistributionGroup(Admin, AdminPassword, "Project X", "projectx", "Project X", NewGroupType.Security).PrimarySmtpAddress)
+            proxy.AppendDistributionGroupMembership(Admin, AdminPassword, "projectx", New List(Of String) From {"aadams", "ddavis"})
+            ' A member already there is no failure.
+            proxy.AppendDistributionGroupMembership(Admin, AdminPassword, "projectx", New List(Of String) From {"aadams"})
+
+            proxy.NewMailUser(Admin, AdminPassword, "Mia Mail", "Mia Mail", "mmail", "mia@partner.example", "mmail@source.example", "Mia#Pass1")
+            Assert.Equal("SMTP:mia@partner.example", proxy.GetMailUser(Admin, AdminPassword, "mmail").Single().ExternalEmailAddress)
+            proxy.RemoveMailUser(Admin, AdminPassword, "mmail")
+            Assert.Empty(proxy.GetMailUser(Admin, AdminPassword, GetALLMailUsers:=True))
+        Finally
+            proxy.CloseDownProxy()
+        End Try
+
+        Dim directory As XDocument = XDocument.Load(Environment.GetEnvironmentVariable("ELLERIX_DIRECTORY"))
+        Dim values = Function(dn As String, name As String) directory...<object>.Single(Function(o) o.@dn = dn).<a>.Where(Function(a) a.@n = name).Select(Function(a) a.Value).ToArray()
+        Assert.Equal({"OWA§0"}, values("CN=Bob Brown,OU=Staff,DC=source,DC=example", "protocolSettings"))
+        Assert.Equal({"CN=Carol Clark,OU=Staff,DC=source,DC=example"}, values("CN=Bob Brown,OU=Staff,DC=source,DC=example", "msExchDelegateListLink"))
+        Assert.Single(values("CN=Bob Brown,OU=Staff,DC=source,DC=example", "msExchMailboxSecurityDescriptor"))
+        Assert.Equal({"CN=Alice Adams,OU=Staff,DC=source,DC=example", "CN=Dave Davis,OU=Staff,DC=source,DC=example"}, values("CN=Project X,CN=Users,DC=source,DC=example", "member"))
+    End Sub
+
+    ''' <summary>
+    ''' EnableMsOlMailbox's licence script: a user without licences gets the SKU; a user with one
+    ''' Exchange plan keeps the plans it has disabled.
+    ''' </summary>
+    <Fact>
+    Public Sub EnablesAnMSOnlineMailboxThroughTheProxy()
+        Dim proxy As New PowershellProxyInstance()
+        Try
+            proxy.EnableMsOlMailbox(Admin, AdminPassword, "john.smith@target.example", "ellerixdemo:ENTERPRISEPACK", "GB")
+            proxy.EnableMsOlMailbox(Admin, AdminPassword, "jane.doe@target.example", "ellerixdemo:ENTERPRISEPACK", "US")
+        Finally
+            proxy.CloseDownProxy()
+        End Try
+
+        Dim statuses = Function(upn As String) XDocument.Load(Environment.GetEnvironmentVariable("ELLERIX_MSOL"))...<User>.Single(Function(u) u.<UserPrincipalName>.Value = upn)...<ServiceStatus>.<ProvisioningStatus>.Select(Function(s) s.Value).ToArray()
+        Assert.Equal({"Success", "Success"}, statuses("john.smith@target.example"))
+        Assert.Equal({"Success", "Disabled"}, statuses("jane.doe@target.example"))
+    End Sub
+
     <Fact>
     Public Sub AFailingCommandComesBackAsPowerShellException()
         Dim proxy As New PowershellProxyInstance()
