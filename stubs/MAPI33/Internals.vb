@@ -314,6 +314,9 @@ Namespace __MAPI33__INTERNALS__
             For Each child In Store.Children(counter, StoreFiles.FolderObject)
                 Dim d = Row(child)
                 Put(d, &H30050003UI, depth)
+                ' The store root's table gives short-term entry IDs; the long-term one stays in
+                ' PR_LONGTERM_ENTRYID_FROM_TABLE.
+                If Not Props.ContainsKey(StoreFiles.PR_PARENT_ENTRYID) Then Put(d, StoreFiles.PR_ENTRYID, Store.ShortTermFolderEntryID(child.Counter))
                 rows.Add(d)
                 If deep Then AddChildren(child.Counter, depth + 1, deep, rows)
             Next
@@ -535,7 +538,7 @@ Namespace __MAPI33__INTERNALS__
             Return OpenInStore(Store, eid, objType, obj)
         End Function
         Public Function CompareEntryIDs(ByVal id1 As ENTRYID, ByVal id2 As ENTRYID, ByRef result As Boolean) As [Error]
-            result = id1 IsNot Nothing AndAlso id2 IsNot Nothing AndAlso Store.CounterOf(id1.ab) = Store.CounterOf(id2.ab) AndAlso Store.CounterOf(id1.ab) >= 0
+            result = id1 IsNot Nothing AndAlso id2 IsNot Nothing AndAlso Store.CounterOf(id1.ab) = Store.CounterOf(id2.ab) AndAlso Store.CounterOf(id1.ab) > 0
             Return [Error].Success
         End Function
         Public Function Advise(ByVal eid As ENTRYID, ByVal eventMask As Object, ByVal sink As IMAPIAdviseSink, ByRef connection As UInteger) As [Error]

@@ -203,6 +203,8 @@ Namespace MAPI33.Storage
         Public Const PR_RECORD_KEY As UInteger = &HFF90102UI
         Public Const PR_MESSAGE_FLAGS As UInteger = &HE070003UI
         Public Const PR_ASSOCIATED As UInteger = &H67AA000BUI
+        ' The replica number of the store's own database, in its short-term folder IDs.
+        Public Const ReplicaID As UShort = 1
         Private Shared ReadOnly MUIDStoreWrap As Byte() = {&H38, &HA1, &HBB, &H10, &H5, &HE5, &H10, &H1A, &HA1, &HBB, &H8, &H0, &H2B, &H2A, &H56, &HC2}
 
         Public ReadOnly Folder As String
@@ -285,6 +287,18 @@ Namespace MAPI33.Storage
             Return b.ToArray
         End Function
 
+        ''' <summary>Short-term folder entry ID, as the root's hierarchy table gives it: flags (128),
+        ''' provider GUID, type 1, the replica number (little-endian) and the counter.</summary>
+        Public Function ShortTermFolderEntryID(ByVal counter As Long) As Byte()
+            Dim b As New List(Of Byte)
+            b.AddRange(New Byte() {&H80, 0, 0, 0})
+            b.AddRange(StoreGuid.ToByteArray)
+            b.AddRange(New Byte() {1, 0})
+            b.AddRange(BitConverter.GetBytes(ReplicaID))
+            b.AddRange(Counter6(counter))
+            Return b.ToArray
+        End Function
+
         ''' <summary>Message entry ID: flags, provider GUID, type 7, the folder's ID, the message's ID.</summary>
         Public Function MessageEntryID(ByVal folderCounter As Long, ByVal counter As Long) As Byte()
             Dim b As New List(Of Byte)
@@ -300,11 +314,13 @@ Namespace MAPI33.Storage
             Return b.ToArray
         End Function
 
-        ''' <summary>The counter an entry ID of this store names, or -1.</summary>
+        ''' <summary>The counter an entry ID of this store names, or -1; 0 (no object) for a short-term
+        ''' ID with a replica number this store does not have.</summary>
         Public Function CounterOf(ByVal eid As Byte()) As Long
-            If eid Is Nothing OrElse (eid.Length <> 46 AndAlso eid.Length <> 70) Then Return -1
+            If eid Is Nothing OrElse (eid.Length <> 30 AndAlso eid.Length <> 46 AndAlso eid.Length <> 70) Then Return -1
             If Not New Guid(eid.Skip(4).Take(16).ToArray).Equals(StoreGuid) Then Return -1
-            Dim off = If(eid.Length = 46, 38, 62)
+            If eid.Length = 30 AndAlso BitConverter.ToUInt16(eid, 22) <> ReplicaID Then Return 0
+            Dim off = If(eid.Length = 30, 24, If(eid.Length = 46, 38, 62))
             Dim c As Long = 0
             For i = 0 To 5
                 c = (c << 8) Or eid(off + i)
