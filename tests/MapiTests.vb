@@ -117,9 +117,12 @@ Public Class MapiTests
             Assert.Equal(3, archive.Messages.Count)
             listed.ForEach(Sub(m) m.Dispose())
 
-            Using byCounter = store.FolderFromID(Utility.GetGlobalCounterFromFolderID(projects.EntryID))
-                Assert.Equal("Projects", byCounter.DisplayName)
+            ' A folder made after the messages and copies has a counter of 10 or more (a short-term ID).
+            Using reports = store.IPMSubtree.NewSubFolder("Reports", FolderClass.FolderTypes.Generic, "\", False),
+                  byCounter = store.FolderFromID(Utility.GetGlobalCounterFromFolderID(reports.EntryID))
+                Assert.Equal("Reports", byCounter.DisplayName)
             End Using
+            Assert.Equal(&H8004010FUI, Assert.Throws(Of MapiException)(Function() store.FolderFromID(&H7FFFFFL)).ErrorCode)
         End Using
         session.Dispose()
     End Sub
