@@ -42,6 +42,10 @@ Public Class CredentialDialogsTests
             Dim connected As Connection = Nothing
             AddHandler entry.creds.Connected, Sub(c) connected = c
             entry.Show()
+            ' The account and password boxes show whole beside their captions.
+            For Each field As TextWithLabel In {entry.creds.txtAccount, entry.creds.txtPassword}
+                Assert.InRange(field.TextBox.Left, field.Caption.Right, field.Width - field.TextBox.Width)
+            Next
             entry.creds.Server = "localhost"
             entry.creds.Account = "SOURCE\Administrator"
             entry.creds.Password = "Source#Pass1"

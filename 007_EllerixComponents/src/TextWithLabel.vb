@@ -14,7 +14,6 @@ Public Class TextWithLabel
     Public Shadows Event TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
 
     Public Sub New()
-        txtTextBox.Dock = DockStyle.Fill
         lblCaption.Dock = DockStyle.Left
         lblCaption.Text = "Caption"
         Controls.Add(txtTextBox)
@@ -93,6 +92,15 @@ Public Class TextWithLabel
             Return txtTextBox
         End Get
     End Property
+
+    ''' <summary>
+    ''' The text box takes the room beside the caption, centred in height; designers that give it an
+    ''' anchor and place of their own (ADCredentialSelector) are overruled here.
+    ''' </summary>
+    Protected Overrides Sub OnLayout(ByVal e As LayoutEventArgs)
+        MyBase.OnLayout(e)
+        txtTextBox.SetBounds(lblCaption.Right, (Height - txtTextBox.Height) \ 2, Width - lblCaption.Right, 0, BoundsSpecified.Location Or BoundsSpecified.Width)
+    End Sub
 
     Private Sub TextBox_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtTextBox.TextChanged
         RaiseEvent TextChanged(sender, e)
