@@ -46,6 +46,11 @@ Public Class CredentialDialogsTests
             For Each field As TextWithLabel In {entry.creds.txtAccount, entry.creds.txtPassword}
                 Assert.InRange(field.TextBox.Left, field.Caption.Right, field.Width - field.TextBox.Width)
             Next
+            ' The selector's panel shows inside the form, and its lowest row inside the panel (the designed
+            ' layout has no pixel to spare: its last row of pixels may fall on the panel's edge).
+            Dim panel = entry.creds.grpMain.Panel
+            Assert.True(entry.RectangleToScreen(entry.ClientRectangle).Contains(panel.RectangleToScreen(panel.ClientRectangle)))
+            Assert.InRange(entry.creds.btnStartURL.Bottom, 0, panel.Height + 1)
             entry.creds.Server = "localhost"
             entry.creds.Account = "SOURCE\Administrator"
             entry.creds.Password = "Source#Pass1"

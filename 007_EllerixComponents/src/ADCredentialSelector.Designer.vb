@@ -278,7 +278,7 @@ Partial Class ADCredentialSelector
         'ADCredentialSelector
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
-        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Inherit
         Me.BackColor = System.Drawing.Color.Transparent
         Me.Controls.Add(Me.picWaiting)
         Me.Controls.Add(Me.grpMain)
