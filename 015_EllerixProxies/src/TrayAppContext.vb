@@ -15,6 +15,11 @@ Public Class TrayAppContext
     Private WithEvents _menuEnableCmdletLogging As ToolStripItem
     Private WithEvents _menuRunScript As ToolStripItem
     Private WithEvents _menuStrip As ContextMenuStrip
+    ''' <summary>
+    ''' The tray thread's context (the menu strip, its first control, installs it): the icon is drawn there, and
+    ''' the mailslot and method threads that change it are marshalled onto it.
+    ''' </summary>
+    Private _trayThread As Threading.SynchronizationContext
 
 
     ''' <summary>
@@ -45,6 +50,7 @@ Public Class TrayAppContext
     Public Sub New()
         ' Items appear in the order they are added, with Shutdown first.
         _menuStrip = New ContextMenuStrip()
+        _trayThread = Threading.SynchronizationContext.Current
         _menuExit = _menuStrip.Items.Add("Shutdown Proxy")
         AddHandler _menuExit.Click, Sub(s, e) ShutdownProxy()
         _menuViewLogs = _menuStrip.Items.Add("View Proxy Logs")
@@ -66,19 +72,19 @@ Public Class TrayAppContext
     End Sub
 
     Public Sub SetIconRed()
-        _trayIcon.Icon = My.Resources.powershell_red
+        _trayThread.Post(Sub(state) _trayIcon.Icon = My.Resources.powershell_red, Nothing)
     End Sub
 
     Public Sub SetIconGray()
-        _trayIcon.Icon = My.Resources.powershell_gray
+        _trayThread.Post(Sub(state) _trayIcon.Icon = My.Resources.powershell_gray, Nothing)
     End Sub
 
     Public Sub SetIconBlue()
-        _trayIcon.Icon = My.Resources.powershell_blue
+        _trayThread.Post(Sub(state) _trayIcon.Icon = My.Resources.powershell_blue, Nothing)
     End Sub
 
     Public Sub SetIconGreen()
-        _trayIcon.Icon = My.Resources.powershell_green
+        _trayThread.Post(Sub(state) _trayIcon.Icon = My.Resources.powershell_green, Nothing)
     End Sub
 
 
