@@ -53,7 +53,7 @@ Partial Public Class frmAccountPicker : Inherits ComponentFactory.Krypton.Toolki
 			' Page size is 99 when the naming context or path ends in an "o=" component,
 			' otherwise 1000.
 			.PageSize = 99
-			If Not RootDE.Path.IndexOf("rootdse", StringComparison.OrdinalIgnoreCase) = 0 Then
+			If RootDE.Path.IndexOf("rootdse", StringComparison.OrdinalIgnoreCase) >= 0 Then
 				Try
 					If Regex.IsMatch(LDAP.Common.GetStringProp(RootDE, "defaultNamingContext", vbCr), "(?:,|^)o=[!-ÿ]+$") Then
 						.PageSize = 99
@@ -83,7 +83,7 @@ Partial Public Class frmAccountPicker : Inherits ComponentFactory.Krypton.Toolki
 						End If
 					Catch ex2 As Exception
 						Try
-							File.AppendAllText(My.Application.Info.DirectoryPath & "\UnhandledExceptions.txt", Now.ToString("s") & ":: " & Process.GetCurrentProcess.ProcessName & " - " & ex.Message & ControlChars.NewLine & Replace(ex.StackTrace, "Ellerix", "Application", , , CompareMethod.Text) & ControlChars.NewLine & ControlChars.NewLine)	'***  Save info for tracing purposes
+							File.AppendAllText(My.Application.Info.DirectoryPath & "\UnhandledExceptions.txt", Now.ToString("s") & ":: " & Process.GetCurrentProcess.ProcessName & " - " & ex2.Message & ControlChars.NewLine & Replace(ex2.StackTrace, "Ellerix", "Application", , , CompareMethod.Text) & ControlChars.NewLine & ControlChars.NewLine)	'***  Save info for tracing purposes
 						Catch
 						End Try
 					End Try
@@ -193,6 +193,7 @@ Partial Public Class frmAccountPicker : Inherits ComponentFactory.Krypton.Toolki
 			If Not _dss.PropertiesToLoad.Contains("objectclass") Then _dss.PropertiesToLoad.Add("objectclass")
 
 			Dim searchFilter As New ArrayList(_dss.PropertiesToLoad)
+			If Not searchFilter.Contains("member") Then searchFilter.Add("member")
 			' Loads the listed attributes, including distinguishedName and member, which are
 			' read just below. Any error up to here is not caught in this method; only the
 			' Finally block runs.
