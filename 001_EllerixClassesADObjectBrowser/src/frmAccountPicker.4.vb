@@ -13,6 +13,8 @@ Imports Ellerix.Controls.ADTree
 Imports Ellerix.Windows.Security.Principal
 
 Partial Public Class frmAccountPicker : Inherits ComponentFactory.Krypton.Toolkit.KryptonForm
+    Private ReadOnly _expandingGroups As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
+    Private _searchLoadId As Integer
     ''' <summary>
     ''' Returns the member DNs of the group. Members of nested groups follow their group's own DN.
     ''' Duplicates are not removed, and an empty array is returned when there is no member
@@ -37,8 +39,12 @@ Partial Public Class frmAccountPicker : Inherits ComponentFactory.Krypton.Toolki
             Using groupde As DirectoryEntry = CloneDirEntry(_dse, member)
                 Try
                     'Some orgs put groups inside groups, make sure we get every user contained inside a group, even if it's inside another group
-                    If groupde.SchemaClassName.Equals("group", StringComparison.OrdinalIgnoreCase) OrElse groupde.SchemaClassName.Equals("groupofnames", StringComparison.OrdinalIgnoreCase) Then
-                        groupMembers.AddRange(ExpandGroup(groupde))
+                    If (groupde.SchemaClassName.Equals("group", StringComparison.OrdinalIgnoreCase) OrElse groupde.SchemaClassName.Equals("groupofnames", StringComparison.OrdinalIgnoreCase)) AndAlso _expandingGroups.Add(member) Then
+                        Try
+                            groupMembers.AddRange(ExpandGroup(groupde))
+                        Finally
+                            _expandingGroups.Remove(member)
+                        End Try
                     End If
                 Catch ex As Exception
                     ' group member permission or schma issue, or other invalid subcontainer
@@ -51,7 +57,8 @@ Partial Public Class frmAccountPicker : Inherits ComponentFactory.Krypton.Toolki
 
     Private Sub LoadContentsFromSearch()
         Dim groups As New List(Of String)
-        If _contentsLoading Then _cancelSubcontainerLoad = True
+        _searchLoadId += 1
+        Dim loadId As Integer = _searchLoadId
         Dim cur As Cursor = Cursor.Current
         Cursor.Current = Cursors.WaitCursor
         Try
@@ -77,13 +84,14 @@ Partial Public Class frmAccountPicker : Inherits ComponentFactory.Krypton.Toolki
                 _contentsLoading = True
 
                 For i As Integer = 0 To dsrc.Count - 1
-                    If _cancelSubcontainerLoad Then Exit For
+                    If _cancelSubcontainerLoad OrElse loadId <> _searchLoadId Then Exit For
                     If progressSubcontainers.Visible Then progressSubcontainers.IncrementValue(1)
 
                     ' 5,000,000 ticks is half a second. About twice a second, bindings are resumed
                     ' and the message queue pumped, so the grid repaints and the cancel button can
                     ' set _cancelSubcontainerLoad. Notifications are then suspended again.
                     If Now.Ticks - st > 5000000 Then dsMain.ResumeBindingNotifications() : Application.DoEvents() : st = Now.Ticks : dsMain.SuspendBindingNotifications()
+                    If loadId <> _searchLoadId Then Exit For
 
 
                     Dim dn As String = dsrc(i).Properties("distinguishedname")(0)
@@ -265,7 +273,7 @@ Partial Public Class frmAccountPicker : Inherits ComponentFactory.Krypton.Toolki
             End Using
             ' This runs after the search results are disposed. Each collected group is loaded as
             ' its own container.
-            If chkGroupsAsContainers.Checked AndAlso chkSubcontainers.Checked Then
+            If chkGroupsAsContainers.Checked AndAlso chkSubcontainers.Checked AndAlso loadId = _searchLoadId Then
                 For Each group As String In groups
                     LoadContents(True, "", group, TriState.UseDefault)
                 Next
