@@ -207,7 +207,7 @@ Partial Public Class frmAccountPicker
             Dim priorCursor As Cursor = Cursor.Current
             Try
                 Cursor.Current = Cursors.WaitCursor
-                For Each oRow As UltraGridRow In gridMain.Rows
+                For Each oRow As UltraGridRow In gridMain.Rows.GetAllNonGroupByRows
                     oRow.Selected = Not oRow.Selected
                 Next oRow
             Finally
@@ -242,11 +242,11 @@ Partial Public Class frmAccountPicker
                         Next
                         sb.Length -= 2
                         sw.WriteLine(sb.ToString)
-                        For Each oRow As UltraGridRow In gridMain.Rows
+                        For Each oRow As UltraGridRow In gridMain.Rows.GetAllNonGroupByRows
                             sb.Length = 0
                             For Each oColumn As UltraGridColumn In gridMain.DisplayLayout.Bands(0).Columns
                                 ' Every column in the band is written, hidden ones included.
-                                sb.Append("""" & oRow.Cells(oColumn.Key).Value.ToString.Replace("""", """""") & """, ")
+                                sb.Append("""" & Convert.ToString(oRow.Cells(oColumn.Key).Value).Replace("""", """""") & """, ")
                             Next
                             sb.Length -= 2
                             sw.WriteLine(sb.ToString)
@@ -427,8 +427,6 @@ Partial Public Class frmAccountPicker
                             dr.Tag = New Guid(CType(tde.Properties("objectGuid")(0), Byte()))
                             _loadedObjectTypes.Add(CType(dr.Tag, Guid), dr("ObjectType"))
                         End If
-                        dr.Tag = tde.Guid
-                        _loadedObjectTypes.Add(New Guid(CType(tde.Properties("objectGuid")(0), Byte())), tde.Path)
                     Catch ex As Exception
                     End Try
                 End Using
@@ -468,7 +466,7 @@ Partial Public Class frmAccountPicker
                     .chkSubcontainers.Hide()
                 End If
                 If CopyFrom.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
-                    Me.LoadFromStream(New StreamReader(New System.IO.MemoryStream(Encoding.Default.GetBytes(.txtDetails.Text))), If(.chkSubcontainers.Checked, TriState.True, TriState.False))
+                    Me.LoadFromStream(New StreamReader(New System.IO.MemoryStream(Encoding.UTF8.GetBytes(.txtDetails.Text))), If(.chkSubcontainers.Checked, TriState.True, TriState.False))
                 End If
                 .Close()
             End With
