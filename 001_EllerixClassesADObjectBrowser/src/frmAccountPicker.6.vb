@@ -62,6 +62,7 @@ Partial Public Class frmAccountPicker
             Me._theseClassItems.Credentials = New Net.NetworkCredential(dlg.Username, dlg.Password)
         End If
         dlg.Close()
+        dlg.Dispose()
         dlg = Nothing
     End Sub
 
@@ -123,7 +124,7 @@ Partial Public Class frmAccountPicker
             End Property
 
             Private Function Remove(ByVal item As KeyValuePair(Of String, Object)) As Boolean Implements ICollection(Of KeyValuePair(Of String, Object)).Remove
-                Me._data.Remove(item.Key)
+                Return Me._data.Remove(item.Key)
             End Function
 
             Friend Sub Add1(ByVal key As String, ByVal value As Object)
@@ -323,7 +324,6 @@ Partial Public Class frmAccountPicker
             End Sub
             Public ReadOnly Property Current As System.DirectoryServices.DirectoryEntry Implements System.Collections.Generic.IEnumerator(Of System.DirectoryServices.DirectoryEntry).Current
                 Get
-                    Me.cur += 1
                     Dim authType As AuthenticationTypes
                     If Me._paths(Me.cur).Split("/"c).Length > 3 Then
                         authType = authType Or AuthenticationTypes.ServerBind
@@ -351,6 +351,7 @@ Partial Public Class frmAccountPicker
             ''' </summary>
             Public Function MoveNext() As Boolean Implements System.Collections.IEnumerator.MoveNext
                 If Me.cur < Me._paths.Count - 1 Then
+                    Me.cur += 1
                     Return True
                 End If
             End Function
