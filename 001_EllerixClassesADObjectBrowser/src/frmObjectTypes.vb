@@ -396,7 +396,7 @@ Public Class frmObjectTypes
                 sel.Checked = ((_enabledTypes And DefaultType.MailboxesEx55) = DefaultType.MailboxesEx55)
             End If
             If (_defaultTypes And DefaultType.DistributionListEx55) = DefaultType.DistributionListEx55 Then
-                Dim sel As New KryptonCheckBox() With {.Text = "Exchange 5.5 Mailboxes", .Visible = True}
+                Dim sel As New KryptonCheckBox() With {.Text = "Exchange 5.5 Distribution Lists", .Visible = True}
                 sel.Values.ExtraText = "(&(objectclass=groupOfNames)(!Is-Deleted=TRUE))"
                 sel.StateCommon.LongText.Color1 = Color.Gray
                 sel.StateCommon.LongText.Font = New Font("Arial", 7)
@@ -468,10 +468,18 @@ Public Class frmObjectTypes
                 sel.Checked = ((_enabledTypes And DefaultType.Servers) = DefaultType.Servers)
             End If
         End If
+        ' Rows built from custom types by an earlier rebuild are removed before adding them again.
+        For i As Integer = panelMain.Controls.Count - 1 To 0 Step -1
+            Dim oldCntrl As Control = panelMain.Controls(i)
+            If TypeOf oldCntrl.Tag Is CustomType Then
+                oldCntrl.Parent = Nothing
+                oldCntrl.Dispose()
+            End If
+        Next
         ' Custom types are added after the defaults and ticked from their Enabled field.
         If Me.UseCustomTypes = True AndAlso _customTypes.Count <> 0 Then
             For Each custom As CustomType In _customTypes
-                Dim sel As New KryptonCheckBox() With {.Text = custom.Name}
+                Dim sel As New KryptonCheckBox() With {.Text = custom.Name, .Tag = custom}
                 sel.Values.ExtraText = custom.Filter
                 sel.StateCommon.LongText.Color1 = Color.Gray
                 sel.StateCommon.LongText.Font = New Font("Arial", 7)
