@@ -770,7 +770,13 @@ Partial Public Class FZ
             size = CInt(bw.BaseStream.Position - savedPosition1)
         Else
 
-            Dim s As String = Marshal.PtrToStringUni(Marshal.SecureStringToBSTR(e))
+            Dim bstr As IntPtr = Marshal.SecureStringToBSTR(e)
+            Dim s As String
+            Try
+                s = Marshal.PtrToStringUni(bstr)
+            Finally
+                Marshal.ZeroFreeBSTR(bstr)
+            End Try
 
             Dim k As New Encryption.Data("SecureString")
             Dim c As New Encryption.Symmetric(Symmetric.Provider.DES, True)
@@ -886,7 +892,7 @@ Partial Public Class FZ
                     bw.Write(CUShort(GetMarker(Markers.ElementIsEmpty)))
                 End If
             Catch e1 As Exception
-
+                Throw
             End Try
 
             objectSize = CInt(bw.BaseStream.Position - savedPosition)
