@@ -408,7 +408,7 @@ Partial Public Class FZ
     End Function
     Private Shared Function GetTypeFromLoadedAssemblies(ByVal tname As String, ByVal aname As String) As Type
         'this code is a lot faster than the one line alternative of: return System.Type.GetType(type_full_name & "," & aname)
-        Dim asms = AppDomain.CurrentDomain.GetAssemblies.Where(Function(__) __.FullName.StartsWith(aname, True, Nothing))
+        Dim asms = AppDomain.CurrentDomain.GetAssemblies.Where(Function(__) (__.FullName & ",").StartsWith(aname & ",", True, Nothing))
         If asms.Count = 1 Then
             Return asms(0).GetType(tname)
         ElseIf asms.Count > 1 Then
