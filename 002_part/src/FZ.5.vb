@@ -15,6 +15,7 @@ Partial Public Class FZ
                                              ByVal sref As strRefs) As Object
         'get element type 
         Dim marker As Markers = GetMarker(data)
+        Dim failed As Boolean = False
         Try
             Select Case marker
                 Case Markers.ElementIsEmpty
@@ -152,6 +153,7 @@ Partial Public Class FZ
                         Return o
                     Catch ex As Exception
                         Debugger.Break()
+                        Throw
                     End Try
                 Case Markers.ElementIsSByte
                     Return data.ReadSByte
@@ -257,11 +259,16 @@ Partial Public Class FZ
                 Case Markers.ElementEnd
                 Case Markers.ElementIsException
             End Select
+        Catch
+            failed = True
+            Throw
         Finally
-            marker = GetMarker(data)
-            If marker <> Markers.ElementEnd AndAlso marker <> Markers.ElementObjectEnd _
-            AndAlso marker <> Markers.ElementArrayEnd Then
-                Throw New EndOfArrayElementException(marker.ToString)
+            If Not failed Then
+                marker = GetMarker(data)
+                If marker <> Markers.ElementEnd AndAlso marker <> Markers.ElementObjectEnd _
+                AndAlso marker <> Markers.ElementArrayEnd Then
+                    Throw New EndOfArrayElementException(marker.ToString)
+                End If
             End If
         End Try
     End Function
