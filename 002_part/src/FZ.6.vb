@@ -530,7 +530,7 @@ Partial Public Class FZ
                 End If
                 Dim objType As Type = GetTypeFromTypeString(typeName)
                 Dim serialized As Boolean = data.ReadBoolean
-                Dim obj As Object = Activator.CreateInstance(objType)
+                Dim obj As Object = Activator.CreateInstance(objType, True)
                 Dim valObj As ValueType = Nothing
                 If Not (objType.IsValueType) Then
                     oref.Add(obj)
