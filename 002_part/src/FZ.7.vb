@@ -20,6 +20,7 @@ Partial Public Class FZ
                         Catch ex1 As Exception
 
                         End Try
+                        m.Close()
                     End If
                 End If
             End If

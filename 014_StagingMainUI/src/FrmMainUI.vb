@@ -1099,6 +1099,7 @@ Public Class FrmMainUI
                         Catch ex As Exception
 
                         End Try
+                        m.Close()
                     End If
                 End If
             End If

@@ -171,7 +171,7 @@ Module Module1
                         Catch ex As Exception
 
                         End Try
-
+                        m.Close()
                     End If
                 End If
             End If
