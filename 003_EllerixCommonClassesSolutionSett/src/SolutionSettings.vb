@@ -458,10 +458,12 @@ Public Class SolutionSettings
 										foundArrays(arrayFqdn) = arrayEntry
 										Dim arraySiteDN = Common.GetStringProp(arrayEntry, "msExchServerSite", ControlChars.Cr)
 
-										' The array's site must be one in which a CAS was found
-										' above; otherwise siteEntries has no key for it and the
-										' lookup throws. GetChildObject accepts "CN=Paris" and
+										' A site in which no CAS was found above is cloned here and
+										' added to siteEntries. GetChildObject accepts "CN=Paris" and
 										' returns Nothing when the site container is missing.
+										If Not siteEntries.ContainsKey(arraySiteDN) Then
+											siteEntries(arraySiteDN) = Common.CloneDirEntry(_config, arraySiteDN, "")
+										End If
 										Dim arraySite = DirectCast(casContainer.GetChildObject(siteEntries(arraySiteDN).Name), CASLoadBalancedSite)
 										If arraySite Is Nothing Then
 											arraySite = casContainer.NewChild(Of CASLoadBalancedSite)(siteEntries(arraySiteDN).Name)
@@ -490,7 +492,7 @@ Public Class SolutionSettings
 						End If
 					End If
 
-					For Each cas In casContainer.AllCASs
+					For Each cas In casContainer.AllCASArrays
 						If cas.Settings("objectClass").Equals("msExchClientAccessArray", StringComparison.OrdinalIgnoreCase) AndAlso Not foundArrays.ContainsKey(cas.Name) Then
 							cas.Settings("isorphaned") = CStr(True)
 						End If
@@ -519,6 +521,15 @@ Public Class SolutionSettings
 						End If
 					Next
 				End If
+				For Each de In siteEntries.Values
+					de.Dispose()
+				Next
+				For Each de In casServers
+					de.Dispose()
+				Next
+				exchangeServices.Dispose()
+				_config.Dispose()
+				Return True
 			End Using
 		End Function
 
@@ -619,9 +630,14 @@ Public Class SolutionSettings
 				End If
 
 				If UseHKLM Then
-					' CreateSubKey opens the key or creates it. Any failure, such as no write
-					' access to HKLM, returns Nothing, so callers must cope with a null key.
-					settingsKey = Registry.LocalMachine.CreateSubKey(keyPath, RegistryKeyPermissionCheck.ReadWriteSubTree)
+					' CreateSubKey opens the key or creates it. Without write access to HKLM the
+					' key is opened read-only; any other failure returns Nothing, so callers must
+					' cope with a null key.
+					Try
+						settingsKey = Registry.LocalMachine.CreateSubKey(keyPath, RegistryKeyPermissionCheck.ReadWriteSubTree)
+					Catch ex1 As Exception
+						settingsKey = Registry.LocalMachine.OpenSubKey(keyPath, False)
+					End Try
 				Else
 					settingsKey = Registry.CurrentUser.CreateSubKey(keyPath, RegistryKeyPermissionCheck.ReadWriteSubTree)
 				End If
@@ -712,7 +728,7 @@ Public Class SolutionSettings
 		End Function
 
 		Public Shared Sub PersistAppSetting(ByVal settingName As String, ByVal defaultValue As Object, Optional ByVal UseHKLM As Boolean = False, Optional ByVal RegistryLocation As String = "")
-			Using settingsKey = GetRegistrySettingsKey(Process.GetCurrentProcess.MainModule.FileVersionInfo.ProductName, Process.GetCurrentProcess.MainModule.FileVersionInfo.FileVersion, Process.GetCurrentProcess.MainModule.FileVersionInfo.CompanyName, "Control", False, "")
+			Using settingsKey = GetRegistrySettingsKey(Process.GetCurrentProcess.MainModule.FileVersionInfo.ProductName, Process.GetCurrentProcess.MainModule.FileVersionInfo.FileVersion, Process.GetCurrentProcess.MainModule.FileVersionInfo.CompanyName, "Control", UseHKLM, RegistryLocation)
 				settingsKey.SetValue(settingName, defaultValue)
 			End Using
 		End Sub
@@ -1728,7 +1744,7 @@ Public Class SolutionSettings
 			_parent = parentContainer
 			' When no entry exists yet, _thisEntry stays Nothing until Create is called.
 			If Me.Exists Then
-				_thisEntry = _parent._thisEntry.Children.Find("cn=" & Name)
+				_thisEntry = _parent._thisEntry.Children.Find("cn=" & _name)
 			End If
 		End Sub
 
@@ -1736,7 +1752,9 @@ Public Class SolutionSettings
 			Get
 				If _isRootEntry Then Return True
 				' Only a True result is remembered; False is checked again on the next call.
-				_isRootEntry = _thisEntry.Parent.SchemaClassName.Equals("msExchOrganizationContainer", StringComparison.OrdinalIgnoreCase)
+				Using parentEntry = _thisEntry.Parent
+					_isRootEntry = parentEntry.SchemaClassName.Equals("msExchOrganizationContainer", StringComparison.OrdinalIgnoreCase)
+				End Using
 				Return _isRootEntry
 			End Get
 		End Property
