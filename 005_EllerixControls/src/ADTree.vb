@@ -193,7 +193,7 @@ Public Class ADTree
         tree.Nodes.Clear()
         'Filter default filter with OUname, if any
         If Not String.IsNullOrEmpty(ContainerFilter) Then
-            _filter = _filter.Replace("))", ")" & ContainerFilter & ")")
+            _filter = defaultFilter.Replace("))", ")" & ContainerFilter & ")")
         Else
             _filter = defaultFilter
         End If
@@ -265,7 +265,7 @@ Public Class ADTree
             End If
 
             'Load just enough information to support display of the tree control
-            _dss.PropertiesToLoad.AddRange(New String() {"distinguishedname", "cn", "admin-display-name", "rdn"})
+            _dss.PropertiesToLoad.AddRange(New String() {"distinguishedname", "cn", "admin-display-name", "rdn", "displayName"})
 
             'add a single expandable node under root
             .Nodes.Add(Now.Ticks.ToString & .RootNode.GetNodeCount(True), ChrW(160))
@@ -322,6 +322,7 @@ Public Class ADTree
         Dim rootpath As String = tree.TopNode.Key.Replace(activeDN, "")
         While rdnStack.Count <> 0
             Dim Nit As UltraTreeNode = tree.GetNodeByKey(String.Format("{0}{1},{2}", rootpath, rdnStack.Pop(), activeDN))
+            If Nit Is Nothing Then Return False
             'select the parent OU in the tree
             Dim tmpDN As String = Nit.Key
             ' ExtractDN only writes the outputs it finds, so they are cleared before each call.
@@ -370,6 +371,7 @@ Public Class ADTree
                         LoadExpandedItems(node)
                     Catch ex As Exception
                     End Try
+                    _dss.SearchRoot.Dispose()
                 Next
             Else
                 'not a group object; 1-level searches work normally
@@ -390,6 +392,7 @@ Public Class ADTree
                     _dss.SearchRoot = CloneDirEntry(_dse, _dserootpath & "/" & memberdn)
                     _dss.SearchScope = DirectoryServices.SearchScope.Base
                     LoadExpandedItems(node)
+                    _dss.SearchRoot.Dispose()
                 Next
             Else
                 'not a group object; 1-level searches work normally
@@ -397,6 +400,7 @@ Public Class ADTree
                 LoadExpandedItems(node)
             End If
         End If
+        newRoot.Dispose()
     End Sub
 
     Private Sub LoadExpandedItems(node As UltraTreeNode)
@@ -462,8 +466,9 @@ Public Class ADTree
             If server <> "" Then
                 output &= server
                 If port <> "" Then
-                    output &= ":" & port & "/"
+                    output &= ":" & port
                 End If
+                output &= "/"
             End If
         End If
 
@@ -540,7 +545,7 @@ Public Class ADTree
             ' digits, get a backslash and their hex code, so "a,b" becomes "a\2Cb". Escapes from
             ' the first pass are left as they are. Any failure returns an empty string, which
             ' TranslateDNPath rejects.
-            Return EncodeTokenIntoHexByPattern(inputStr, "(?<!\\)(?<reserved>[/<>;""=,+\r\n])|(?<reserved>\\)(?![1-9a-f]{2})", "reserved", False)
+            Return EncodeTokenIntoHexByPattern(inputStr, "(?<!\\)(?<reserved>[/<>;""=,+\r\n])|(?<reserved>\\)(?![0-9a-f]{2})", "reserved", False)
         Catch
             Return String.Empty
         End Try
