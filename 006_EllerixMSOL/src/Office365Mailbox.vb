@@ -191,7 +191,10 @@ Public Class Office365Mailbox
                     If Fld.Name.Equals(LinkAttribute, StringComparison.OrdinalIgnoreCase) Then
                         ' An unset string field gives Nothing here, not String.Empty, so callers
                         ' must handle both.
-                        Return CStr(Fld.GetValue(Me))
+                        Dim Value = Fld.GetValue(Me)
+                        If TypeOf Value Is Guid Then Return Value.ToString()
+                        If TypeOf Value Is IEnumerable(Of Object) Then Return String.Join(", ", DirectCast(Value, IEnumerable(Of Object)))
+                        Return CStr(Value)
                     End If
                 Next
         End Select
