@@ -273,7 +273,7 @@ Partial Class ADCredentialSelector
                     Or ComponentFactory.Krypton.Toolkit.PaletteDrawBorders.Right), ComponentFactory.Krypton.Toolkit.PaletteDrawBorders)
         Me.txtAccount.TextBox.StateCommon.Content.Font = New System.Drawing.Font("Segoe UI", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.txtAccount.TextBox.TabIndex = 0
-        Me.txtAccount.TextBox.Text = "test"
+        Me.txtAccount.TextBox.Text = ""
         '
         'ADCredentialSelector
         '
