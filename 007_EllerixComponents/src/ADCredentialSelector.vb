@@ -344,13 +344,20 @@ Public Class ADCredentialSelector
     ''' <param name="Asynchronous">Set to true to perform connection in a separate thread</param>
     ''' <remarks></remarks>
     Public Sub Connect(Optional ByVal Asynchronous As Boolean = False)
-        If picWaiting.Visible = False Then
-            picWaiting.Show()
+        If Me.InvokeRequired Then
+            Me.Invoke(New ThreadStart(Sub()
+                                          picWaiting.Show()
+                                          grpMain.Panel.Enabled = False
+                                      End Sub))
+        Else
+            If picWaiting.Visible = False Then
+                picWaiting.Show()
+            End If
+            ' Pumping messages lets the busy picture paint before a synchronous directory call blocks
+            ' the UI thread.
+            Application.DoEvents()
+            grpMain.Panel.Enabled = False
         End If
-        ' Pumping messages lets the busy picture paint before a synchronous directory call blocks
-        ' the UI thread.
-        Application.DoEvents()
-        grpMain.Panel.Enabled = False
 
         ' The busy picture and the disabled panel are applied on the calling thread before the
         ' work moves to a pool thread. The worker then calls Connect(False).
@@ -367,15 +374,19 @@ Public Class ADCredentialSelector
                 Throw New ArgumentNullException("Server or Username")
             End If
 
-            Dim rootDSE As New DirectoryEntry("LDAP://" & txtDC.Text & "/RootDSE" _
+            Using rootDSE As New DirectoryEntry("LDAP://" & txtDC.Text & "/RootDSE" _
                                               , txtAccount.Text, txtPassword.Text, AuthenticationTypes.Secure Or AuthenticationTypes.ServerBind)
             Dim configurationNC As String = rootDSE.Properties("configurationNamingContext").Value
             ' Swapping RootDSE for the configuration naming context moves the search base into the
             ' configuration partition, where each domain controller has one nTDSDSA object under
             ' its server object.
             rootDSE.Path = rootDSE.Path.Replace("RootDSE", configurationNC)
-            Dim searcher As New DirectorySearcher(rootDSE, "(objectclass=ntdsdsa)")
-            txtDC.ComboBoxItems.Clear()
+            Using searcher As New DirectorySearcher(rootDSE, "(objectclass=ntdsdsa)")
+            If Me.InvokeRequired Then
+                Me.Invoke(New ThreadStart(Sub() txtDC.ComboBoxItems.Clear()))
+            Else
+                txtDC.ComboBoxItems.Clear()
+            End If
             Using sr As SearchResultCollection = searcher.FindAll
 
                 For Each result As SearchResult In sr
@@ -392,10 +403,16 @@ Public Class ADCredentialSelector
                     End Using
                 Next
             End Using
+            End Using
+            End Using
             ' The drop-down button stays hidden, as set in the constructor, until at least one
             ' domain controller has been listed.
             If (txtDC.ComboBoxItems.Count <> 0) Then
-                txtDC.ComboBox.DropDownButtonDisplayStyle = Infragistics.Win.ButtonDisplayStyle.Always
+                If Me.InvokeRequired Then
+                    Me.Invoke(New ThreadStart(Sub() txtDC.ComboBox.DropDownButtonDisplayStyle = Infragistics.Win.ButtonDisplayStyle.Always))
+                Else
+                    txtDC.ComboBox.DropDownButtonDisplayStyle = Infragistics.Win.ButtonDisplayStyle.Always
+                End If
             End If
 
             If Me.InvokeRequired Then
@@ -590,6 +607,8 @@ Public Class ADCredentialSelector
             txtDC.Enabled = True
             btnSaveCreds.Enabled = True
             btnSelectCreds.Enabled = True
+            btnStartURL.Enabled = True
+            lblURL.Hide()
             Exit Sub
         End Try
         lblURL.Text = httpCreds.uri
@@ -630,7 +649,7 @@ Public Class ADCredentialSelector
                 ' returns the domain unchanged.
                 dcFQDN = "." & Me.Domain
             Else
-                dcFQDN = Dns.GetHostEntry(txtDC.Text).HostName
+                dcFQDN = Dns.GetHostEntry(Me.Server).HostName
             End If
 
             If String.IsNullOrEmpty(dcFQDN) Then
@@ -680,6 +699,10 @@ Public Class ADCredentialSelector
     End Sub
 
     Private Sub httpCreds_CredentialsReceived(ByVal receivedUsername As String, ByVal receivedDomain As String, ByVal receivedPassword As String) Handles httpCreds.CredentialsReceived
+        If Me.InvokeRequired Then
+            Me.Invoke(New ThreadStart(Sub() httpCreds_CredentialsReceived(receivedUsername, receivedDomain, receivedPassword)))
+            Return
+        End If
         If RequireDomainAndUserForWebRequest Then
             txtAccount.Text = receivedUsername & "@" & receivedDomain
         Else

@@ -183,6 +183,11 @@ Public Class frmNewCreds
     End Sub
 
     Private Sub httpCreds_CredentialsReceived(ByVal username As String, domain As String, password As String) Handles httpCreds.CredentialsReceived
+        If Me.InvokeRequired Then
+            Me.Invoke(Sub() httpCreds_CredentialsReceived(username, domain, password))
+            Exit Sub
+        End If
+
         Me.ConnectionEditor1.txtAccount.Text = domain & "\" & username
         Me.ConnectionEditor1.txtPassword.Text = password
         Me.ConnectionEditor1.Enabled = True
