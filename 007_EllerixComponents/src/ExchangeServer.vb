@@ -240,7 +240,7 @@ Public Class InformationStore
         _x500 = Store.Properties("legacyexchangeDN").Value
         _mailboxes = Store.Properties("homeMDBBL").Value
         ' When homeMDBBL has no values, Value is Nothing and _mailboxCount stays 0.
-        If _mailboxes IsNot Nothing Then _mailboxCount = _mailboxes.Length
+        If _mailboxes IsNot Nothing Then _mailboxCount = Store.Properties("homeMDBBL").Count
         ' The check above allows only these two classes, so a newly built store never has Type
         ' Unknown.
         If Store.SchemaClassName.Equals("msexchpublicmdb", System.StringComparison.OrdinalIgnoreCase) Then
