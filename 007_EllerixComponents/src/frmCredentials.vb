@@ -123,6 +123,7 @@ Public Class frmCredentials
         Dim f As New frmNewCreds
         f.Text = "Edit Credential"
         f.ConnectionEditor1.Username = Me.lvCredentials.SelectedItems(0).SubItems("username").Value
+        f.ConnectionEditor1.Password = Me.lvCredentials.SelectedItems(0).SubItems("password").Tag
         f.ConnectionEditor1.Server = Me.lvCredentials.SelectedItems(0).Value
         If f.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
             Me.lvCredentials.SelectedItems(0).SubItems("username").Value = f.Username
