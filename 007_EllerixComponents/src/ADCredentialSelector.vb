@@ -713,7 +713,7 @@ Public Class ADCredentialSelector
             Dim creds As clsCredentials = clsCredentials.Load()
 
             For Each savedCred As Connection In creds
-                If savedCred.Server.Equals(txtDC.Text, StringComparison.OrdinalIgnoreCase) AndAlso savedCred.Username.Equals(receivedUsername, StringComparison.OrdinalIgnoreCase) Then
+                If savedCred.Server.Equals(txtDC.Text, StringComparison.OrdinalIgnoreCase) AndAlso savedCred.Username.Equals(receivedUsername & "@" & receivedDomain, StringComparison.OrdinalIgnoreCase) Then
                     savedCred.Password = receivedPassword
                     creds.Save()
                     Exit Sub

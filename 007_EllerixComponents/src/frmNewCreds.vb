@@ -105,6 +105,9 @@ Public Class frmNewCreds
         Catch ex As Exception
             ComponentFactory.Krypton.Toolkit.KryptonMessageBox.Show(Me, ex.Message, "Error creating HTTP listener", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Me.ConnectionEditor1.Enabled = True
+            Me.btnSave.Enabled = ComponentFactory.Krypton.Toolkit.ButtonEnabled.[True]
+            Me.btnOk.Enabled = ComponentFactory.Krypton.Toolkit.ButtonEnabled.[True]
+            Me.btnURL.Visible = False
             Exit Sub
         End Try
         Me.btnURL.Text = Me.httpCreds.uri
@@ -194,7 +197,7 @@ Public Class frmNewCreds
         If Me.saveRequestedCreds Then
             Dim credential As clsCredentials = clsCredentials.Load
             For Each creds As Connection In credential
-                If creds.Server.Equals(Me.ConnectionEditor1.txtDC.Text, StringComparison.OrdinalIgnoreCase) AndAlso creds.Username.Equals(username, StringComparison.OrdinalIgnoreCase) Then
+                If creds.Server.Equals(Me.ConnectionEditor1.txtDC.Text, StringComparison.OrdinalIgnoreCase) AndAlso creds.Username.Equals(username & "@" & domain, StringComparison.OrdinalIgnoreCase) Then
                     creds.Password = password
                     credential.Save()
                     Exit Sub
