@@ -149,24 +149,29 @@ Public Class AutoDiscoverHelper
         End Using
 
         ' SystemDefaultTlsVersions = 1 tells the .NET Framework runtime to use the TLS versions
-        ' the operating system allows. These LocalMachine keys need write access to HKLM, so this
-        ' constructor fails without it, and if any registry write throws, SetupClass never runs
-        ' and no service object exists.
-        Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("SOFTWARE\Microsoft\.NETFramework\v2.0.50727")
-            key.SetValue("SystemDefaultTlsVersions", 1)
-        End Using
+        ' the operating system allows. These LocalMachine keys need write access to HKLM; without
+        ' it the writes are skipped and TLS 1.2 is enabled for this process only.
+        Try
+            Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("SOFTWARE\Microsoft\.NETFramework\v2.0.50727")
+                key.SetValue("SystemDefaultTlsVersions", 1)
+            End Using
 
-        Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("SOFTWARE\Microsoft\.NETFramework\v4.0.30319")
-            key.SetValue("SystemDefaultTlsVersions", 1)
-        End Using
+            Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("SOFTWARE\Microsoft\.NETFramework\v4.0.30319")
+                key.SetValue("SystemDefaultTlsVersions", 1)
+            End Using
 
-        Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("SOFTWARE\Wow6432Node\Microsoft\.NETFramework\v2.0.50727")
-            key.SetValue("SystemDefaultTlsVersions", 1)
-        End Using
+            Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("SOFTWARE\Wow6432Node\Microsoft\.NETFramework\v2.0.50727")
+                key.SetValue("SystemDefaultTlsVersions", 1)
+            End Using
 
-        Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("SOFTWARE\Wow6432Node\Microsoft\.NETFramework\v4.0.30319")
-            key.SetValue("SystemDefaultTlsVersions", 1)
-        End Using
+            Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("SOFTWARE\Wow6432Node\Microsoft\.NETFramework\v4.0.30319")
+                key.SetValue("SystemDefaultTlsVersions", 1)
+            End Using
+        Catch ex As UnauthorizedAccessException
+        Catch ex As System.Security.SecurityException
+        End Try
+
+        ServicePointManager.SecurityProtocol = ServicePointManager.SecurityProtocol Or SecurityProtocolType.Tls12
 
         SetupClass(Mode, Credentials)
     End Sub
@@ -176,21 +181,27 @@ Public Class AutoDiscoverHelper
             key.SetValue("ForceTLS12", True)
         End Using
 
-        Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("SOFTWARE\Microsoft\.NETFramework\v2.0.50727")
-            key.SetValue("SystemDefaultTlsVersions", 1)
-        End Using
+        Try
+            Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("SOFTWARE\Microsoft\.NETFramework\v2.0.50727")
+                key.SetValue("SystemDefaultTlsVersions", 1)
+            End Using
 
-        Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("SOFTWARE\Microsoft\.NETFramework\v4.0.30319")
-            key.SetValue("SystemDefaultTlsVersions", 1)
-        End Using
+            Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("SOFTWARE\Microsoft\.NETFramework\v4.0.30319")
+                key.SetValue("SystemDefaultTlsVersions", 1)
+            End Using
 
-        Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("SOFTWARE\Wow6432Node\Microsoft\.NETFramework\v2.0.50727")
-            key.SetValue("SystemDefaultTlsVersions", 1)
-        End Using
+            Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("SOFTWARE\Wow6432Node\Microsoft\.NETFramework\v2.0.50727")
+                key.SetValue("SystemDefaultTlsVersions", 1)
+            End Using
 
-        Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("SOFTWARE\Wow6432Node\Microsoft\.NETFramework\v4.0.30319")
-            key.SetValue("SystemDefaultTlsVersions", 1)
-        End Using
+            Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("SOFTWARE\Wow6432Node\Microsoft\.NETFramework\v4.0.30319")
+                key.SetValue("SystemDefaultTlsVersions", 1)
+            End Using
+        Catch ex As UnauthorizedAccessException
+        Catch ex As System.Security.SecurityException
+        End Try
+
+        ServicePointManager.SecurityProtocol = ServicePointManager.SecurityProtocol Or SecurityProtocolType.Tls12
 
         ' Mode here is the enum, not a parameter, so a token-based helper always runs in Office365
         ' mode and uses the registry or default Office 365 URL.
