@@ -40,11 +40,15 @@ Public Class CoreType
     Public Shared Operator =(a As CoreType, b As String) As Boolean
         ' Value is Object, so this comparison is late-bound and its result depends on the type of
         ' the stored value at run time. A Nothing operand a throws.
-        Return a.Value = b
+        Try
+            Return a.Value = b
+        Catch ex As InvalidCastException
+            Return False
+        End Try
     End Operator
     ''' <summary>Returns true of the underlying CoreType, (which primitives behave like), is NOT equivilent to a string.</summary>
     Public Shared Operator <>(a As CoreType, b As String) As Boolean
-        Return Not (a.Value = b)
+        Return Not (a = b)
     End Operator
 
     ''' <summary>Returns true of the underlying CoreType, (which primitives behave like), is equivilent to an integer.</summary>

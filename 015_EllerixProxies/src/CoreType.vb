@@ -41,11 +41,15 @@ Public Class CoreType
     ''' runtime type of Value.
     ''' </summary>
     Public Shared Operator =(ByVal a As CoreType, ByVal b As String) As Boolean
-        Return a.Value = b
+        Try
+            Return a.Value = b
+        Catch ex As InvalidCastException
+            Return False
+        End Try
     End Operator
 
     Public Shared Operator <>(ByVal a As CoreType, ByVal b As String) As Boolean
-        Return a.Value <> b
+        Return Not (a = b)
     End Operator
 
     Public Shared Operator =(ByVal a As CoreType, ByVal b As Integer) As Boolean
