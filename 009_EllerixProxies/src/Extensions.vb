@@ -41,15 +41,15 @@ Public Module Extensions
                             For Each v In rawValue
                                 If TypeOf (v) Is Guid Then
                                     res.Add(v)
-                                ElseIf TypeOf (v) Is String AndAlso Regex.IsMatch(v.ToString, "[a-f0-9]{8}-[a-f0-9]{4}-[a-f0-9]{4}-[a-f0-9]{4}-[a-f0-9]{12}") Then
-                                    res.Add(New Guid(Regex.Match(v.ToString, "[a-f0-9]{8}-[a-f0-9]{4}-[a-f0-9]{4}-[a-f0-9]{4}-[a-f0-9]{12}").Value))
+                                ElseIf TypeOf (v) Is String AndAlso Regex.IsMatch(v.ToString, "[a-f0-9]{8}-[a-f0-9]{4}-[a-f0-9]{4}-[a-f0-9]{4}-[a-f0-9]{12}", RegexOptions.IgnoreCase) Then
+                                    res.Add(New Guid(Regex.Match(v.ToString, "[a-f0-9]{8}-[a-f0-9]{4}-[a-f0-9]{4}-[a-f0-9]{4}-[a-f0-9]{12}", RegexOptions.IgnoreCase).Value))
                                 End If
                             Next
                         Else
                             If TypeOf (rawValue) Is Guid Then
                                 res.Add(rawValue)
-                            ElseIf TypeOf (rawValue) Is String AndAlso Regex.IsMatch(rawValue.ToString, "[a-f0-9]{8}-[a-f0-9]{4}-[a-f0-9]{4}-[a-f0-9]{4}-[a-f0-9]{12}") Then
-                                res.Add(New Guid(Regex.Match(rawValue.ToString, "[a-f0-9]{8}-[a-f0-9]{4}-[a-f0-9]{4}-[a-f0-9]{4}-[a-f0-9]{12}").Value))
+                            ElseIf TypeOf (rawValue) Is String AndAlso Regex.IsMatch(rawValue.ToString, "[a-f0-9]{8}-[a-f0-9]{4}-[a-f0-9]{4}-[a-f0-9]{4}-[a-f0-9]{12}", RegexOptions.IgnoreCase) Then
+                                res.Add(New Guid(Regex.Match(rawValue.ToString, "[a-f0-9]{8}-[a-f0-9]{4}-[a-f0-9]{4}-[a-f0-9]{4}-[a-f0-9]{12}", RegexOptions.IgnoreCase).Value))
                             End If
                         End If
                         ' Set even when empty, replacing any earlier list.
@@ -132,8 +132,8 @@ Public Module Extensions
                             If TypeOf (v) Is CoreType Then
                                 If TypeOf (CType(v, CoreType).Value) Is Guid Then
                                     res.Add(CType(v, CoreType).Value)
-                                ElseIf TypeOf (CType(v, CoreType).Value) Is String AndAlso Regex.IsMatch(CType(v, CoreType).Value, "[a-f0-9]{8}-[a-f0-9]{4}-[a-f0-9]{4}-[a-f0-9]{4}-[a-f0-9]{12}") Then
-                                    res.Add(New Guid(CType(v, CoreType).Value.ToString))
+                                ElseIf TypeOf (CType(v, CoreType).Value) Is String AndAlso Regex.IsMatch(CType(v, CoreType).Value, "[a-f0-9]{8}-[a-f0-9]{4}-[a-f0-9]{4}-[a-f0-9]{4}-[a-f0-9]{12}", RegexOptions.IgnoreCase) Then
+                                    res.Add(New Guid(Regex.Match(CType(v, CoreType).Value.ToString, "[a-f0-9]{8}-[a-f0-9]{4}-[a-f0-9]{4}-[a-f0-9]{4}-[a-f0-9]{12}", RegexOptions.IgnoreCase).Value))
                                 End If
                             End If
                         Next
@@ -146,9 +146,10 @@ Public Module Extensions
                             If TypeOf (CType(v, CoreType).Value) Is Integer Then
                                 res.Add(CType(v, CoreType).Value)
                             ElseIf TypeOf (CType(v, CoreType).Value) Is String AndAlso IsNumeric(CType(v, CoreType).Value) Then
-                                ' Val returns a Double, which is rounded into the Integer list.
+                                ' CDbl parses with the current culture, like IsNumeric, and returns a
+                                ' Double, which is rounded into the Integer list.
                                 ' For example, "12.7" adds 13.
-                                res.Add(Val(CType(v, CoreType).Value))
+                                res.Add(CDbl(CType(v, CoreType).Value))
                             End If
 
                         Next
@@ -195,8 +196,8 @@ Public Module Extensions
                     Next
 
                     ' If nothing converted the value, the field is left unchanged and execution
-                    ' stops in the debugger.
-                    If handled = False AndAlso kv.Value IsNot Nothing Then
+                    ' stops in the debugger when one is attached.
+                    If handled = False AndAlso kv.Value IsNot Nothing AndAlso Debugger.IsAttached Then
                         Debugger.Break()
                     End If
                 End If

@@ -71,9 +71,9 @@ Public Module Extensions
 
                                     l.Add(n)
 
-                                ElseIf TypeOf n Is String AndAlso Regex.IsMatch(n.ToString(), "[a-f0-9]{8}-[a-f0-9]{4}-[a-f0-9]{4}-[a-f0-9]{4}-[a-f0-9]{12}") Then
+                                ElseIf TypeOf n Is String AndAlso Regex.IsMatch(n.ToString(), "[a-f0-9]{8}-[a-f0-9]{4}-[a-f0-9]{4}-[a-f0-9]{4}-[a-f0-9]{12}", RegexOptions.IgnoreCase) Then
 
-                                    l.Add(New Guid(Regex.Match(n.ToString(), "[a-f0-9]{8}-[a-f0-9]{4}-[a-f0-9]{4}-[a-f0-9]{4}-[a-f0-9]{12}").Value))
+                                    l.Add(New Guid(Regex.Match(n.ToString(), "[a-f0-9]{8}-[a-f0-9]{4}-[a-f0-9]{4}-[a-f0-9]{4}-[a-f0-9]{12}", RegexOptions.IgnoreCase).Value))
 
                                 End If
 
@@ -83,9 +83,9 @@ Public Module Extensions
 
                             l.Add(val)
 
-                        ElseIf TypeOf val Is String AndAlso Regex.IsMatch(val.ToString(), "[a-f0-9]{8}-[a-f0-9]{4}-[a-f0-9]{4}-[a-f0-9]{4}-[a-f0-9]{12}") Then
+                        ElseIf TypeOf val Is String AndAlso Regex.IsMatch(val.ToString(), "[a-f0-9]{8}-[a-f0-9]{4}-[a-f0-9]{4}-[a-f0-9]{4}-[a-f0-9]{12}", RegexOptions.IgnoreCase) Then
 
-                            l.Add(New Guid(Regex.Match(val.ToString(), "[a-f0-9]{8}-[a-f0-9]{4}-[a-f0-9]{4}-[a-f0-9]{4}-[a-f0-9]{12}").Value))
+                            l.Add(New Guid(Regex.Match(val.ToString(), "[a-f0-9]{8}-[a-f0-9]{4}-[a-f0-9]{4}-[a-f0-9]{4}-[a-f0-9]{12}", RegexOptions.IgnoreCase).Value))
 
                         End If
 
@@ -220,9 +220,9 @@ Public Module Extensions
 
                                     l.Add(DirectCast(n, Proxies.CoreType).Value)
 
-                                ElseIf TypeOf DirectCast(n, Proxies.CoreType).Value Is String AndAlso Regex.IsMatch(DirectCast(n, Proxies.CoreType).Value, "[a-f0-9]{8}-[a-f0-9]{4}-[a-f0-9]{4}-[a-f0-9]{4}-[a-f0-9]{12}") Then
+                                ElseIf TypeOf DirectCast(n, Proxies.CoreType).Value Is String AndAlso Regex.IsMatch(DirectCast(n, Proxies.CoreType).Value, "[a-f0-9]{8}-[a-f0-9]{4}-[a-f0-9]{4}-[a-f0-9]{4}-[a-f0-9]{12}", RegexOptions.IgnoreCase) Then
 
-                                    l.Add(New Guid(DirectCast(n, Proxies.CoreType).Value.ToString()))
+                                    l.Add(New Guid(Regex.Match(DirectCast(n, Proxies.CoreType).Value.ToString(), "[a-f0-9]{8}-[a-f0-9]{4}-[a-f0-9]{4}-[a-f0-9]{4}-[a-f0-9]{12}", RegexOptions.IgnoreCase).Value))
 
                                 End If
 
@@ -246,9 +246,9 @@ Public Module Extensions
 
                             ElseIf TypeOf DirectCast(n, Proxies.CoreType).Value Is String AndAlso IsNumeric(DirectCast(n, Proxies.CoreType).Value) Then
 
-                                ' Val reads the leading number with '.' as the decimal point, and
-                                ' CInt then rounds to even. "12.6" gives 13 and "12.5" gives 12.
-                                l.Add(CInt(Val(DirectCast(n, Proxies.CoreType).Value)))
+                                ' CDbl parses with the current culture, like IsNumeric, and CInt
+                                ' then rounds to even. "12.6" gives 13 and "12.5" gives 12.
+                                l.Add(CInt(CDbl(DirectCast(n, Proxies.CoreType).Value)))
 
                             End If
 
@@ -320,7 +320,7 @@ Public Module Extensions
 
                         ' When no conversion exists, Stop breaks into an attached debugger and the
                         ' field is left unchanged.
-                        If Not implicitCastFound AndAlso (prop.Value IsNot Nothing) Then Stop
+                        If Not implicitCastFound AndAlso (prop.Value IsNot Nothing) AndAlso Debugger.IsAttached Then Stop
 
                     End If
 
