@@ -47,6 +47,7 @@ Namespace Powershell
                         _value = FZ.Freeze(CType(value, ComplexEnumerable)._values(0), False, Nothing).ToArray
                         _valueType = CType(value, ComplexEnumerable)._values(0).GetType
                         count = 1
+                        v = Nothing
                     Else
                         count = CType(v, ComplexEnumerable).Count
                         _value = FZ.Freeze(v, False, Nothing).ToArray
@@ -75,7 +76,7 @@ Namespace Powershell
             sb.AppendLine(vbTab & "OriginalMethodID = " & Me.OriginalMethodID.ToString)
             sb.AppendLine(" Sent = " & Me.Sent.ToString)
             sb.AppendLine(vbTab & "Code = " & Me.Code.ToString)
-            sb.AppendLine(vbTab & "ValueType = " & Me.ValueType.FullName)
+            sb.AppendLine(vbTab & "ValueType = " & If(Me.ValueType Is Nothing, "<NULL>", Me.ValueType.FullName))
             sb.AppendLine(vbTab & "ValueCount = " & Me.ValueCount.ToString)
             ' Reading Value here thaws the bytes if they have not been thawed yet.
             If Me.Value Is Nothing Then

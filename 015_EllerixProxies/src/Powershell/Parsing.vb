@@ -105,7 +105,7 @@ Namespace Powershell
             ret.AppendLine(vbTab & "OriginalMethodID = " & Me.OriginalMethodID.ToString)
             ret.AppendLine(" Sent = " & Me.Sent.ToString)
             ret.AppendLine(vbTab & "Code = " & CType(Me.Code, Object).ToString)
-            ret.AppendLine(vbTab & "ValueType = " & Me.ValueType.FullName)
+            ret.AppendLine(vbTab & "ValueType = " & If(Me.ValueType Is Nothing, "<NULL>", Me.ValueType.FullName))
             ret.AppendLine(vbTab & "ValueCount = " & Me.ValueCount.ToString)
             ' Reading Value here may thaw the bytes and, through the Value getter, release them.
             If (Me.Value Is Nothing) Then
