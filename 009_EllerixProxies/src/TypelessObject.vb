@@ -7,6 +7,8 @@ Imports System.Reflection
 Public Class TypelessObject
     Private Shared _hsi As HashSet(Of String)
 
+    <ThreadStatic()> Private Shared _inProgress As List(Of Object)
+
     ''' <summary>
     ''' Entries are interface names as compared with Type.Name: no namespace, with the generic arity
     ''' suffix, case-insensitive. An interface from any namespace with a listed name counts.
@@ -14,13 +16,13 @@ Public Class TypelessObject
     Shared Sub New()
         _hsi = New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
         
-        _hsi.Add("IDictionary´2")
+        _hsi.Add("IDictionary`2")
         _hsi.Add("IDictionary")
-        _hsi.Add("IList´1")
+        _hsi.Add("IList`1")
         _hsi.Add("IList")
-        _hsi.Add("ICollection´1")
+        _hsi.Add("ICollection`1")
         _hsi.Add("ICollection")
-        _hsi.Add("IEnumerable´1")
+        _hsi.Add("IEnumerable`1")
         _hsi.Add("IEnumerable")
     End Sub
 
@@ -273,80 +275,96 @@ Public Class TypelessObject
             Dim objListInterfaces As New HashSet(Of String)(t.GetInterfaces().Select(Function(__) __.Name), StringComparer.OrdinalIgnoreCase)
             Dim result As ComplexType
 
-            If objListInterfaces.Any(Function(__) _hsi.Contains(__)) Then
-                ' The order matters: a dictionary also implements ICollection and IEnumerable, and
-                ' a list implements ICollection. The most specific kind is tested first.
-                If objListInterfaces.Contains("IDictionary´2") OrElse objListInterfaces.Contains("IDictionary") Then
-                    ' The key type is generic argument 0 of the first generic interface whose name
-                    ' starts with "IDictionary".
-                    Dim gt As Type = t.GetInterfaces.FirstOrDefault(Function(__) __.IsGenericType AndAlso __.Name.StartsWith("IDictionary"))
+            If _inProgress Is Nothing Then
+                _inProgress = New List(Of Object)
+            End If
 
-                    If gt IsNot Nothing Then
-                        Dim t1 As Type = gt.GetGenericArguments(0)
+            ' An object already being converted further up this chain (for example an array's
+            ' SyncRoot) converts to Nothing here.
+            If _inProgress.Any(Function(__) __ Is obj) Then
+                Return Nothing
+            End If
 
-                        ' Core-typed keys become string keys. For other key types only the values
-                        ' are kept, as a ComplexList, and the keys are lost.
-                        If IsObjectCoreType(t1) Then
+            _inProgress.Add(obj)
+
+            Try
+                If objListInterfaces.Any(Function(__) _hsi.Contains(__)) Then
+                    ' The order matters: a dictionary also implements ICollection and IEnumerable, and
+                    ' a list implements ICollection. The most specific kind is tested first.
+                    If objListInterfaces.Contains("IDictionary`2") OrElse objListInterfaces.Contains("IDictionary") Then
+                        ' The key type is generic argument 0 of the first generic interface whose name
+                        ' starts with "IDictionary".
+                        Dim gt As Type = t.GetInterfaces.FirstOrDefault(Function(__) __.IsGenericType AndAlso __.Name.StartsWith("IDictionary"))
+
+                        If gt IsNot Nothing Then
+                            Dim t1 As Type = gt.GetGenericArguments(0)
+
+                            ' Core-typed keys become string keys. For other key types only the values
+                            ' are kept, as a ComplexList, and the keys are lost.
+                            If IsObjectCoreType(t1) Then
+                                result = New ComplexDictionary()
+                                Dim x As ComplexDictionary = result
+
+                                For Each kv In obj
+                                    ' Keys are their ToString text. Two keys with the same text
+                                    ' collapse into one entry, and the later one wins.
+                                    x._dict.Item(kv.key.ToString) = CreateFromObject(kv.value)
+                                Next
+                            Else
+                                result = New ComplexList()
+                                Dim x As ComplexList = result
+
+                                For Each kv In obj.values
+                                    x._values.Add(CreateFromObject(kv))
+                                Next
+                            End If
+                        Else
                             result = New ComplexDictionary()
                             Dim x As ComplexDictionary = result
 
                             For Each kv In obj
-                                ' Keys are their ToString text. Two keys with the same text
-                                ' collapse into one entry, and the later one wins.
-                                x._dict.Item(kv.key.ToString) = CreateFromObject(kv.value)
-                            Next
-                        Else
-                            result = New ComplexList()
-                            Dim x As ComplexList = result
-
-                            For Each kv In obj.values
-                                x._values.Add(CreateFromObject(kv.value))
+                                If IsObjectCoreType(kv.key.GetType()) Then
+                                    x._dict.Item(kv.key.ToString) = CreateFromObject(kv.value)
+                                Else
+                                    ' Non-core keys become e.g. "HashedIndex:12345". Keys with equal
+                                    ' hash codes overwrite each other.
+                                    x._dict.Item("HashedIndex:" & kv.key.GetHashCode) = CreateFromObject(kv.value)
+                                End If
                             Next
                         End If
-                    Else
-                        result = New ComplexDictionary()
-                        Dim x As ComplexDictionary = result
+                    ElseIf objListInterfaces.Contains("IList`1") OrElse objListInterfaces.Contains("IList") Then
+                        result = New ComplexList()
+                        Dim x As ComplexList = result
 
-                        For Each kv In obj
-                            If IsObjectCoreType(kv.key.GetType()) Then
-                                x._dict.Item(kv.key.ToString) = CreateFromObject(kv.value)
-                            Else
-                                ' Non-core keys become e.g. "HashedIndex:12345". Keys with equal
-                                ' hash codes overwrite each other.
-                                x._dict.Item("HashedIndex:" & kv.key.GetHashCode) = CreateFromObject(kv.value)
-                            End If
+                        For Each obj1 In obj
+                            x._values.Add(CreateFromObject(obj1))
+                        Next
+                    ElseIf objListInterfaces.Contains("ICollection`1") OrElse objListInterfaces.Contains("ICollection") Then
+                        result = New ComplexCollection()
+                        Dim x As ComplexCollection = result
+
+                        For Each obj1 In obj
+                            x._values.Add(CreateFromObject(obj1))
+                        Next
+                    ElseIf objListInterfaces.Contains("IEnumerable`1") OrElse objListInterfaces.Contains("IEnumerable") Then
+                        result = New ComplexEnumerable()
+
+                        For Each obj1 In obj
+                            DirectCast(result, ComplexEnumerable)._values.Add(CreateFromObject(obj1))
                         Next
                     End If
-                ElseIf objListInterfaces.Contains("IList´1") OrElse objListInterfaces.Contains("IList") Then
-                    result = New ComplexList()
-                    Dim x As ComplexList = result
 
-                    For Each obj1 In obj
-                        x._values.Add(CreateFromObject(obj1))
-                    Next
-                ElseIf objListInterfaces.Contains("ICollection´1") OrElse objListInterfaces.Contains("ICollection") Then
-                    result = New ComplexCollection()
-                    Dim x As ComplexCollection = result
-
-                    For Each obj1 In obj
-                        x._values.Add(CreateFromObject(obj1))
-                    Next
-                ElseIf objListInterfaces.Contains("IEnumerable´1") OrElse objListInterfaces.Contains("IEnumerable") Then
-                    result = New ComplexEnumerable()
-
-                    For Each obj1 In obj
-                        DirectCast(result, ComplexEnumerable)._values.Add(CreateFromObject(obj1))
-                    Next
+                    ' Every name in _hsi is covered by one of the branches above, so result is always
+                    ' set here. Collections also get their public properties (Count, Capacity and so
+                    ' on) copied into Properties.
+                    SetPropertiesOnComplexType(obj, t, result, propsToInclude)
+                Else
+                    result = New ComplexType()
+                    SetPropertiesOnComplexType(obj, t, result, propsToInclude)
                 End If
-
-                ' Every name in _hsi is covered by one of the branches above, so result is always
-                ' set here. Collections also get their public properties (Count, Capacity and so
-                ' on) copied into Properties.
-                SetPropertiesOnComplexType(obj, t, result, propsToInclude)
-            Else
-                result = New ComplexType()
-                SetPropertiesOnComplexType(obj, t, result, propsToInclude)
-            End If
+            Finally
+                _inProgress.RemoveAt(_inProgress.Count - 1)
+            End Try
 
             Return result
         End If
@@ -478,11 +496,11 @@ Public Class EnumType
     ''' Names are compared ignoring case.
     ''' </summary>
     Public Shared Operator =(ByVal a As EnumType, ByVal b As String) As Boolean
-        Return a.EnumName.Equals(b, StringComparison.OrdinalIgnoreCase)
+        Return String.Equals(a.EnumName, b, StringComparison.OrdinalIgnoreCase)
     End Operator
 
     Public Shared Operator <>(ByVal a As EnumType, ByVal b As String) As Boolean
-        Return Not a.EnumName.Equals(b, StringComparison.OrdinalIgnoreCase)
+        Return Not String.Equals(a.EnumName, b, StringComparison.OrdinalIgnoreCase)
     End Operator
 
     ''' <summary>

@@ -18,6 +18,7 @@ Public Class TypelessObject
     ''' also counts.
     ''' </summary>
     Private Shared _hsi As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
+    <ThreadStatic> Private Shared _inProgress As List(Of Object)
     Shared Sub New()
         _hsi.Add("IDictionary`2")
         _hsi.Add("IDictionary")
@@ -246,6 +247,19 @@ Public Class TypelessObject
             Return et
         End If
 
+        ' An object already being converted further up this chain (for example an array's
+        ' SyncRoot) converts to Nothing here.
+        If _inProgress Is Nothing Then _inProgress = New List(Of Object)
+        If _inProgress.Any(Function(__) __ Is obj) Then Return Nothing
+        _inProgress.Add(obj)
+        Try
+            Return CreateComplexFromObject(obj, objType, propsToInclude)
+        Finally
+            _inProgress.RemoveAt(_inProgress.Count - 1)
+        End Try
+    End Function
+
+    Private Shared Function CreateComplexFromObject(obj As Object, objType As Type, propsToInclude As HashSet(Of String)) As ComplexType
         'Create an anonymous complex type
         Dim ct2 As ComplexType
 
@@ -470,11 +484,11 @@ Public Class EnumType
     ''' Compares names ignoring case, so "Monday" and "MONDAY" are equal.
     ''' </summary>
     Public Shared Operator =(a As EnumType, b As String) As Boolean
-        Return a.EnumName.Equals(b, StringComparison.OrdinalIgnoreCase)
+        Return String.Equals(a.EnumName, b, StringComparison.OrdinalIgnoreCase)
     End Operator
 
     Public Shared Operator <>(a As EnumType, b As String) As Boolean
-        Return Not a.EnumName.Equals(b, StringComparison.OrdinalIgnoreCase)
+        Return Not String.Equals(a.EnumName, b, StringComparison.OrdinalIgnoreCase)
     End Operator
 
     Public Shared Operator =(a As EnumType, b As [Enum]) As Boolean
