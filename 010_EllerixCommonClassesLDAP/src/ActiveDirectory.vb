@@ -124,6 +124,8 @@ Public Class ActiveDirectory
                 Next
             End Using
         End Using
+        tmpDirEntry.Dispose()
+        rkAD.Close()
         ' Values are copied in key order, which is the preferred, same-site, rest order built
         ' above.
         Dim tmpArray() As DirectoryEntry = CType(Array.CreateInstance(GetType(DirectoryEntry), GCtable.Count), DirectoryEntry())
@@ -149,6 +151,7 @@ Public Class ActiveDirectory
         ' on below is the configuration container.
         dseRoot = New DirectoryEntry("LDAP://" & DomainControlerName & ":" & port & "/RootDSE", cred4login, cred.Password, authtype)
         cfgPath = Common.GetStringProp(dseRoot, "ConfigurationNamingContext", vbCr)
+        dseRoot.Close()
         Try
             dseRoot = New DirectoryEntry("LDAP://" & DomainControlerName & ":" & port & "/" & cfgPath, cred4login, cred.Password, authtype)
             Return GetGCsInDomain(SortSameSiteAtTopOfList, dseRoot)
@@ -202,6 +205,7 @@ Public Class ActiveDirectory
         End If
         dseRoot = New DirectoryEntry("LDAP://" & DomainControlerName & ":" & port & "/RootDSE", cred4login, cred.Password, authtype)
         cfgPath = Common.GetStringProp(dseRoot, "ConfigurationNamingContext", vbCr)
+        dseRoot.Dispose()
         Try
             dseRoot = New DirectoryEntry("LDAP://" & DomainControlerName & ":" & port & "/" & cfgPath, cred4login, cred.Password, authtype)
             Return GetFirstGCInDomain(dseRoot, SortSameSiteGCsToTop, FailedGCs)
@@ -229,6 +233,7 @@ Public Class ActiveDirectory
                 Next
             End Using
         End Using
+        config.Dispose()
 
         Return GClist.ToArray
     End Function
@@ -247,6 +252,7 @@ Public Class ActiveDirectory
                 Next
             End Using
         End Using
+        config.Dispose()
 
         Return DClist.ToArray
     End Function
@@ -328,6 +334,8 @@ Public Class ActiveDirectory
                 Next
             End Using
         End Using
+        tmpDirEntry.Dispose()
+        rkAD.Close()
         Dim tmpArray() As DirectoryEntry = CType(Array.CreateInstance(GetType(DirectoryEntry), DCtable.Count), DirectoryEntry())
         DCtable.Values.CopyTo(tmpArray, 0)
         Return tmpArray
@@ -346,6 +354,7 @@ Public Class ActiveDirectory
         End If
         dseRoot = New DirectoryEntry("LDAP://" & DomainControlerName & ":" & port & "/RootDSE", cred4login, cred.Password, authtype)
         cfgPath = Common.GetStringProp(dseRoot, "ConfigurationNamingContext", vbCr)
+        dseRoot.Close()
         Try
             dseRoot = New DirectoryEntry("LDAP://" & DomainControlerName & ":" & port & "/" & cfgPath, cred4login, cred.Password, authtype)
             Return GetAllGCs(dseRoot)
@@ -391,6 +400,7 @@ Public Class ActiveDirectory
         End If
         dseRoot = New DirectoryEntry("LDAP://" & DomainControlerName & ":" & port & "/RootDSE", cred4login, cred.Password, authtype)
         cfgPath = Common.GetStringProp(dseRoot, "ConfigurationNamingContext", vbCr)
+        dseRoot.Dispose()
         Try
             dseRoot = New DirectoryEntry("LDAP://" & DomainControlerName & ":" & port & "/" & cfgPath, cred4login, cred.Password, authtype)
             Return GetFirstGCInForest(dseRoot, FailedGCs)

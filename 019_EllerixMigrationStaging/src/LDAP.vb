@@ -165,6 +165,8 @@ Public Class LDAP
                 Next
             End Using
         End Using
+        configDE.Dispose()
+        rkDomain.Close()
 
         ' With no GCs found, SortList.Count - 1 is -1 and this declares an empty array, so
         ' callers get a zero-length array, never Nothing.
@@ -200,6 +202,7 @@ Public Class LDAP
 
         Dim de As New DirectoryEntry("LDAP://" & DomainControlerName & ":" & port & "/RootDSE", userdn, cred.Password, authtype)
         Dim config As String = LDAP.Common.GetStringProp(de, "ConfigurationNamingContext")
+        de.Close()
 
         Try
             de = New DirectoryEntry("LDAP://" & DomainControlerName & ":" & port & "/" & config, userdn, cred.Password, authtype)
@@ -289,6 +292,7 @@ Public Class LDAP
 
         Dim rootDE As New DirectoryEntry("LDAP://" & DomainControlerName & ":" & port & "/RootDSE", userdn, cred.Password, authtype)
         Dim config As String = LDAP.Common.GetStringProp(rootDE, "ConfigurationNamingContext")
+        rootDE.Dispose()
 
         Try
             rootDE = New DirectoryEntry("LDAP://" & DomainControlerName & ":" & port & "/" & config, userdn, cred.Password, authtype)
@@ -331,6 +335,7 @@ Public Class LDAP
                 Next
             End Using
         End Using
+        ConfigDE.Dispose()
         Return gcs.ToArray
     End Function
 
@@ -360,6 +365,7 @@ Public Class LDAP
 
         Dim de As New DirectoryEntry("LDAP://" & DomainControlerName & ":" & port & "/RootDSE", userdn, cred.Password, authtype)
         Dim config As String = LDAP.Common.GetStringProp(de, "ConfigurationNamingContext")
+        de.Close()
 
         Try
             de = New DirectoryEntry("LDAP://" & DomainControlerName & ":" & port & "/" & config, userdn, cred.Password, authtype)
@@ -429,6 +435,7 @@ Public Class LDAP
 
         Dim rootDE As New DirectoryEntry("LDAP://" & DomainControlerName & ":" & port & "/RootDSE", userdn, cred.Password, authtype)
         Dim config As String = LDAP.Common.GetStringProp(rootDE, "ConfigurationNamingContext")
+        rootDE.Dispose()
 
         Try
             rootDE = New DirectoryEntry("LDAP://" & DomainControlerName & ":" & port & "/" & config, userdn, cred.Password, authtype)
