@@ -382,7 +382,7 @@ Public Class Utilities
 
         Dim OAsettings As New OutlookAnywhereSettings
         With OAsettings
-            .AuthenticationType = proxyAuthMode
+            .AuthenticationType = proxyAuthMode.ToString
             .ProxyServer = (New List(Of String)(dicIntWeb.Keys))(0)
             .PrincipalName = Utilities.GetOutlookProviderMSSTD(OutlookProviders.EXCH, config)
         End With
@@ -495,6 +495,10 @@ Public Class Utilities
             ' Any failure returns Nothing, not "", so callers should test with
             ' String.IsNullOrEmpty.
             Return Nothing
+        Finally
+            If sitePtr <> IntPtr.Zero Then
+                System.Runtime.InteropServices.Marshal.FreeHGlobal(sitePtr)
+            End If
         End Try
 
     End Function
@@ -623,29 +627,30 @@ Public Class Utilities
                         ' Several objects can therefore match one database GUID, and they are
                         ' sorted out below.
                         Using searcher As DirectorySearcher = Common.CreateDirectorySearcher(True, gc, SearchScope.Subtree, "(&(cn=*SystemMailbox{" & mdbGuid & "}))", {"cn", "distinguishedName", "legacyExchangeDN", "networkAddress", "msExchMailboxGuid"})
-                            Dim results As SearchResultCollection = searcher.FindAll
-                            If results IsNot Nothing Then
-                                ' Exactly one hit is taken as the system mailbox. Zero hits fall
-                                ' through to the next global catalog.
-                                If results.Count = 1 Then
-                                    sysMbxResult = results(0)
-                                    If sysMbxResult IsNot Nothing Then
-                                        Exit For
-                                    End If
-                                ElseIf results.Count > 1 Then
-                                    ' With several hits, a cn starting with "EllerixSystemMailbox"
-                                    ' wins. If more than one does, the last one in result order is
-                                    ' kept.
-                                    For Each result As SearchResult In results.OfType(Of SearchResult)()
-                                        If Common.GetSRStringProp(result, "cn", vbCr, False).StartsWith("EllerixSystemMailbox") Then
-                                            sysMbxResult = result
+                            Using results As SearchResultCollection = searcher.FindAll
+                                If results IsNot Nothing Then
+                                    ' Exactly one hit is taken as the system mailbox. Zero hits fall
+                                    ' through to the next global catalog.
+                                    If results.Count = 1 Then
+                                        sysMbxResult = results(0)
+                                        If sysMbxResult IsNot Nothing Then
+                                            Exit For
                                         End If
-                                    Next
-                                    If sysMbxResult Is Nothing Then
-                                        Throw New Exception("The mailbox database " & HomeMDB.Name & " has more than one matching System Mailbox. A single valid system mailbox is required and must be present. See http://support.microsoft.com/kb/316622 for information on correcting this issue.")
+                                    ElseIf results.Count > 1 Then
+                                        ' With several hits, a cn starting with "EllerixSystemMailbox"
+                                        ' wins. If more than one does, the last one in result order is
+                                        ' kept.
+                                        For Each result As SearchResult In results.OfType(Of SearchResult)()
+                                            If Common.GetSRStringProp(result, "cn", vbCr, False).StartsWith("EllerixSystemMailbox") Then
+                                                sysMbxResult = result
+                                            End If
+                                        Next
+                                        If sysMbxResult Is Nothing Then
+                                            Throw New Exception("The mailbox database " & HomeMDB.Name & " has more than one matching System Mailbox. A single valid system mailbox is required and must be present. See http://support.microsoft.com/kb/316622 for information on correcting this issue.")
+                                        End If
                                     End If
                                 End If
-                            End If
+                                End Using
                         End Using
                     Catch ex As Exception
                         ' Only errors whose message starts with "The mailbox database " leave this
@@ -772,10 +777,11 @@ Public Class Utilities
                 If httpContainer IsNot Nothing Then
                     Using httpContainer
                         Dim rpcVDir As DirectoryEntry = Nothing
-                        For Each rpcVDir In httpContainer.Children
+                        For Each childEntry As DirectoryEntry In httpContainer.Children
                             ' The metabase path is lower-cased before Like, so the test ignores
                             ' case and requires the path to end in w3svc/1/root/rpc.
-                            If rpcVDir.SchemaClassName.Equals("msExchRpcHttpVirtualDirectory", StringComparison.OrdinalIgnoreCase) AndAlso Common.GetStringProp(rpcVDir, "msExchMetabasePath", vbCr).ToLower Like "*w3svc/1/root/rpc" Then
+                            If childEntry.SchemaClassName.Equals("msExchRpcHttpVirtualDirectory", StringComparison.OrdinalIgnoreCase) AndAlso Common.GetStringProp(childEntry, "msExchMetabasePath", vbCr).ToLower Like "*w3svc/1/root/rpc" Then
+                                rpcVDir = childEntry
                                 Exit For
                             End If
                         Next
@@ -798,13 +804,14 @@ Public Class Utilities
         If DC = String.Empty Then
             Throw New ArgumentNullException("DC")
         End If
-        Dim rootDse As DirectoryEntry = Common.GetAdObject("LDAP://" & DC & ":" & Port.ToString & "/RootDse", domain, Username, password, False, False, Nothing)
-        ' Returns "" when the RootDSE does not publish the requested attribute.
-        If rootDse.Properties.Contains(contextName) Then
-            Return CStr(rootDse.Properties(contextName).Value)
-        Else
-            Return String.Empty
-        End If
+        Using rootDse As DirectoryEntry = Common.GetAdObject("LDAP://" & DC & ":" & Port.ToString & "/RootDse", domain, Username, password, False, False, Nothing)
+            ' Returns "" when the RootDSE does not publish the requested attribute.
+            If rootDse.Properties.Contains(contextName) Then
+                Return CStr(rootDse.Properties(contextName).Value)
+            Else
+                Return String.Empty
+            End If
+        End Using
     End Function
 
     Public Shared Function GetConfigNamingContextDn(DC As String, Optional Port As Integer = 389, Optional Username As String = "", Optional password As String = "", Optional domain As String = "") As String
@@ -1050,7 +1057,7 @@ Public Class Utilities
             Throw New Exception(ex.Message.ToString, ex)
         End Try
         Try
-            Dim password As String = "ChangeMe-Placeholder1!"
+            Dim password As String = NewAccountPassword()
             de.Invoke("setPassword", password)
             ' ADAccountStatus is written straight into userAccountControl; see UserStatus for the
             ' bit values.
@@ -1062,6 +1069,20 @@ Public Class Utilities
             Throw New Exception(ex.Message.ToString, ex)
         End Try
         Return de
+    End Function
+
+    Private Shared Function NewAccountPassword() As String
+        Dim sets As String() = {"ABCDEFGHJKLMNPQRSTUVWXYZ", "abcdefghijkmnopqrstuvwxyz", "23456789", "!#%+-=?_"}
+        Dim bytes(31) As Byte
+        Using rng As New System.Security.Cryptography.RNGCryptoServiceProvider
+            rng.GetBytes(bytes)
+        End Using
+        Dim sb As New System.Text.StringBuilder
+        For i As Integer = 0 To bytes.Length - 1
+            Dim chars As String = sets(i Mod sets.Length)
+            sb.Append(chars(bytes(i) Mod chars.Length))
+        Next
+        Return sb.ToString
     End Function
 
     Private Shared Function GetEllerixSystemMailboxUPN(ExchangeVersionNumber As Integer, Optional domain As String = "mailbox.migration.local") As String
@@ -1151,6 +1172,7 @@ Public Class Utilities
                     ' again further down, and both must stay identical.
                     systemMailbox = Utilities.CreateAccount(objToFind, MailboxDN, "PS-MBX-SA-" & devDN.GetHashCode.ToString("X8"), False, UserStatus.Disable)
                 Catch ex As Exception When ex.Message.Contains("already exist")
+                    systemMailbox = objToFind.Children.Find("cn=" & MailboxDN)
                 End Try
 
             End If
@@ -1158,7 +1180,11 @@ Public Class Utilities
             userSearcher.SearchRoot = gcObj
             ' The legacyExchangeDN and home server of the first system mailbox found in the global
             ' catalog serve as the template for the placeholder.
-            Dim SysMBX As DirectoryEntry = userSearcher.FindOne.GetDirectoryEntry
+            Dim sysMbxSR As SearchResult = userSearcher.FindOne
+            If sysMbxSR Is Nothing Then
+                Throw New InvalidOperationException("No system mailbox object was found in the global catalog.")
+            End If
+            Dim SysMBX As DirectoryEntry = sysMbxSR.GetDirectoryEntry
             Dim SysMBXLegDN As String = Common.GetStringProp(SysMBX, "legacyExchangeDN", vbCr)
             Dim SysMBXHomeSrvr As String = Common.GetStringProp(SysMBX, "msExchHomeServerName", vbCr)
 
@@ -1328,11 +1354,11 @@ Public Class Utilities
                     txtResult = Regex.Replace(txtResult, "(?<=<protocol.+?type=.mapihttp..+?<mailstore>.*?<externalurl>[^=]+=)[a-f0-9-]+@[^<]+", mbxguid & "@" & SysMbxDomain, RegexOptions.IgnoreCase Or RegexOptions.Singleline)
                 End If
                 'UPIA and UPEA
-                If Regex.IsMatch(txtResult, "(?<=<protocol.+?type=.mapihttp..+?<addresssbook>.*?<internalurl>)(?<val>[^<]+)", RegexOptions.IgnoreCase Or RegexOptions.Singleline) Then
-                    txtResult = Regex.Replace(txtResult, "(?<=<protocol.+?type=.mapihttp..+?<addresssbook>.*?<internalurl>[^=]+=)[a-f0-9-]+@[^<]+", mbxguid & "@" & SysMbxDomain, RegexOptions.IgnoreCase Or RegexOptions.Singleline)
+                If Regex.IsMatch(txtResult, "(?<=<protocol.+?type=.mapihttp..+?<addressbook>.*?<internalurl>)(?<val>[^<]+)", RegexOptions.IgnoreCase Or RegexOptions.Singleline) Then
+                    txtResult = Regex.Replace(txtResult, "(?<=<protocol.+?type=.mapihttp..+?<addressbook>.*?<internalurl>[^=]+=)[a-f0-9-]+@[^<]+", mbxguid & "@" & SysMbxDomain, RegexOptions.IgnoreCase Or RegexOptions.Singleline)
                 End If
-                If Regex.IsMatch(txtResult, "(?<=<protocol.+?type=.mapihttp..+?<addresssbook>.*?<externalurl>)(?<val>[^<]+)", RegexOptions.IgnoreCase Or RegexOptions.Singleline) Then
-                    txtResult = Regex.Replace(txtResult, "(?<=<protocol.+?type=.mapihttp..+?<addresssbook>.*?<externalurl>[^=]+=)[a-f0-9-]+@[^<]+", mbxguid & "@" & SysMbxDomain, RegexOptions.IgnoreCase Or RegexOptions.Singleline)
+                If Regex.IsMatch(txtResult, "(?<=<protocol.+?type=.mapihttp..+?<addressbook>.*?<externalurl>)(?<val>[^<]+)", RegexOptions.IgnoreCase Or RegexOptions.Singleline) Then
+                    txtResult = Regex.Replace(txtResult, "(?<=<protocol.+?type=.mapihttp..+?<addressbook>.*?<externalurl>[^=]+=)[a-f0-9-]+@[^<]+", mbxguid & "@" & SysMbxDomain, RegexOptions.IgnoreCase Or RegexOptions.Singleline)
                 End If
             Else
                 'EXCH
@@ -1378,7 +1404,7 @@ Public Class Utilities
         ' Allowed characters are the listed ASCII set plus U+00A1 to U+00FF. The lazy +? matches
         ' each invalid character on its own, so every one is replaced, as is a leading or trailing
         ' period. Example: "a b." gives "aaba" with the default "a".
-        Const invalidsMatch As String = "(?:(?:[^A-Za-z_0-9!#$%&'+.\-/=?^_`{|}~¡-ÿ])+?)|^\.|\.$"
+        Const invalidsMatch As String = "(?:(?:[^A-Za-z_0-9!#$%&'*+.\-/=?^_`{|}~¡-ÿ])+?)|^\.|\.$"
 
         Dim clnMailAlias As String = Regex.Replace(inputStr, invalidsMatch, defaultChar, RegexOptions.IgnoreCase Or RegexOptions.Singleline)
         Return clnMailAlias
@@ -1419,7 +1445,7 @@ Public Class Utilities
                         sb.AppendLine().AppendLine().Append(propName & ": ")
                         If TypeOf propValue(0) Is System.DateTime Then
                             Try
-                                sb.Append(CDate(propValue).ToString("f"))
+                                sb.Append(CDate(propValue(0)).ToString("f"))
                             Catch ex As Exception
                                 sb.Append("<property type, " & TypeName(propValue(0)) & ", not representable as string>")
                             End Try
@@ -1431,7 +1457,7 @@ Public Class Utilities
                             End Try
                         ElseIf TypeOf propValue(0) Is String Then
                             Try
-                                sb.Append(propValue)
+                                sb.Append(propValue(0))
                             Catch ex As Exception
                                 sb.Append("<property type, " & TypeName(propValue(0)) & ", not representable as string>")
                             End Try
@@ -1455,7 +1481,7 @@ Public Class Utilities
                         For Each object1 As Object In CType(propValue, IEnumerable)
                             If TypeOf object1 Is System.DateTime Then
                                 Try
-                                    sb.Append(CDate(propValue).ToString("f"))
+                                    sb.Append(CDate(object1).ToString("f"))
                                 Catch ex As Exception
                                     sb.Append("<property type, " & TypeName(object1) & ", not representable as string>")
                                 End Try

@@ -395,7 +395,7 @@ Partial Public Class EllerixADHelperClass
         ' digits, the listed symbols and code points 161 to 255. With replacement "_", "a b."
         ' gives "a_b_".
         Dim pattern As String = "(?:" &
-            "(?:[^A-Za-z_0-9!#" & ChrW(36) & "%&" & ChrW(39) & "+.\-/=?^_`{|}~" & ChrW(161) & "-" & ChrW(255) & "])+?" &
+            "(?:[^A-Za-z_0-9!#" & ChrW(36) & "%&" & ChrW(39) & "*+.\-/=?^_`{|}~" & ChrW(161) & "-" & ChrW(255) & "])+?" &
             ")" &
             "|" &
             ("^\.") &

@@ -2133,7 +2133,7 @@ Public Class LDAP
                 Return Nothing
             Else
                 'prefix: Illegal characters include: SPACE ( ) < > @ , ; : \ " [ ] or any character whose ACSII code is less than 33 or greater than 126. Illegal at start and end: .
-                Dim RegExPrefix As String = "(?:(?:[^A-Za-z_0-9!#$%&'+.\-/=?^_`{|}~¡-ÿ])+?)|^\.|\.$"
+                Dim RegExPrefix As String = "(?:(?:[^A-Za-z_0-9!#$%&'*+.\-/=?^_`{|}~¡-ÿ])+?)|^\.|\.$"
                 ' Each disallowed character is replaced on its own, as is a leading or
                 ' trailing dot. With the default "a", "a b." becomes "aaba". Characters from ¡
                 ' to ÿ are allowed.
@@ -2181,7 +2181,7 @@ Public Class LDAP
                             ' value type.
                             If TypeOf (o(0)) Is DateTime Then
                                 Try
-                                    sb.Append(CType(o, Date).ToString("f"))
+                                    sb.Append(CType(o(0), Date).ToString("f"))
                                 Catch ex As Exception
                                     sb.Append("<property type, " & TypeName(o(0)) & ", not representable as string>")
                                 End Try
@@ -2193,7 +2193,7 @@ Public Class LDAP
                                 End Try
                             ElseIf TypeOf (o(0)) Is String Then
                                 Try
-                                    sb.Append(o)
+                                    sb.Append(o(0))
                                 Catch ex As Exception
                                     sb.Append("<property type, " & TypeName(o(0)) & ", not representable as string>")
                                 End Try

@@ -293,7 +293,7 @@ Partial Public Class Logic
 
 
   Public Shared Function CleanMailAlias(inputStr As String, defaultChar As String, Optional ByRef onError As String = Nothing) As String
-    Dim Pattern As String = "(?:(?:[^A-Za-z_0-9!#$%&'+.\-/=?^_`{|}~¡-ÿ])+?)|^\.|\.$"
+    Dim Pattern As String = "(?:(?:[^A-Za-z_0-9!#$%&'*+.\-/=?^_`{|}~¡-ÿ])+?)|^\.|\.$"
     If inputStr.Length > 64 Then
       onError = "Mail Alias is more than 64 characters"
       Return Nothing
