@@ -80,16 +80,16 @@ Public Class HttpRpc
 	End Function
 	Private Sub CheckExpiredAuthTokens()
 		While Me._quitRequested = False
-			For Each Connection In _connectionTokens.Values
-				Dim Expired = From Token In Connection Where Now.Subtract(Token.Value).TotalSeconds > _authTokenExpireAfterS
-				If Expired.Count Then
-					SyncLock _connectionTokens
+			SyncLock _connectionTokens
+				For Each Connection In _connectionTokens.Values
+					Dim Expired = From Token In Connection Where Now.Subtract(Token.Value).TotalSeconds > _authTokenExpireAfterS
+					If Expired.Count Then
 						For Each ExpiredTkn In Expired.ToArray
 							Connection.Remove(ExpiredTkn.Key)
 						Next
-					End SyncLock
-				End If
-			Next
+					End If
+				Next
+			End SyncLock
 			SyncLock _connectionTokens
 				For Each Connection In (From c In _connectionTokens Where c.Value Is Nothing OrElse c.Value.Count = 0).ToArray
 					_connectionTokens.Remove(Connection.Key)
@@ -106,7 +106,7 @@ Public Class HttpRpc
 		Dim context As System.Net.HttpListenerContext
 		Try : context = Me._http.EndGetContext(asyncResult)
 		Catch ex2 As Exception
-			If Me._quitRequested Then Return Else Throw
+			If Me._quitRequested OrElse Not Me._http.IsListening Then Return Else Throw
 		End Try
 		Me._http.BeginGetContext(AddressOf OnContextReceived, Nothing)
 		Dim RemoteEndPoint As Net.IPEndPoint = context.Request.RemoteEndPoint
@@ -114,7 +114,11 @@ Public Class HttpRpc
 									 OrElse Me.AcceptedCallers.Any(Function(ip) ip.Equals(RemoteEndPoint.Address)) _
 									 OrElse _allowLocalHostConnect AndAlso (CommonUtils.LocalIPs(False, True).Any(Function(ip) ip.Equals(RemoteEndPoint.Address)) _
 																			OrElse RemoteEndPoint.Address.Equals(Net.IPAddress.Loopback))
-		If fromAllowed = False Then Return
+		If fromAllowed = False Then
+			context.Response.StatusCode = Net.HttpStatusCode.Forbidden
+			context.Response.Close()
+			Return
+		End If
 		Dim data As New IO.MemoryStream
 		If context.Request.HasEntityBody Then
 			Dim buffer() As Byte = CType(Array.CreateInstance(GetType(Byte), 4096), Byte())
@@ -182,22 +186,25 @@ Public Class HttpRpc
 
 		Dim objParaOut As New Dictionary(Of String, Object)
 		Dim frozen() As Object = Nothing
+		Dim utcOffset As Single
 
 		If request.AbsolutePath.Equals(_baseURL & "/connect", StringComparison.OrdinalIgnoreCase) Then
 			Dim AuthID As String = requestHeaders.Item("X-AuthID")
 			If String.IsNullOrEmpty(AuthID) Then
 				result = Net.HttpStatusCode.Unauthorized
+			ElseIf Not Single.TryParse(query.Item("utcOffset"), utcOffset) Then
+				result = Net.HttpStatusCode.BadRequest
 			Else
 				Dim accept As Boolean
 				Dim exception As Exception
-				OnConnectionRequest(Single.Parse(query.Item("utcOffset")),
+				OnConnectionRequest(utcOffset,
 									caller, AuthID,
 									accept, exception)
 				If accept Then
-					If Not _connectionTokens.ContainsKey(caller) OrElse Me._connectionTokens(caller) Is Nothing Then _
-						_connectionTokens(caller) = New Dictionary(Of String, DateTime)(StringComparer.OrdinalIgnoreCase)
 					Dim AuthToken As String = System.Guid.NewGuid.ToString
 					SyncLock _connectionTokens
+						If Not _connectionTokens.ContainsKey(caller) OrElse Me._connectionTokens(caller) Is Nothing Then _
+							_connectionTokens(caller) = New Dictionary(Of String, DateTime)(StringComparer.OrdinalIgnoreCase)
 						_connectionTokens(caller).Item(AuthToken) = Now
 					End SyncLock
 					responseHeaders.Add("X-AuthToken", AuthToken)
@@ -248,7 +255,8 @@ Public Class HttpRpc
 
 				Dim accept As Boolean
 				Dim exception As Exception = Nothing
-				OnDoActionRequest(Single.Parse(query.Item("utcOffset")),
+				If Not Single.TryParse(query.Item("utcOffset"), utcOffset) Then result = Net.HttpStatusCode.BadRequest : Return New ProcessRequestReturn(contentType, Nothing)
+				OnDoActionRequest(utcOffset,
 								  objectName, objParaOut,
 								  accept, exception)
 
@@ -278,7 +286,8 @@ Public Class HttpRpc
 				Dim accept As Boolean
 				Dim exception As Exception = Nothing
 				Dim returnObject As Object = Nothing
-				OnGetDataRequest(Single.Parse(query.Item("utcOffset")),
+				If Not Single.TryParse(query.Item("utcOffset"), utcOffset) Then result = Net.HttpStatusCode.BadRequest : Return New ProcessRequestReturn(contentType, Nothing)
+				OnGetDataRequest(utcOffset,
 								 objectName, objParaOut,
 								 accept, exception, returnObject)
 				If accept Then
@@ -309,7 +318,8 @@ Public Class HttpRpc
 			Dim valueToSet As Object
 			If frozen IsNot Nothing AndAlso frozen.Length > 1 Then valueToSet = frozen(1)
 			Dim success As Boolean
-			OnSetDataRequest(Single.Parse(query.Item("utcOffset")),
+			If Not Single.TryParse(query.Item("utcOffset"), utcOffset) Then result = Net.HttpStatusCode.BadRequest : Return New ProcessRequestReturn(contentType, Nothing)
+			OnSetDataRequest(utcOffset,
 							 objectName, objParaOut,
 							 valueToSet,
 							 success, exception)
@@ -446,7 +456,10 @@ Public Class HttpRpc
 	End Property
 	Public ReadOnly Property LastException As RpcException
 		Get
-			Return Me._exceptions.Item(0)
+			SyncLock _exceptions
+				If Me._exceptions.Count = 0 Then Return Nothing
+				Return Me._exceptions.Item(0)
+			End SyncLock
 		End Get
 	End Property
 	Public ReadOnly Property LastExceptions(ByVal count As Byte) As RpcException()
@@ -470,6 +483,7 @@ Public Class HttpRpc
 	Protected Overridable Sub Dispose(ByVal disposing As Boolean)
 		If Not Me.disposedValue Then
 			If disposing Then
+				Me._quitRequested = True
 				Me.[Stop]()
 				SyncLock Me.lockerCheckExpiredAuthTokensDelay
 					Monitor.Pulse(Me.lockerCheckExpiredAuthTokensDelay)
@@ -478,7 +492,6 @@ Public Class HttpRpc
 					Me._http.Abort()
 				Catch
 				End Try
-				Me._quitRequested = True
 			End If
 		End If
 		Me.disposedValue = True
