@@ -314,14 +314,20 @@ Namespace Ellerix.CommonClasses.Exchange
             ' (this is more or less wipes out any previous
             ' permissions altogether
             If Me.theseACEs.ContainsKey(UserDN) Then
-                Dim mid As Long = CType(Me.theseACEs(UserDN), ACEClass).MemberID
+                Dim old As ACEClass = CType(Me.theseACEs(UserDN), ACEClass)
+                Dim mid As Long = old.MemberID
                 ' The existing entry is replaced with a new object. Its member ID is kept and it
-                ' is marked not new and dirty, so SaveChanges sends a modify. The name, the type,
-                ' the entry ID payload and any Deleted flag are lost, so re-adding a deleted user
-                ' cancels the delete.
+                ' is marked dirty. An unsaved new named entry stays new with its entry ID payload,
+                ' so SaveChanges adds it; any other entry is marked not new, so SaveChanges sends
+                ' a modify, and its entry ID payload is lost. The name, the type and any Deleted
+                ' flag are lost, so re-adding a deleted user cancels the delete.
                 Me.theseACEs(UserDN) = New ACEClass(UserDN, Rights, Roles)
                 With CType(Me.theseACEs(UserDN), ACEClass)
-                    .NotNew()
+                    If old.IsNew AndAlso mid = -2 Then
+                        .SetEntryID(old.EntryID)
+                    Else
+                        .NotNew()
+                    End If
                     .Dirty = True
                     .SetMemberID(mid)
                 End With
@@ -455,9 +461,10 @@ Namespace Ellerix.CommonClasses.Exchange
                                     defaultNew = True
                                 Else
                                     ' Deleted is tested first, so a deleted entry is removed even
-                                    ' if it is also dirty or new.
+                                    ' if it is also dirty; an unsaved new entry is simply dropped.
                                     If aceItem.Deleted Then
                                         ' delete this entry
+                                        If aceItem.IsNew Then Continue For
                                         If aceItem.MemberID = 0 Then Continue For
                                         ' dont save collision when anon or def exists
                                         Dim row As New ROWENTRY(ROWENTRY.FLAGS.ROW_REMOVE, 1)
