@@ -41,11 +41,11 @@ Namespace Ellerix.CommonClasses.Exchange
         End Property
 
         Public Overloads Function Add(ByVal MailUser As MAPI33.IMailUser, ByVal sess As Session) As Integer
-            MyBase.Add(New RecipientEntry(MailUser, sess))
+            Return MyBase.Add(New RecipientEntry(MailUser, sess))
         End Function
 
         Public Overloads Function Add(ByVal DistList As IDistList, ByVal MapiSession As Session) As Integer
-            MyBase.Add(New DistListEntry(DistList, MapiSession))
+            Return MyBase.Add(New DistListEntry(DistList, MapiSession))
         End Function
     End Class
 
@@ -189,7 +189,7 @@ Namespace Ellerix.CommonClasses.Exchange
                         End If
                     End If
                 End If
-                Return _isMailbox.Value
+                Return _isMailbox.GetValueOrDefault()
             End Get
         End Property
 
@@ -210,7 +210,7 @@ Namespace Ellerix.CommonClasses.Exchange
                         End If
                     End If
                 End If
-                Return _isSecGroup.Value
+                Return _isSecGroup.GetValueOrDefault()
             End Get
         End Property
 
