@@ -18,7 +18,7 @@ Namespace Ellerix.CommonClasses.Exchange
 	Public Class AttachmentsClass
 		Implements IList
         Private _attachmentTable As DataTable
-        Private attachmentNums() As Int32
+        Private attachmentNums() As Int32 = New Int32() {}
 
 		Private thatMessage As MessagesClass.MessageClass
 
@@ -30,8 +30,8 @@ Namespace Ellerix.CommonClasses.Exchange
             Dim retVal As [Error]
             Dim thisAttachment As IMAPITable
             retVal = thatMessage.thisMessage.GetAttachmentTable(0, thisAttachment)
-            ' attachmentNums stays Nothing when the table cannot be opened; MoveNext allows for
-            ' that.
+            ' attachmentNums stays empty when the table cannot be opened; MoveNext also allows
+            ' for Nothing.
             If retVal = 0 AndAlso Not thisAttachment Is Nothing Then
                 Using thisAttachment
                     ' The attachment numbers are read once here, so later additions or deletions
@@ -146,7 +146,7 @@ Namespace Ellerix.CommonClasses.Exchange
                             Return thisAttachment
                         Catch mex As MapiException
                             ' MAPI_E_NOT_FOUND
-                            If Not _suppressNotFoundErrors AndAlso mex.ErrorCode = &H8004010FUI Then
+                            If Not (_suppressNotFoundErrors AndAlso mex.ErrorCode = &H8004010FUI) Then
                                 Throw
                             ElseIf MoveNext Then
                                 Continue Do
@@ -220,24 +220,27 @@ Namespace Ellerix.CommonClasses.Exchange
 			If TypeOf value Is AttachmentClass Then
 				Try
                     ' The number is read before disposing, because the attachment is closed
-                    ' afterwards. Any error here, including from the delete, is swallowed.
+                    ' afterwards. Any error here, including from the delete, is passed to the caller.
                     Dim i As Int32 = CType(value, AttachmentClass)(Int32Tags.PR_ATTACH_NUM, 0)
                     value.dispose()
 					RemoveAt(i)
-                Catch
+                Catch ex As Exception
+                    Throw
 				End Try
 			End If
 		End Sub
 
 		''' <summary>
 		''' index is an attachment number handed straight to DeleteAttach, not a position in this
-		''' list. Failures, whether thrown or returned, are not reported to the caller.
+		''' list. Failures, whether thrown or returned, are reported to the caller as exceptions.
 		''' </summary>
 		Public Sub RemoveAt(ByVal index As Int32) Implements IList.RemoveAt
 			Try
-				If thatMessage.thisMessage.DeleteAttach(CUInt(index), IntPtr.Zero, Nothing, 0) = 0 Then
+				If thatMessage.thisMessage.DeleteAttach(CUInt(index), IntPtr.Zero, Nothing, 0) <> 0 Then
+                    Throw New InvalidOperationException("DeleteAttach failed for attachment " & index.ToString())
                 End If
-            Catch
+            Catch ex As Exception
+                Throw
 			End Try
 		End Sub
 

@@ -472,10 +472,9 @@ Namespace Ellerix.CommonClasses.Exchange
                             thisMessage = New MessageClass(Me.thoseMessages.thatFolder, thoseMessages.MessageIDs(Position))
 
                         Catch ex As MapiException
-                            ' With suppression off, only NotFound is rethrown and other MAPI
-                            ' errors skip the entry. With suppression on, every MAPI error skips
-                            ' the entry.
-                            If _suppressNotFoundErrors = False AndAlso ex.ErrorCode = MAPI33.Error.NotFound Then
+                            ' Every MAPI error is rethrown, except NotFound with suppression on,
+                            ' which skips the entry.
+                            If Not (_suppressNotFoundErrors AndAlso ex.ErrorCode = MAPI33.Error.NotFound) Then
                                 Throw
                             End If
                             ' Skipping calls MoveNext from here, so Position moves past the bad
