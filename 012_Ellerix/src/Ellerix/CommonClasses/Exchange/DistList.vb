@@ -33,12 +33,15 @@ Namespace Ellerix.CommonClasses.Exchange
                 ReDim _members(intCount - 1)
 
                 Dim intCounter As Integer
+                Try
                 ' Only PR_ENTRYID is requested, so each row yields one binary entry ID.
                 For Each entry As MapiBinary In Utility.GetTableRows(objTable, sess, Utility.TagsArray(PR_ENTRYID))
                     _members(intCounter) = ENTRYID.Create(entry)
                     intCounter += 1
                 Next
+                Finally
                 objTable.Dispose()
+                End Try
             End If
             objRes = Nothing
         End Sub
@@ -83,9 +86,9 @@ Namespace Ellerix.CommonClasses.Exchange
                 Return _entryID
             End Get
             Set(value As String)
-                ' The dirty flag reflects only the most recent assignment, so setting back an
-                ' equal value clears a flag raised by an earlier change.
-                dirty = Not _entryID.Equals(value)
+                ' The dirty flag stays raised once any assignment changes a value, so setting back an
+                ' equal value does not clear a flag raised by an earlier change.
+                dirty = dirty Or Not _entryID.Equals(value)
                 _entryID = value
             End Set
         End Property
@@ -98,7 +101,7 @@ Namespace Ellerix.CommonClasses.Exchange
                 Return _modified
             End Get
             Set(value As Date)
-                dirty = Not _modified.Equals(value)
+                dirty = dirty Or Not _modified.Equals(value)
                 _modified = value
                 ' Dirty is decided from the unclamped value, before this floor is applied.
                 If _modified < #1/1/1601# Then _modified = #1/1/1601#
@@ -116,7 +119,7 @@ Namespace Ellerix.CommonClasses.Exchange
             Set(value As String)
                 ' A change of letter case alone does not mark the item dirty, but the new value is
                 ' still stored.
-                dirty = Not _subject.Equals(value, StringComparison.OrdinalIgnoreCase)
+                dirty = dirty Or Not _subject.Equals(value, StringComparison.OrdinalIgnoreCase)
                 _subject = value
             End Set
         End Property
