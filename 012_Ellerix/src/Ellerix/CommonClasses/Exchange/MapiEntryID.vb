@@ -44,11 +44,13 @@ Public Class MapiEntryID
             Me.ProviderGuid = New Guid(guidBytes)
             Me.Version = value(20)
             Me.Flag = value(21)
-            ' With exactly 22 bytes, AdditionalData keeps whatever value it had before. With 30
+            ' With exactly 22 bytes, AdditionalData is cleared to Nothing. With 30
             ' bytes, it becomes the last 8 bytes.
             If value.Length > 22 Then
                 ReDim Me.AdditionalData(value.Length - 22 - 1)
                 Buffer.BlockCopy(value, 22, Me.AdditionalData, 0, value.Length - 22)
+            Else
+                Me.AdditionalData = Nothing
             End If
         End Set
 
@@ -66,9 +68,8 @@ Public Class MapiEntryID
         If value.Length Mod 2 <> 0 Then
             Throw New Exception("Cannot cast string '" & value & "' to EntryID.  Length must be divisible by 2.  Length of string is: " & value.Length)
         End If
-        ' The pattern passes if any hex digit appears anywhere. A pair with other characters still
-        ' makes Byte.Parse throw FormatException. An empty string fails here.
-        If Not System.Text.RegularExpressions.Regex.IsMatch(value, "[0-9a-f]+", Text.RegularExpressions.RegexOptions.IgnoreCase) Then
+        ' The pattern passes only if every character is a hex digit. An empty string fails here.
+        If Not System.Text.RegularExpressions.Regex.IsMatch(value, "^[0-9a-f]+\z", Text.RegularExpressions.RegexOptions.IgnoreCase) Then
             Throw New Exception("Cannot cast string '" & value & "' to EntryID.  Characters exist outside of hexidecimal range.")
         End If
         Dim v As New List(Of Byte)
@@ -98,15 +99,15 @@ Public Class MapiEntryID
                 End If
             End If
         Next
-        ' &H38 is the first byte of mondom as ToByteArray lays it out. Only the first &H38 with
-        ' more than 16 bytes after it is compared; a mismatch there returns a plain MapiEntryID
-        ' without searching further.
+        ' &H38 is the first byte of mondom as ToByteArray lays it out. Each &H38 with
+        ' more than 16 bytes after it is compared; a mismatch there moves on to the next
+        ' &H38.
         Dim mondom As Byte() = New Guid("10BBA138-E505-1A10-A1BB-08002B2A56C2").ToByteArray()
         For i As Integer = 0 To value.Length - 1
             If value(i) = &H38 AndAlso i + 16 < value.Length Then
                 For j As Integer = 0 To 15
                     If value(i + j) <> mondom(j) Then
-                        Return New MapiEntryID(value)
+                        Exit For
                     End If
                     If j = 15 Then
                         Return New MailboxEntryID(value)
