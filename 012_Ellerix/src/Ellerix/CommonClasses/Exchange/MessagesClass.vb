@@ -302,7 +302,7 @@ Namespace Ellerix.CommonClasses.Exchange
             Else
                 Me.thatFolder.thisFolder.CreateMessage(Nothing, __MAPI33__INTERNALS__.MAPIFolder.FLAGS.Associated, theMessage)
             End If
-            thatFolder.thisFolder.SaveChanges()
+            theMessage.SaveChanges(__MAPI33__INTERNALS__.MAPIProp.FLAGS.Commit Or __MAPI33__INTERNALS__.MAPIProp.FLAGS.ForceSave)
             Dim NewIDEntry As MAPI33.MapiTypes.Value
             If Utility.Success(MAPI33.Helpers.Property.Get(theMessage, MAPI33.Tags.PR_ENTRYID, NewIDEntry)) Then
                 theMessage.Dispose()
@@ -585,9 +585,10 @@ Namespace Ellerix.CommonClasses.Exchange
 
                         Using writeStream As MapiStream = MyBase.PropStream(Tags.PR_HTML)
                             Dim IO_BinaryWriter As New IO.BinaryWriter(writeStream)
-                            IO_BinaryWriter.Write(System.Text.Encoding.Default.GetBytes(value))
+                            IO_BinaryWriter.Write(System.Text.Encoding.UTF8.GetBytes(value))
                         End Using
                     End If
+                    _htmlBody = value
                 End Set
             End Property 'HTMLBody    
 
@@ -775,7 +776,7 @@ Namespace Ellerix.CommonClasses.Exchange
             ''' <summary>
             ''' Writes the message to an MSG file and returns a FileInfo for the name actually
             ''' written, which can differ from Filename after characters are replaced. Write
-            ''' failures are swallowed, so check Exists on the result.
+            ''' failures are rethrown after any existing file has been restored.
             ''' </summary>
             Public Function SaveAsMSG(ByVal Filename As String, Optional ByVal OverwriteExisting As Boolean = True) As FileInfo
 
@@ -821,10 +822,11 @@ Namespace Ellerix.CommonClasses.Exchange
                     End If
                 Catch ex As Exception
                     ' On failure, the moved-aside file goes back to its original name and the
-                    ' exception is not rethrown.
+                    ' exception is rethrown.
                     If TempName <> String.Empty Then
                         File.Move(Path.Combine(Path.GetDirectoryName(Filename), TempName), Filename)
                     End If
+                    Throw
                 End Try
                 Return New FileInfo(FileNameSB.ToString)
 
@@ -840,6 +842,7 @@ Namespace Ellerix.CommonClasses.Exchange
                 Dim StorageSessionResult As New MapiResult(MAPI33.EDK.STORAGE.OpenIMsgSession(iStorageSession))
 
                 If StorageSessionResult.Success Then
+                    Try
                     Using Storage As MAPI33.IStorage = MAPI33.IStorage.FromIntPtr(StoragePointer)
 
                         Dim msgOnIStorageResult As MapiResult
@@ -940,8 +943,9 @@ Namespace Ellerix.CommonClasses.Exchange
                         End If
 
                     End Using
-
-                    MAPI33.EDK.STORAGE.CloseIMsgSession(iStorageSession)
+                    Finally
+                        MAPI33.EDK.STORAGE.CloseIMsgSession(iStorageSession)
+                    End Try
                 Else
                     Throw StorageSessionResult.ResultException
                 End If
@@ -962,7 +966,7 @@ Namespace Ellerix.CommonClasses.Exchange
                 ' overwrite it.
                 If Me.SaveAsMSG(TempFile.FullName, True).Exists Then
                     Try
-                        Using ImportedMessage As MessagesClass.MessageClass = TargetFolder.AddMessageFromMSG(TempFile.FullName, False)
+                        Using ImportedMessage As MessagesClass.MessageClass = TargetFolder.AddMessageFromMSG(TempFile.FullName, CopyAsAssociatedMessage)
 
                             Dim propertiesToCopy As New List(Of MAPI33.MapiTypes.Value)
                             For Each currentProperty As MAPI33.Tags In CopiedMessagePropertiesToReturn
@@ -1069,7 +1073,7 @@ Namespace Ellerix.CommonClasses.Exchange
                                     stgMedium.Flush()
 
                                     Using iSS As MAPI33.IStorage = MAPI33.IStorage.FromIntPtr(iStorage)
-                                        Using NewMessage As MessagesClass.MessageClass = TargetFolder.AddMessageFromMSG(iSS, False)
+                                        Using NewMessage As MessagesClass.MessageClass = TargetFolder.AddMessageFromMSG(iSS, CopyAsAssociatedMessage)
 
                                             If NewMessage Is Nothing Then
 
@@ -1102,16 +1106,15 @@ Namespace Ellerix.CommonClasses.Exchange
                         End If
                     Finally
                         Dim releaseCount As Integer = 0
-                        Do While System.Runtime.InteropServices.Marshal.Release(iStorage) > 0
-                        Loop
-                        releaseCount = System.Runtime.InteropServices.Marshal.ReleaseComObject(stgPrefixStgDocFile)
-                        releaseCount = System.Runtime.InteropServices.Marshal.ReleaseComObject(stgMedium)
+                        If iStorage <> IntPtr.Zero Then System.Runtime.InteropServices.Marshal.Release(iStorage)
+                        If stgPrefixStgDocFile IsNot Nothing Then releaseCount = System.Runtime.InteropServices.Marshal.ReleaseComObject(stgPrefixStgDocFile)
+                        If stgMedium IsNot Nothing Then releaseCount = System.Runtime.InteropServices.Marshal.ReleaseComObject(stgMedium)
                         stgPrefixStgDocFile = Nothing
                         stgMedium = Nothing
                     End Try
 
                 Catch ex As Exception
-                    Stop
+                    SetLastException(ex)
                 End Try
             End Function
 
@@ -1951,7 +1954,7 @@ Namespace Ellerix.CommonClasses.Exchange
                             End If
 
                             resultCode = thatFolder.thisFolder.CopyMessages(New MAPI33.ENTRYID() {Me._messageID}, Nothing _
-                                                    , TargetFolder.IUknown, thatFolder.thatStore.thatSession.WindowHandle, Nothing, 0)
+                                                    , TargetFolder.IUknown, thatFolder.thatStore.thatSession.WindowHandle, Nothing, CopyFlags)
 
                             If resultCode = 0 Then
 
@@ -2063,12 +2066,27 @@ Namespace Ellerix.CommonClasses.Exchange
             ''' </summary>
             Public Sub ReOpen()
 
+                ' A store or folder owned by this object is released and then opened again, since
+                ' the message is reopened through them.
+                Dim ownedSession As Session = Nothing
+                Dim ownedStoreID As MAPI33.ENTRYID = Nothing
+                If thatStoreNeedsDisposing Then
+                    ownedSession = thatStore.Session
+                    ownedStoreID = MAPI33.ENTRYID.Create(Me.[Property](BinaryTags.PR_STORE_ENTRYID))
+                End If
                 If thatFolderNeedsDisposing Then thatFolder.Dispose()
                 If thatStoreNeedsDisposing Then thatStore.Dispose()
                 If Me.thisMessage IsNot Nothing Then Me.thisMessage.Dispose()
                 If Me._IUnknown IsNot Nothing Then Me._IUnknown.Dispose()
                 If IsIStorageBacked Then MAPI33.EDK.STORAGE.CloseIMsgSession(iStorageSession)
                 If disposeIStorageWithMessage AndAlso Me.iStg IsNot Nothing Then Me.iStg.Dispose()
+                If thatStoreNeedsDisposing Then
+                    thatStore = New StoresClass.StoreClass(ownedSession, ownedStoreID, "", "" _
+                                                           , __MAPI33__INTERNALS__.MAPISession.FLAGS.NoMail _
+                                                           Or __MAPI33__INTERNALS__.MAPISession.FLAGS.BestAccess _
+                                                           Or __MAPI33__INTERNALS__.MAPISession.FLAGS.NoDialog, "")
+                End If
+                If thatFolderNeedsDisposing Then thatFolder = New FolderClass(thatStore, parentFolderEntryID, False)
 
                 Dim objType As MAPI33.MAPI.TYPE
                 Dim tmSession As Session.MapiCallResultsTracker = Nothing
