@@ -278,11 +278,11 @@ Public NotInheritable Class NTSecurityDescriptor
                 If DirectCast(_securityDescriptor.DiscretionaryAcl.Item(i), CommonAce).SecurityIdentifier.Value = SID.Value Then _securityDescriptor.DiscretionaryAcl.RemoveAce(i)
             Next
             Dim newACEs(3) As CommonAce
-            ' Item ACEs (ObjectInherit, InheritOnly) and folder ACEs (ContainerInherit) both take
-            ' Rights here. Each allow is paired with a deny holding the rest of its right set, so
-            ' rights not granted are denied explicitly.
-            newACEs(0) = New CommonAce(AceFlags.ObjectInherit Or AceFlags.InheritOnly, AceQualifier.AccessAllowed, Rights, SID, False, Nothing)
-            newACEs(1) = New CommonAce(AceFlags.ObjectInherit Or AceFlags.InheritOnly, AceQualifier.AccessDenied, InvertMask(Rights, False), SID, False, Nothing)
+            ' Item ACEs (ObjectInherit, InheritOnly) take Rights without the folder-only Owner and
+            ' Contact bits; folder ACEs (ContainerInherit) take Rights. Each allow is paired with a
+            ' deny holding the rest of its right set, so rights not granted are denied explicitly.
+            newACEs(0) = New CommonAce(AceFlags.ObjectInherit Or AceFlags.InheritOnly, AceQualifier.AccessAllowed, Rights And Not (Ex2KRights.Owner Or Ex2KRights.Contact), SID, False, Nothing)
+            newACEs(1) = New CommonAce(AceFlags.ObjectInherit Or AceFlags.InheritOnly, AceQualifier.AccessDenied, InvertMask(Rights And Not (Ex2KRights.Owner Or Ex2KRights.Contact), False), SID, False, Nothing)
             newACEs(2) = New CommonAce(AceFlags.ContainerInherit, AceQualifier.AccessAllowed, Rights, SID, False, Nothing)
             newACEs(3) = New CommonAce(AceFlags.ContainerInherit, AceQualifier.AccessDenied, InvertMask(Rights, True), SID, False, Nothing)
             For Each TempAce As CommonAce In newACEs
@@ -381,6 +381,7 @@ Public NotInheritable Class NTSecurityDescriptor
                 For i = 0 To _securityDescriptor.DiscretionaryAcl.Count - 1
                     If DirectCast(_securityDescriptor.DiscretionaryAcl(i), CommonAce).SecurityIdentifier.Equals(AceToAdd.SecurityIdentifier) AndAlso (DirectCast(_securityDescriptor.DiscretionaryAcl(i), CommonAce).AceType = AceToAdd.AceType) AndAlso (DirectCast(_securityDescriptor.DiscretionaryAcl(i), CommonAce).AceFlags = AceToAdd.AceFlags) Then
                         Dim tempAce As CommonAce = DirectCast(_securityDescriptor.DiscretionaryAcl(i), CommonAce)
+                        AceWithSameAccessAndFlags = True
                         If AceToAdd.AccessMask = 0 Then
                             ' Descending order again, so removals do not shift the indexes still
                             ' pending.
@@ -418,7 +419,7 @@ Public NotInheritable Class NTSecurityDescriptor
         ''' Rebuilds the list in a fixed order and hands a new RawAcl back through the ByRef
         ''' argument. Output order: user item pairs, user folder pairs, anonymous entries, group
         ''' folder allows then denies, Everyone folder entries, group item allows then denies,
-        ''' Everyone item entries, then inherited ACEs when RestoreInheritedACEs is True.
+        ''' Everyone item entries, other explicit entries, then inherited ACEs when RestoreInheritedACEs is True.
         ''' </summary>
         Private Sub OrderAces(ByRef ACL As RawAcl, Optional ByVal RestoreInheritedACEs As Boolean = True)
             Dim isUserMap As New Dictionary(Of String, CommonAce())
@@ -433,6 +434,7 @@ Public NotInheritable Class NTSecurityDescriptor
             Dim ownerDenySelfAceInheritOnly As CommonAce = Nothing
 
             Dim InheritedAces As New List(Of CommonAce)
+            Dim OtherAces As New List(Of CommonAce)
             Dim newAcl As RawAcl
             ' Every entry must be a CommonAce; any other ACE kind fails the conversion of the loop
             ' variable.
@@ -446,12 +448,14 @@ Public NotInheritable Class NTSecurityDescriptor
                         If TempAce.AceQualifier = AceQualifier.AccessAllowed Then
                             ' The item test comes first, so an ACE carrying ObjectInherit,
                             ' InheritOnly and ContainerInherit lands in the item slot. An ACE
-                            ' matching neither pattern is not kept.
+                            ' matching neither pattern is appended after the sorted entries.
                             If (TempAce.AceFlags And (AceFlags.ObjectInherit Or AceFlags.InheritOnly)) = (AceFlags.ObjectInherit Or AceFlags.InheritOnly) Then
                                 userSelfAceInheritOnly = TempAce
                             Else
                                 If (TempAce.AceFlags And AceFlags.ContainerInherit) = AceFlags.ContainerInherit Then
                                     userSelfAce = TempAce
+                                Else
+                                    OtherAces.Add(TempAce)
                                 End If
                             End If
                         ElseIf TempAce.AceQualifier = AceQualifier.AccessDenied Then
@@ -460,6 +464,8 @@ Public NotInheritable Class NTSecurityDescriptor
                             Else
                                 If (TempAce.AceFlags And AceFlags.ContainerInherit) = AceFlags.ContainerInherit Then
                                     userDenySelfAce = TempAce
+                                Else
+                                    OtherAces.Add(TempAce)
                                 End If
                             End If
 
@@ -471,6 +477,8 @@ Public NotInheritable Class NTSecurityDescriptor
                             Else
                                 If (TempAce.AceFlags And AceFlags.ContainerInherit) = AceFlags.ContainerInherit Then
                                     ownerSelfAce = TempAce
+                                Else
+                                    OtherAces.Add(TempAce)
                                 End If
                             End If
                         ElseIf TempAce.AceQualifier = AceQualifier.AccessDenied Then
@@ -479,6 +487,8 @@ Public NotInheritable Class NTSecurityDescriptor
                             Else
                                 If (TempAce.AceFlags And AceFlags.ContainerInherit) = AceFlags.ContainerInherit Then
                                     ownerDenySelfAce = TempAce
+                                Else
+                                    OtherAces.Add(TempAce)
                                 End If
                             End If
 
@@ -500,9 +510,9 @@ Public NotInheritable Class NTSecurityDescriptor
                             Domain.Capacity = (DLen + 2)
                             ReferencedDomain.Capacity = (RDlen + 2)
                             If LookupAccountSid("", securityIDArray, Domain, DLen, ReferencedDomain, RDlen, accType) Then
-                                ' Only accounts resolved as User or Group go into the new list.
+                                ' Only accounts resolved as User or Group are sorted into slots.
                                 ' Any other account kind, and any SID this machine cannot resolve,
-                                ' is left out and so disappears from the rebuilt DACL.
+                                ' is kept after the sorted entries.
                                 Select Case accType
                                     Case AccountType.User
                                         ' Slot layout per SID: 0 item allow (ObjectInherit with
@@ -516,6 +526,8 @@ Public NotInheritable Class NTSecurityDescriptor
                                             Else
                                                 If (TempAce.AceFlags And AceFlags.ContainerInherit) = AceFlags.ContainerInherit Then
                                                     isUserMap(TempAce.SecurityIdentifier.Value)(2) = TempAce
+                                                Else
+                                                    OtherAces.Add(TempAce)
                                                 End If
                                             End If
                                         ElseIf TempAce.AceQualifier = AceQualifier.AccessDenied Then
@@ -524,6 +536,8 @@ Public NotInheritable Class NTSecurityDescriptor
                                             Else
                                                 If (TempAce.AceFlags And AceFlags.ContainerInherit) = AceFlags.ContainerInherit Then
                                                     isUserMap(TempAce.SecurityIdentifier.Value)(3) = TempAce
+                                                Else
+                                                    OtherAces.Add(TempAce)
                                                 End If
                                             End If
                                         End If
@@ -535,6 +549,8 @@ Public NotInheritable Class NTSecurityDescriptor
                                             Else
                                                 If (TempAce.AceFlags And AceFlags.ContainerInherit) = AceFlags.ContainerInherit Then
                                                     isGroupMap(TempAce.SecurityIdentifier.Value)(2) = TempAce
+                                                Else
+                                                    OtherAces.Add(TempAce)
                                                 End If
                                             End If
                                         ElseIf TempAce.AceQualifier = AceQualifier.AccessDenied Then
@@ -543,12 +559,19 @@ Public NotInheritable Class NTSecurityDescriptor
                                             Else
                                                 If (TempAce.AceFlags And AceFlags.ContainerInherit) = AceFlags.ContainerInherit Then
                                                     isGroupMap(TempAce.SecurityIdentifier.Value)(3) = TempAce
+                                                Else
+                                                    OtherAces.Add(TempAce)
                                                 End If
                                             End If
                                         End If
+                                    Case Else
+                                        OtherAces.Add(TempAce)
                                 End Select
+                            Else
+                                OtherAces.Add(TempAce)
                             End If
                         Catch ex As Exception
+                            OtherAces.Add(TempAce)
                         End Try
                     End If
                 End If
@@ -590,6 +613,9 @@ Public NotInheritable Class NTSecurityDescriptor
 
             If Not (ownerSelfAceInheritOnly Is Nothing) Then newAcl.InsertAce(newAcl.Count, ownerSelfAceInheritOnly)
             If Not ownerDenySelfAceInheritOnly Is Nothing Then newAcl.InsertAce(newAcl.Count, ownerDenySelfAceInheritOnly)
+            For Each otherAce As CommonAce In OtherAces
+                newAcl.InsertAce(newAcl.Count, otherAce)
+            Next
             ' False drops every inherited ACE in the list, not only those of the principal being
             ' edited.
             If RestoreInheritedACEs Then
