@@ -837,11 +837,12 @@ Namespace Ellerix.CommonClasses.Exchange
                             reloffset += vb.Value(c).Length
                         End If
                     Next
-                    ' The SetProps result is only recorded. This branch goes on to refresh and
-                    ' return True whatever it is.
+                    ' The SetProps result is recorded, and a nonzero result is raised like a
+                    ' failed call.
                     Dim lRes As HResult = iProp.SetProps(1, ibuff, Nothing)
                     If Not thatSession Is Nothing Then thatSession.CallResultsTracker.AddResult(lRes.MapiError)
                     MAPIFreeBuffer(ibuff)
+                    If Not lRes.Success Then Throw New MapiException("Exception with property: " & vb.PropTag.ToString & "[" & vb.PropTag.ToString("X") & "]", lRes.MapiError)
                 Else
                     Dim sptr12() As MAPI33.SPropProblem
                     Dim res As MAPI33.Error = thatObject.SetProps(New MAPI33.MapiTypes.Value() {value}, sptr12)
@@ -940,8 +941,8 @@ Namespace Ellerix.CommonClasses.Exchange
         ''' </summary>
         Function RemoveAllProperties(Optional ByVal SaveChanges As Boolean = False) As Boolean
             Dim lppProblems() As MAPI33.SPropProblem
-            thatObject.DeleteProps(PropTags, lppProblems)
-            For Each prop In lppProblems
+            Dim res As MAPI33.Error = thatObject.DeleteProps(PropTags, lppProblems)
+            For Each prop In If(lppProblems, New MAPI33.SPropProblem() {})
                 Select Case prop.Tag
                     Case CType(&HE02001E, MAPI33.Tags), CType(&HE02001F, MAPI33.Tags), CType(&HE03001E, MAPI33.Tags), CType(&HE03001F, MAPI33.Tags), CType(&HE04001E, MAPI33.Tags), CType(&HE04001F, MAPI33.Tags), CType(&H6644001E, MAPI33.Tags), CType(&H6644001F, MAPI33.Tags), CType(&H6656001E, MAPI33.Tags), CType(&H6656001F, MAPI33.Tags)
                     Case CType(&HE080003, MAPI33.Tags), CType(&HE080014, MAPI33.Tags), CType(&HE170003, MAPI33.Tags), CType(&HFF40003, MAPI33.Tags), CType(&HFF70003, MAPI33.Tags), CType(&HFFE0003, MAPI33.Tags), CType(&H340D0003, MAPI33.Tags), CType(&H66390003, MAPI33.Tags), CType(&H664B0014, MAPI33.Tags), CType(&H664C0102, MAPI33.Tags), CType(&H67480014, MAPI33.Tags), CType(&H674A0014, MAPI33.Tags)
@@ -972,8 +973,9 @@ Namespace Ellerix.CommonClasses.Exchange
                 End Select
             Next
             If SaveChanges Then
-                Me.SaveChanges()
+                Return Me.SaveChanges() AndAlso res = 0
             End If
+            Return res = 0
         End Function
         ''' <summary>
         ''' Any exception from the delete gives False.
@@ -1517,7 +1519,7 @@ Namespace Ellerix.CommonClasses.Exchange
             End Get
             Set(ByVal value As PropertyClass)
                 Dim p As MAPI33.MapiTypes.Value
-                p = MAPI33.MapiTypes.Value.Create(New MAPINAMEIDInt(NamedPropSetGuid, NamedPropID), value)
+                p = MAPI33.MapiTypes.Value.Create(New MAPINAMEIDInt(NamedPropSetGuid, NamedPropID), value.Value)
                 Me.AddProperty(p)
                 Me.SaveChanges()
             End Set
@@ -1535,7 +1537,7 @@ Namespace Ellerix.CommonClasses.Exchange
             End Get
             Set(ByVal value As PropertyClass)
                 Dim p As MAPI33.MapiTypes.Value
-                p = MAPI33.MapiTypes.Value.Create(New MAPINAMEIDString(NamedPropSetGuid, NamedPropID), value)
+                p = MAPI33.MapiTypes.Value.Create(New MAPINAMEIDString(NamedPropSetGuid, NamedPropID), value.Value)
                 Me.AddProperty(p)
                 Me.SaveChanges()
             End Set
@@ -1565,7 +1567,7 @@ Namespace Ellerix.CommonClasses.Exchange
                     With [Property](CType(IntegerProp, Tags))
                         If .IsMultiValued Then
                             .Value(MultiValuedIndex) = value
-                            Me.AddProperty(CType(IntegerProp, Tags), .Value)
+                            Me.AddProperty(.Value, CType(IntegerProp, MAPI33.Tags))
                         Else
                             Me.AddProperty(value, CType(IntegerProp, MAPI33.Tags))
                         End If
@@ -1600,7 +1602,7 @@ Namespace Ellerix.CommonClasses.Exchange
                     With [Property](CType(LongProp, Tags))
                         If .IsMultiValued Then
                             .Value(MultiValuedIndex) = value
-                            Me.AddProperty(CType(LongProp, Tags), .Value)
+                            Me.AddProperty(.Value, CType(LongProp, MAPI33.Tags))
                         Else
                             Me.AddProperty(value, CType(LongProp, MAPI33.Tags))
                         End If
@@ -1634,7 +1636,7 @@ Namespace Ellerix.CommonClasses.Exchange
                     With [Property](CType(DateProp, Tags))
                         If .IsMultiValued Then
                             .Value(MultiValuedIndex) = value
-                            Me.AddProperty(CType(DateProp, Tags), .Value)
+                            Me.AddProperty(.Value, CType(DateProp, MAPI33.Tags))
                         Else
                             Me.AddProperty(value, CType(DateProp, MAPI33.Tags))
                         End If
@@ -1669,7 +1671,7 @@ Namespace Ellerix.CommonClasses.Exchange
                     With [Property](CType(BooleanProp, Tags))
                         If .IsMultiValued Then
                             .Value(MultiValuedIndex) = value
-                            Me.AddProperty(CType(BooleanProp, Tags), .Value)
+                            Me.AddProperty(.Value, CType(BooleanProp, MAPI33.Tags))
                         Else
                             Me.AddProperty(value, CType(BooleanProp, MAPI33.Tags))
                         End If
@@ -1842,7 +1844,7 @@ Namespace Ellerix.CommonClasses.Exchange
                     With [Property](CType(BinaryProp, Tags))
                         If .IsMultiValued Then
                             .Value(MultiValuedIndex) = value
-                            Me.AddProperty(CType(BinaryProp, Tags), .Value)
+                            Me.AddProperty(.Value, CType(BinaryProp, MAPI33.Tags))
                         Else
                             Me.AddProperty(value, CType(BinaryProp, MAPI33.Tags))
                         End If
