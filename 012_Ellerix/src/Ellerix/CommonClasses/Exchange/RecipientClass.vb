@@ -46,7 +46,7 @@ Namespace Ellerix.CommonClasses.Exchange
                     Catch ex As Exception
                         Throw New RecipientException("Could not create the recipient.  MAPI has returned an invalid Row Index.", ex)
                     End Try
-                    Dim nameID As MAPINAMEID
+                    Dim nameID As MAPINAMEID = Nothing
                     ' Every column name must parse as hex. This parse sits outside any Try, so a
                     ' non-hex name makes the constructor throw.
                     If namedPropsTable.ContainsKey(UInteger.Parse(col.ColumnName, System.Globalization.NumberStyles.HexNumber)) Then nameID = namedPropsTable(UInteger.Parse(col.ColumnName, System.Globalization.NumberStyles.HexNumber))
@@ -134,6 +134,7 @@ Namespace Ellerix.CommonClasses.Exchange
                     If Me.namedPropsTable.ContainsKey(Tag) Then nameID = Me.namedPropsTable(Tag)
                     Me.recipProps.Add(Tag, New PropertiesClass.PropertyClass(MapiTypes.Value.Create(Tag, Value), nameID))
                 End If
+                Return True
             End Function
 
             ''' <summary>
@@ -247,7 +248,7 @@ Namespace Ellerix.CommonClasses.Exchange
         End Sub
         ''' <summary>
         ''' Exceptions are stored on the message through SetLastException and not rethrown. In that
-        ''' case thistbl stays Nothing when it reaches RefreshFromTable.
+        ''' case thistbl stays Nothing and the snapshot is left as it was.
         ''' </summary>
         Public Sub Refresh()
             Dim temptbl As IMAPITable
@@ -262,7 +263,7 @@ Namespace Ellerix.CommonClasses.Exchange
             Catch ex As Exception
                 Me.thatMessage.SetLastException(ex)
             End Try
-            RefreshFromTable(thistbl)
+            If thistbl IsNot Nothing Then RefreshFromTable(thistbl)
         End Sub
         ''' <summary>
         ''' Flag 4 is MODRECIP_MODIFY, and every recipient is written back. A successful write
@@ -285,7 +286,11 @@ Namespace Ellerix.CommonClasses.Exchange
         ''' Only RecipientClass values are passed on; anything else is ignored.
         ''' </summary>
         Public Function Add(ByVal value As Object) As Integer Implements System.Collections.IList.Add
-            If TypeOf value Is RecipientClass Then Add(DirectCast(value, RecipientClass))
+            If TypeOf value Is RecipientClass Then
+                Dim added As RecipientClass = Add(DirectCast(value, RecipientClass).EntryID)
+                If added IsNot Nothing Then Return System.Array.IndexOf(theseRecipients, added)
+            End If
+            Return -1
         End Function
 
         ''' <summary>
@@ -382,7 +387,7 @@ Namespace Ellerix.CommonClasses.Exchange
                     ' The row is addressed by the PR_ROWID read when the snapshot was loaded.
                     _to_remove.PropVals(0) = Value.Create(Tags.PR_ROWID, MyRecipient.Index)
                     Dim mmm As MAPI33.Error = thatMessage.thisMessage.ModifyRecipients(8, New ADRENTRY() {_to_remove})
-                    Return True
+                    Return mmm = MAPI33.Error.Success
                 End If
             Next
         End Function
