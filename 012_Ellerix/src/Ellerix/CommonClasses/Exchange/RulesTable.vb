@@ -152,16 +152,15 @@ Public Class RulesTable
             ' Keys are copied into a list first, because the loop removes entries from the
             ' history. Entries whose old id is no longer in this table are dropped.
             For Each ExistingRuleIDInHistoryTable As Long In New List(Of Long)(objHistoryTable.Keys)
-                If Me.Select(Tags.PR_RULE_ID.ToString("X") & " = " & ExistingRuleIDInHistoryTable).Length = 0 Then
+                If Not Me.ContainsRuleID(ExistingRuleIDInHistoryTable) Then
                     'this rule has been deleted!
                     objHistoryTable.Remove(ExistingRuleIDInHistoryTable)
                 End If
             Next
             Dim arrKeysToRemove As New List(Of Long)
             For Each RuleInfo As KeyValuePair(Of Long, Long) In objHistoryTable
-                ' Entries whose new id is gone from the folder are dropped, using the same
-                ' provider filter this table was loaded with.
-                If targetFolder.Rules(_useRegexForRuleTypes, _onlyRulesOfType).Select(Tags.PR_RULE_ID.ToString("X") & " = " & RuleInfo.Value).Length = 0 Then
+                ' Entries whose new id is gone from the folder are dropped.
+                If Not targetFolder.Rules(_useRegexForRuleTypes, _onlyRulesOfType).ContainsRuleID(RuleInfo.Value) Then
                     arrKeysToRemove.Add(RuleInfo.Key)
                 End If
             Next
@@ -381,12 +380,15 @@ Public Class RulesTable
                                         End If
                                     Catch ex As Exception
                                     End Try
+                                Else
+                                    arrProblems.Add(New SaveRuleException("Could not save the rule, " & r.PR_RULE_NAME & ", using ModifyTable - HRESULT=[0x" & CInt(lngHResult).ToString("X8") & "]; " & lngHResult.ToString))
                                 End If
                             Else
-                                ' SaveType is chosen here: rows from NewRule are added, ids still
-                                ' in the folder are modified, and ids reached through the history
-                                ' are modified under the mapped id.
-                                If r.IsNew Then
+                                ' SaveType is chosen here: rows from NewRule, and every rule that
+                                ' follows a replacing reconcile, are added; ids still in the folder
+                                ' are modified, and ids reached through the history are modified
+                                ' under the mapped id.
+                                If r.IsNew OrElse (Rules.ReplaceExistingRulesOnSave AndAlso r.SaveType <> RowEntry.FLAGS.ROW_REMOVE) Then
                                     r.SaveType = 1 'ROW_ADD
                                 ElseIf objOriginalRules.ContainsRuleID(r.PR_RULE_ID) Then
                                     ' Only a SaveType of 0 (not yet decided) is replaced, so a
@@ -449,6 +451,10 @@ Public Class RulesTable
                                                             r.UpdateSequenceNumberOnModify = True
                                                             lngHResult = objRules.ModifyTable(0, r)
                                                             r.UpdateSequenceNumberOnModify = prevValue
+                                                            If lngHResult <> MAPI33.Error.SUCCESS Then
+                                                                arrProblemRules.RemoveAt(arrProblemRules.Count - 1)
+                                                                arrProblems.Add(New SaveRuleException("Could not set the sequence of the rule, " & r.PR_RULE_NAME & ", using ModifyTable - HRESULT=[0x" & CInt(lngHResult).ToString("X8") & "]; " & lngHResult.ToString))
+                                                            End If
                                                             Exit For
                                                         End If
                                                     Next
@@ -484,9 +490,11 @@ Public Class RulesTable
                     End If
                 End Using
             End Using
+        Else
+            Problems = New SaveRuleException() {New SaveRuleException("Could not open the rules table - HRESULT=[0x" & CInt(lngHResult).ToString("X8") & "]; " & lngHResult.ToString)}
         End If
         ' The folder is saved even when the rules table could not be opened. In that case Problems
-        ' is left as passed in.
+        ' holds the single open failure.
         TargetFolder.SaveChanges()
         SuccessfulRules = arrProblemRules.ToArray
     End Sub
@@ -598,6 +606,7 @@ Public Class RulesTable
             _row = row
             ' The "IsNew:" row error is the marker NewRule puts on rows it creates.
             _isNew = (_row.RowError = "IsNew:")
+            If _row.RowError = "DELETED:" Then SaveType = RowEntry.FLAGS.ROW_REMOVE
         End Sub
         Public ReadOnly Property IsNew() As Boolean
             Get
@@ -674,6 +683,7 @@ Public Class RulesTable
         Public Function DeleteRule() As Boolean
             'no return...
             _row.RowError = "DELETED:"
+            SaveType = RowEntry.FLAGS.ROW_REMOVE
         End Function
         ''' <summary>
         ''' Getters need a Value in the cell. Setters create one with Value.Create on an empty cell,
