@@ -386,7 +386,7 @@ Namespace Ellerix.CommonClasses.Exchange
             ''' saved on the store.
             ''' </summary>
             Private Function CreateWellKnown_MDB(ByVal PropID As EntryIDTags, ByVal FolderType As WellKnownFolders, ByRef FolderName As String, ByVal ChildOf As WellKnownFolders, Optional ByVal MultivaluedIndex As Integer = -1) As MAPI33.ENTRYID
-                If String.IsNullOrEmpty(FolderName) Then FolderName = CType(FolderType.GetType.GetCustomAttributes(GetType(ComponentModel.DescriptionAttribute), False)(0), ComponentModel.DescriptionAttribute).Description
+                If String.IsNullOrEmpty(FolderName) Then FolderName = CType(FolderType.GetType.GetMember(FolderType.ToString)(0).GetCustomAttributes(GetType(ComponentModel.DescriptionAttribute), False)(0), ComponentModel.DescriptionAttribute).Description
                 Dim thisEID As MAPI33.ENTRYID = Me(PropID)
                 If thisEID Is Nothing Then
                     If ChildOf = WellKnownFolders.NonIpmSubtree Then
@@ -550,8 +550,8 @@ createNewFolder:
             ''' empty. It is then written back to both.
             ''' </summary>
             Private Function CreateWellknown_AdditionalRenEx(FolderType As WellKnownFolders, FolderName As String, ChildOf As WellKnownFolders) As MAPI33.ENTRYID
-                If String.IsNullOrEmpty(FolderName) Then FolderName = CType(FolderType.GetType.GetCustomAttributes(GetType(ComponentModel.DescriptionAttribute), False)(0), ComponentModel.DescriptionAttribute).Description
-                Dim WKF As FolderClass = IPMSubtree.NewSubFolder(FolderName, "", FolderClass.FolderTypes.Generic, True, True)
+                If String.IsNullOrEmpty(FolderName) Then FolderName = CType(FolderType.GetType.GetMember(FolderType.ToString)(0).GetCustomAttributes(GetType(ComponentModel.DescriptionAttribute), False)(0), ComponentModel.DescriptionAttribute).Description
+                Using WKF As FolderClass = IPMSubtree.NewSubFolder(FolderName, "", FolderClass.FolderTypes.Generic, True, True)
                 ' Conversation action and quick step settings folders are marked hidden.
                 If FolderType = WellKnownFolders.ConversationActionSettings OrElse FolderType = WellKnownFolders.QuickStepSettings Then WKF.[Property](BooleanTags.PR_ATTR_HIDDEN) = True
                 Dim lstRen As AdditionalRenID = Nothing
@@ -596,6 +596,7 @@ createNewFolder:
                         Dim Inbox As FolderClass = Me.WellKnownFolder(WellKnownFolders.Inbox, Nothing)
                         Inbox(BinaryTags.PR_ADDITIONAL_REN_ENTRYIDS_EX) = ColRenIDs.ToBytes
                         Inbox.SaveChanges()
+                        Inbox.Dispose()
                         Inbox = Nothing
                         If FolderType = WellKnownFolders.RSSFeeds Then
                             ' The web view value is the fixed template, then the current culture's
@@ -654,6 +655,7 @@ createNewFolder:
                                 Dim objInbox As FolderClass = Me.WellKnownFolder(WellKnownFolders.Inbox, Nothing)
                                 objInbox(BinaryTags.PR_ADDITIONAL_REN_ENTRYIDS_EX) = ColRenIDs.ToBytes
                                 objInbox.SaveChanges()
+                                objInbox.Dispose()
                                 objInbox = Nothing
                                 If FolderType = WellKnownFolders.RSSFeeds Then
                                     ' Same web view value as in the branch above.
@@ -687,6 +689,7 @@ createNewFolder:
                             Dim objInbox As FolderClass = Me.WellKnownFolder(WellKnownFolders.Inbox, Nothing)
                             objInbox(BinaryTags.PR_ADDITIONAL_REN_ENTRYIDS_EX) = lstRenV.ToBytes
                             objInbox.SaveChanges()
+                            objInbox.Dispose()
                             objInbox = Nothing
                             If FolderType = WellKnownFolders.RSSFeeds Then
                                 ' Same web view value as in the branches above.
@@ -702,6 +705,7 @@ createNewFolder:
                     End Using
                 End If
                 Return WKF.EntryID
+                End Using
             End Function
             Private Shared _openStoreMutex As New Threading.Mutex(False, "PS.MapiOpenStore-Mutex")
             <ThreadStatic()>
@@ -1269,6 +1273,8 @@ createNewFolder:
                                     Else
                                         fMoreRows = False
                                     End If
+                                Else
+                                    fMoreRows = False
                                 End If
                                 pageResult = Nothing
                             Loop
@@ -1309,6 +1315,8 @@ createNewFolder:
                                     Else
                                         fMoreRows = False
                                     End If
+                                Else
+                                    fMoreRows = False
                                 End If
                                 pageResult = Nothing
                             Loop
@@ -1422,7 +1430,7 @@ createNewMessage:
                             _currentTimeFolder = Me.RootFolder
                         End If
                         Dim objMsg As MessagesClass.MessageClass = _currentTimeFolder.FindMessage(StringTags.PR_MESSAGE_CLASS, "Ellerix.CurrentTime.Message", True)
-                        Using objMsg
+                        Try
                             If objMsg Is Nothing Then
                                 objMsg = _currentTimeFolder.NewMessage(True, CType(1, MAPI33.WellKnownValues.PR_MESSAGE_FLAGS))
                                 objMsg(StringTags.PR_MESSAGE_CLASS, "|") = "Ellerix.CurrentTime.Message"
@@ -1436,7 +1444,9 @@ createNewMessage:
                             ' The message ID is kept so later reads reopen the message directly.
                             _currentTimeMsgID = objMsg.EntryID(True)
                             Return objMsg(DateTags.PR_LAST_MODIFICATION_TIME)
-                        End Using
+                        Finally
+                            If objMsg IsNot Nothing Then objMsg.Dispose()
+                        End Try
                     Else
                         Try
                             Using objMsg As MessagesClass.MessageClass = Me.MessageFromID(_currentTimeMsgID)
@@ -1690,7 +1700,7 @@ createNewMessage:
                         If Path(FirstSplitValue - 1) = "`" Then
                             FirstSplitValue = Path.IndexOf(Delimiter, FirstSplitValue + 1)
                             FakeOutGrinder = 1
-                        ElseIf Path.Substring(FirstSplitValue + Delimiter.Length, Delimiter.Length) = Delimiter Then
+                        ElseIf FirstSplitValue + Delimiter.Length + Delimiter.Length <= Path.Length AndAlso Path.Substring(FirstSplitValue + Delimiter.Length, Delimiter.Length) = Delimiter Then
                             FirstSplitValue = Path.IndexOf(Delimiter, FirstSplitValue + Delimiter.Length + Delimiter.Length)
                         Else
                             Exit Do
@@ -1698,13 +1708,13 @@ createNewMessage:
                     Loop
                     If FirstSplitValue = -1 Then Exit Do
                     'Take these values and trim the left side.
-                    colPaths.Add(Path.Substring(0, FirstSplitValue).Replace("`/", "/").Replace("//", "/"))
+                    colPaths.Add(Path.Substring(0, FirstSplitValue).Replace("`" & Delimiter, Delimiter).Replace(Delimiter & Delimiter, Delimiter))
                     ' After an escaped delimiter FakeOutGrinder is 1, so the cut skips one
                     ' character past the split point.
                     Path = Path.Substring(FirstSplitValue + FakeOutGrinder)
                 Loop
                 ' Whatever is left after the last split point is the final name.
-                If Not String.IsNullOrEmpty(Path) Then colPaths.Add(Path.Replace("`/", "/").Replace("//", "/"))
+                If Not String.IsNullOrEmpty(Path) Then colPaths.Add(Path.Replace("`" & Delimiter, Delimiter).Replace(Delimiter & Delimiter, Delimiter))
                 Return colPaths.ToArray
             End Function
             ''' <summary>
