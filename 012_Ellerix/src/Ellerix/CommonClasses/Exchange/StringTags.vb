@@ -1906,7 +1906,7 @@ Namespace Ellerix.CommonClasses.Exchange
         PR_EMS_AB_X25_REMOTE_MTA_PHONE_W = &H815F001FL
         PR_EMS_AB_X500_NC_W = &H81A2001FL
         PR_EMS_AB_X500_RDN_W = &H81A1001FL
-        PR_FAV_DISPLAY_ALIAS = &H7C00001F
+        PR_FAV_DISPLAY_ALIAS = &H7C01001F
         PR_FAV_DISPLAY_ALIAS_W = &H7C01001F
         ''' <summary>
         ''' The bare PR_FAV_DISPLAY_NAME is the Unicode tag here and equals PR_FAV_DISPLAY_NAME_W.
@@ -2076,9 +2076,9 @@ Namespace Ellerix.CommonClasses.Exchange
         ''' A bare name carrying the Unicode type &amp;H001F.
         ''' </summary>
         PR_ROH_PROXY_PRINCIPAL_NAME = &H6625001F
-        PR_ROH_PROXY_PRINCIPAL_NAME_W = &H66250020
+        PR_ROH_PROXY_PRINCIPAL_NAME_W = &H6625001F
         PR_ROH_PROXY_SERVER = &H6622001F
-        PR_ROH_PROXY_SERVER_W = &H66220020
+        PR_ROH_PROXY_SERVER_W = &H6622001F
         PR_RTF_SYNC_BODY_TAG_W = &H1008001F
         ''' <summary>
         ''' Unicode; the 8-bit form with ID &amp;H65EC is ptagRuleMsgName.
