@@ -1223,6 +1223,7 @@ Partial Public Class Profile
                     ' that thread. Errors are swallowed.
                     If m IsNot Nothing Then
                         Try : m.ReleaseMutex() : Catch : End Try
+                        m.Dispose()
                     End If
                 End If
             End If

@@ -28,6 +28,7 @@ Namespace Ellerix.CommonClasses.Exchange
             Public Sub Dispose() Implements IDisposable.Dispose
                 If m IsNot Nothing Then
                     Try : m.ReleaseMutex() : Catch : End Try
+                    m.Dispose()
                     m = Nothing
                 End If
             End Sub

@@ -169,6 +169,7 @@ Namespace Ellerix.CommonClasses.Exchange.Sync
                                 m.ReleaseMutex()
                             Catch
                             End Try
+                            m.Dispose()
                         End If
                     End If
                 End If
