@@ -440,7 +440,7 @@ Public Class TableColumn
                 m1 = System.Text.RegularExpressions.Regex.Match(s, "DEF\((?<def>[ !-ÿ]+)\):", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                 If m1.Success Then
                     ' Numeric text becomes a Double through Val, e.g. "DEF(5):" gives 5.0, written
-                    ' back as "5" using the current culture's number format.
+                    ' back as "5" using the invariant number format.
                     If IsNumeric(m1.Groups("def").Value) Then
                         tcol._defaultValue = Val(m1.Groups("def").Value)
                     Else
@@ -585,7 +585,7 @@ Public Class TableColumn
             End If
             ' A unique column never gets a default, even when one is stored.
             If Not _unique AndAlso _defaultValue IsNot Nothing Then
-                sql.Append(" DEFAULT ").Append(DefaultValue.ToString())
+                sql.Append(" DEFAULT ").Append(Convert.ToString(DefaultValue, System.Globalization.CultureInfo.InvariantCulture))
             End If
             ' Collation is only written for TEXT columns; for other types the parsed value is
             ' ignored.
