@@ -94,7 +94,7 @@ Namespace Ellerix.CommonClasses.Exchange.Sync
 
         ''' <summary>
         ''' Example: with unique, ignore set, database "main", table "Items" and index "Id", the
-        ''' result is "CREATE UNIQUE INDEX IF NOT EXISTS main.[IX_Items_Id] ON [Items] (Id);".
+        ''' result is "CREATE UNIQUE INDEX IF NOT EXISTS main.[IX_Items_Id] ON [Items] ([Id]);".
         ''' </summary>
         Public Function ToString(table As TableDef) As String
             Dim sb As New StringBuilder()
@@ -115,7 +115,7 @@ Namespace Ellerix.CommonClasses.Exchange.Sync
             ' table of that schema.
             sb.Append("CREATE " + u + "INDEX " + i + db + "[IX_" & table.Name & "_" & _name & "] ON [" & table.Name & "] (")
             For Each c In _cols.Values
-                sb.Append(c.Name).Append(",")
+                sb.Append("[").Append(c.Name).Append("],")
             Next
             ' Drops the trailing comma after the last column.
             sb.Length -= 1
