@@ -9,11 +9,9 @@ Namespace Ellerix.CommonClasses.StructuredStorage
 ''' Name_Or_ID holds a string pointer when ulKind is PRSPEC_LPWSTR and a property ID when it is
 ''' PRSPEC_PROPID.
 ''' </summary>
-<StructLayout(LayoutKind.Explicit, Size:=8, CharSet:=CharSet.Unicode)> _
+<StructLayout(LayoutKind.Sequential, CharSet:=CharSet.Unicode)> _
 Public Structure PROPSPEC
-    <FieldOffset(0)> _
     Public ulKind As PRPSPEC
-    <FieldOffset(4)> _
     Public Name_Or_ID As IntPtr
 End Structure
 <StructLayout(LayoutKind.Explicit, Size:=12, CharSet:=CharSet.Unicode)> _
@@ -114,7 +112,7 @@ Public Module API
 
 
     Declare Unicode Function SHCreateStreamOnFile Lib "shlwapi" Alias "SHCreateStreamOnFileW" _
-    (ByRef FileName As String, ByVal Flags As Integer, _
+    (ByVal FileName As String, ByVal Flags As Integer, _
      <MarshalAs(UnmanagedType.Interface)> _
      ByRef Stream As IStream) As Integer
 
