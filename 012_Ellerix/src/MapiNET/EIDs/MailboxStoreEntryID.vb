@@ -29,7 +29,7 @@ Namespace MapiNET.EIDs
                 ' A DN of at most 256 bytes is read, stopping at the first zero byte.
                 Dim mailboxDnByt(255) As Byte
                 Dim shortName As String = ServerShortName
-                If Not String.IsNullOrEmpty(shortName) Then
+                If shortName IsNot Nothing Then
                     shortName &= Chr(0)
                 End If
                 Dim pos = ServerShortNameOffset + shortName.Length
