@@ -61,12 +61,12 @@ Namespace MapiNET.EIDs
                 Return sb.ToString
             End Get
             Set(ByVal value As String)
-                ' No terminator is written, so the getter depends on a zero byte already sitting
-                ' after the name.
+                ' A zero terminator is written after the name, unless the name fills all 18
+                ' bytes.
                 Dim val() As Byte = System.Text.Encoding.Default.GetBytes(value)
-                Dim str(13) As Byte
+                Dim str(17) As Byte
                 Buffer.BlockCopy(val, 0, str, 0, val.Length)
-                Buffer.BlockCopy(val, 0, Bytes, DLLFileNameOffset, val.Length)
+                Buffer.BlockCopy(str, 0, Bytes, DLLFileNameOffset, Math.Min(val.Length + 1, str.Length))
             End Set
         End Property
 
@@ -215,12 +215,12 @@ Namespace MapiNET.EIDs
                 ' it are dropped. Example: offset 100 and "C:\a.pst" (8 chars) in Unicode give
                 ' 100+16+1, which is 118 bytes with two zero bytes at the end. In ANSI they give
                 ' 109 bytes with one zero byte at the end.
-                Dim newBytes(PSTFileOffset + (value.Length * If(PSTUnicodeFilePath, 2, 1)) + If(PSTUnicodeFilePath, 1, 0)) As Byte
+                Dim newBytes(PSTFileOffset + If(PSTUnicodeFilePath, value.Length * 2, System.Text.Encoding.Default.GetByteCount(value)) + If(PSTUnicodeFilePath, 1, 0)) As Byte
                 Buffer.BlockCopy(Me.Bytes, 0, newBytes, 0, Me.PSTFileOffset)
                 If PSTUnicodeFilePath Then
                     Buffer.BlockCopy(System.Text.Encoding.Unicode.GetBytes(value), 0, newBytes, Me.PSTFileOffset, (value.Length * 2))
                 Else
-                    Buffer.BlockCopy(System.Text.Encoding.Default.GetBytes(value), 0, newBytes, Me.PSTFileOffset, value.Length)
+                    Buffer.BlockCopy(System.Text.Encoding.Default.GetBytes(value), 0, newBytes, Me.PSTFileOffset, System.Text.Encoding.Default.GetByteCount(value))
                 End If
                 Me.Bytes = newBytes
             End Set
