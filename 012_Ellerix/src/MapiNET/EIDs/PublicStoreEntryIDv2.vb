@@ -163,7 +163,7 @@ Namespace MapiNET.EIDs
                 Buffer.BlockCopy(serverFQDNAsUnicodeBytes, 0, Bytes, oldArrByt.Length + serverDNAsBytes.Length, serverFQDNAsUnicodeBytes.Length)
 
                 'fix up the offsets:
-                V2Size = (oldArrByt.Length + serverDNAsBytes.Length + serverFQDNAsUnicodeBytes.Length)
+                V2Size = ((4 + 4 + 4 + 4 + 4) + serverDNAsBytes.Length + serverFQDNAsUnicodeBytes.Length)
                 ' Both offsets are relative to V2Offset. Example: DN "SRV" takes 4 bytes, so the
                 ' FQDN offset is 24.
                 ServerDNOffset = 4 + 4 + 4 + 4 + 4
@@ -200,7 +200,7 @@ Namespace MapiNET.EIDs
                 Buffer.BlockCopy(serverFQDNAsUnicodeBytes, 0, Bytes, oldArrByt.Length + serverDNAsBytes.Length, serverFQDNAsUnicodeBytes.Length)
 
                 'fix up the offsets:
-                V2Size = (oldArrByt.Length + serverDNAsBytes.Length + serverFQDNAsUnicodeBytes.Length)
+                V2Size = ((4 + 4 + 4 + 4 + 4) + serverDNAsBytes.Length + serverFQDNAsUnicodeBytes.Length)
                 ServerDNOffset = 4 + 4 + 4 + 4 + 4
                 ServerFQDNOffset = (4 + 4 + 4 + 4 + 4) + serverDNAsBytes.Length
             End Set
