@@ -178,7 +178,7 @@ Namespace MapiNET.EIDs
                     str2 = Bytes.Skip (DisplayNameOffset+ DisplayName.Length * 2 + 2).ToArray
                 Else
                     str = System.Text.Encoding.Default.GetBytes(value + Chr(0))
-                    str2 = Bytes.Skip (DisplayNameOffset+ DisplayName.Length+ 1).ToArray
+                    str2 = Bytes.Skip (DisplayNameOffset+ System.Text.Encoding.Default.GetByteCount(DisplayName)+ 1).ToArray
                 End If
 
                 Bytes = baseBytes.Concat(str).Concat(str2).ToArray
@@ -194,7 +194,7 @@ Namespace MapiNET.EIDs
                     ' bytes in Unicode and 1 byte otherwise.
                     Return ReadTerminatedString(DisplayNameOffset + (DisplayName.Length*2) + 2)
                 Else
-                    Return ReadTerminatedString(DisplayNameOffset + DisplayName.Length + 1)
+                    Return ReadTerminatedString(DisplayNameOffset + Text.Encoding.Default.GetByteCount(DisplayName) + 1)
                 End If
             End Get
             Set(ByVal value As String)
@@ -207,9 +207,9 @@ Namespace MapiNET.EIDs
                         Dim str3 = Bytes.Skip(DisplayNameOffset + DisplayName.Length * 2 + 2 + AddressType.Length * 2 + 2).ToArray
                     Bytes = str1.Concat(str2).Concat(str3).ToArray
                 Else
-                         Dim str1 = Bytes.Take(DisplayNameOffset + DisplayName.Length + 1).ToArray
+                         Dim str1 = Bytes.Take(DisplayNameOffset + Text.Encoding.Default.GetByteCount(DisplayName) + 1).ToArray
                          Dim str2 As Byte() = Text.Encoding.Default.GetBytes(value + Chr(0))
-                         Dim str3 = Bytes.Skip(DisplayNameOffset + DisplayName.Length + 1 + AddressType.Length + 1).ToArray
+                         Dim str3 = Bytes.Skip(DisplayNameOffset + Text.Encoding.Default.GetByteCount(DisplayName) + 1 + Text.Encoding.Default.GetByteCount(AddressType) + 1).ToArray
                      Bytes = str1.Concat(str2).Concat(str3).ToArray
                     End If
 
@@ -224,7 +224,7 @@ Namespace MapiNET.EIDs
                     ' earlier strings.
                     Return ReadTerminatedString(DisplayNameOffset + (DisplayName.Length * 2) + 2 + (AddressType.Length*2) + 2)
                 Else
-                    Return ReadTerminatedString(DisplayNameOffset + DisplayName.Length + 1 + AddressType.Length + 1)
+                    Return ReadTerminatedString(DisplayNameOffset + Text.Encoding.Default.GetByteCount(DisplayName) + 1 + Text.Encoding.Default.GetByteCount(AddressType) + 1)
                 End If
             End Get
             Set(ByVal value As String)
@@ -234,7 +234,7 @@ Namespace MapiNET.EIDs
                     Dim str2 As Byte() = Text.Encoding.Unicode.GetBytes(value + Chr(0))
                     Bytes = str1.Concat(str2).ToArray
                 Else
-                    Dim str1 = Bytes.Take(DisplayNameOffset + DisplayName.Length + 1 + AddressType.Length + 1).ToArray
+                    Dim str1 = Bytes.Take(DisplayNameOffset + Text.Encoding.Default.GetByteCount(DisplayName) + 1 + Text.Encoding.Default.GetByteCount(AddressType) + 1).ToArray
                     Dim str2 As Byte() = Text.Encoding.Default.GetBytes(value + Chr(0))
                     Bytes = str1.Concat(str2).ToArray
                 End If
@@ -299,19 +299,19 @@ Namespace MapiNET.EIDs
 
         Public Property MACEncoding As flags.MACEncoding
             Get
-                Return CType((FlagBits And &H6000) >> 10, flags.MACEncoding)
+                Return CType((FlagBits And &H6000) >> 13, flags.MACEncoding)
             End Get
             Set(ByVal value As flags.MACEncoding)
-                FlagBits = CType(FlagBits And (Not &H600) Or (CShort(value) << 10), flags.OneOffFlagBits)
+                FlagBits = CType(FlagBits And (Not &H6000) Or (CShort(value) << 13), flags.OneOffFlagBits)
             End Set
         End Property
 
         Public Property Format As flags.OneOffMessageFormat
             Get
-                Return CType((FlagBits And &H1E00) >> 10, OneOffMessageFormat)
+                Return CType((FlagBits And &H1E00) >> 9, OneOffMessageFormat)
             End Get
             Set(ByVal value As flags.OneOffMessageFormat)
-                FlagBits = CType(FlagBits And (Not &H1E00) Or (CShort(value) << 10), flags.OneOffFlagBits)
+                FlagBits = CType(FlagBits And (Not &H1E00) Or (CShort(value) << 9), flags.OneOffFlagBits)
             End Set
         End Property
 
@@ -822,13 +822,13 @@ Namespace MapiNET.EIDs
                 Return EntryID.FromBytes(entry)
             End Get
             Set(value As EntryID)
-                ' The header array is ContactObjectEIDOffset + 1 bytes long, so it holds one byte
-                ' past the header. The new array is ContactObjectEIDOffset + value.Length bytes,
-                ' and writing value at ContactObjectEIDOffset overwrites that extra byte. The
+                ' The header array is ContactObjectEIDOffset bytes long. The new array is
+                ' ContactObjectEIDOffset + value.Length bytes, and value is written at
+                ' ContactObjectEIDOffset. The
                 ' result is the header followed by value. The length field is not rewritten here,
                 ' so set ContactObjectEntryIDLength to value.Length for the getter to read the
                 ' whole id back.
-                Dim base = New Byte(ContactObjectEIDOffset) {}
+                Dim base = New Byte(ContactObjectEIDOffset - 1) {}
                 Buffer.BlockCopy(Bytes, 0, base, 0, base.Length)
                 Bytes = new Byte(base.Length + value.Length -1) {}
                 Buffer.BlockCopy(base, 0,Bytes, 0, base.Length)
