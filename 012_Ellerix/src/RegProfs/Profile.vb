@@ -24,15 +24,18 @@ Namespace RegProfs
         ''' <param name="name">The name of the profile.</param>
         Public Shared Function RemoveDeletedProfile(name As String) As Boolean
 
+            Dim removed As Boolean = True
             Try
-                ' Errors are ignored so that a key that is already gone still lets the
-                ' pending-delete cleanup below run.
+                ' A key that is already gone is not an error, and other errors do not stop the
+                ' pending-delete cleanup below.
                 Profiles.CurrentUser._profilesKey.DeleteSubKeyTree(EncodeProfileName(name))
-            Catch ex As Exception
+            Catch ex As ArgumentException
 
+            Catch ex As Exception
+                removed = False
             End Try
-            ' The result is True whenever the profile is not pending delete, even if the deletion
-            ' above failed.
+            ' When the profile is not pending delete, the result tells whether the deletion above
+            ' succeeded.
             If Profiles.CurrentUser.IsPendingDelete(name) Then
                 Profiles.CurrentUser.RefreshDeletedKey()
                 Try
@@ -44,7 +47,7 @@ Namespace RegProfs
                     Return Profiles.CurrentUser.IsPendingDelete(name) = False
                 End Try
             Else
-                Return True
+                Return removed
             End If
         End Function
 
@@ -77,6 +80,7 @@ Namespace RegProfs
             If _rk Is Nothing Then
 
                 ' The message shows the encoded key name, not the name the caller passed.
+                _parent?.Close()
                 Throw New KeyNotFoundException($"There is no profile with this name: {name}")
             End If
             _profiles = profiles
@@ -172,12 +176,14 @@ Namespace RegProfs
             If _parent.GetSubKeyNames.Any(Function(__) __.Equals(newName, StringComparison.OrdinalIgnoreCase)) Then
                 If overwrite Then
                     Try
-                        ' A failed delete is ignored, and the copy below then runs onto the
-                        ' existing key.
+                        ' A failed delete is passed on to the caller, so the copy below never
+                        ' runs onto the existing key.
                         _parent.DeleteSubKeyTree(newName)
                     Catch ex As Exception
-
+                        Throw
                     End Try
+                Else
+                    Throw New ArgumentException($"A profile with this name already exists: {newName}", NameOf(newName))
                 End If
             End If
             ' The key returned by CopySubTree is closed. The new Profile opens its own key, and
@@ -279,6 +285,9 @@ Namespace RegProfs
                 For Each c As Char In value.ToCharArray
                     If Asc(c) >= 128 Then value = value.Replace(c, _escapeCharacter(c))
                 Next
+                If _parent.GetSubKeyNames.Any(Function(__) __.Equals(value, StringComparison.OrdinalIgnoreCase)) Then
+                    Throw New ArgumentException($"A profile with this name already exists: {value}", NameOf(value))
+                End If
 
                 ' The copy happens before the old key is deleted, so a failed copy leaves the
                 ' original profile in place. The local _rk shadows the field, and Me._rk is the
@@ -364,13 +373,20 @@ Namespace RegProfs
 
         Public Function AddPST(PstFile As String) As ProfileService
 
+            Dim Exists As Boolean
+            Dim isUnicode As Boolean
+            Try
+                isUnicode = IsPSTUnicode(PstFile, Exists)
+                If Not Exists Then Throw New IO.FileNotFoundException("The requested PST file was not found or not accessible", PstFile)
+            Catch ex As Exception
+                Throw New IO.FileNotFoundException("The requested PST file was not found or not accessible", PstFile, ex)
+            End Try
             Dim result As ProfileService = Services.AddNew
             result.PR_SERVICE_ENTRY_NAME = "PSTServiceEntry"
-            Dim Exists As Boolean
             Try
                 ' A Unicode file gets "MSUPST MS", and an existing non-Unicode file gets "MSPST
                 ' MS".
-                If IsPSTUnicode(PstFile, Exists) Then
+                If isUnicode Then
                     result.PR_SERVICE_NAME = "MSUPST MS"
                 ElseIf Exists Then
                     result.PR_SERVICE_NAME = "MSPST MS"
@@ -432,13 +448,16 @@ Namespace RegProfs
 
             ' FileShare.ReadWrite lets the header be read while another process has the file open.
             Dim FS As New IO.FileStream(PSTFilename, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
-            FS.Seek(10, IO.SeekOrigin.Begin)
-
             Dim buf(1) As Byte
-            ' This reads two bytes at offset 10 as a little-endian Int16. A file shorter than 12
-            ' bytes leaves buf zeroed, which reads as version 0 and returns False.
-            FS.Read(buf, 0, 2)
-            FS.Close()
+            Try
+                FS.Seek(10, IO.SeekOrigin.Begin)
+
+                ' This reads two bytes at offset 10 as a little-endian Int16. A file shorter than 12
+                ' bytes leaves buf zeroed, which reads as version 0 and returns False.
+                FS.Read(buf, 0, 2)
+            Finally
+                FS.Close()
+            End Try
 
             Dim fileVer As Int16 = BitConverter.ToInt16(buf, 0)
             If fileVer = 14 OrElse fileVer = 15 Then
