@@ -48,16 +48,16 @@ Public Class ProfilePropManager
     <System.Diagnostics.CodeAnalysis.SuppressMessage("Microsoft.Design", "CA1024:UsePropertiesWhereAppropriate")> _
     Public ReadOnly Property PropList(ByVal ParamArray PropType As PropID.PropType()) As PropID()
         Get
+            If _rk Is Nothing Then Return New PropID() {}
             ' Sorted by the name text, not by numeric tag value.
             Dim ToRet As Generic.SortedList(Of String, PropID) = New Generic.SortedList(Of String, PropID)
             ' The name cache is refreshed only when more than 500 ms have passed since the last
-            ' call, and lastCheckNames is reset on every call. Calls at 0, 400 and 800 ms
-            ' therefore refresh only at 0, and values added in between stay hidden.
+            ' refresh, so values added in between may stay hidden for up to that long.
             If DateTime.Now.Subtract(lastCheckNames).TotalMilliseconds > 500 Then
                 propNames.Clear()
                 propNames.AddRange(_rk.GetValueNames)
+                lastCheckNames = DateTime.Now
             End If
-            lastCheckNames = DateTime.Now
             For Each PropN As String In propNames
                 ' Stripping a leading "S" makes "S3001" and "3001" the same key, and
                 ' SortedList.Add then throws ArgumentException on the duplicate.
@@ -85,12 +85,13 @@ Public Class ProfilePropManager
     <System.Diagnostics.CodeAnalysis.SuppressMessage("Microsoft.Design", "CA1024:UsePropertiesWhereAppropriate")> _
     Public ReadOnly Property PropList() As PropID()
         Get
+            If _rk Is Nothing Then Return New PropID() {}
             Dim ToRet As Generic.SortedList(Of String, PropID) = New Generic.SortedList(Of String, PropID)
             If DateTime.Now.Subtract(lastCheckNames).TotalMilliseconds > 500 Then
                 propNames.Clear()
                 propNames.AddRange(_rk.GetValueNames)
+                lastCheckNames = DateTime.Now
             End If
-            lastCheckNames = DateTime.Now
             For Each PropN As String In propNames
                 If PropN.StartsWith("S") OrElse PropN.StartsWith("s") Then
                     PropN = PropN.Substring(1)
