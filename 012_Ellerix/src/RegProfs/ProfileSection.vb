@@ -392,7 +392,7 @@ Public Class ProfileSection
                     End If
                     ProvList.Clear()
                     'Remove Service (and orphaned providers) from the Services Tree
-                    If Not Profile.Services.ServiceExists(_name) Then Return False
+                    If Profile.Services.ServiceExists(_name) Then
                     Dim oSrv As ProfileService = Nothing
                     Dim oEXGS As ProfileExchangeGlobalSection = Nothing
                     For Each eSrv As ProfileService In Profile.Services
@@ -475,6 +475,7 @@ Public Class ProfileSection
                             oEXGS.PR_SERVICE_EXTRA_UIDS = ProvList.ToArray()
                         End If
                         ProvList.Clear()
+                    End If
                     End If
                     _profile.ProfileKey.DeleteSubKeyTree(_name.ToString("n"))
                     Return True
