@@ -49,7 +49,7 @@ Public Class MessageServiceAdmin2
         dataPtr = Marshal.AllocHGlobal(16)
 
 
-        _admin2 = admin2.CreateMsgServiceEx(ServiceName, DisplayName, CType(0, IntPtr), 16, dataPtr)
+        _admin2 = admin2.CreateMsgServiceEx(ServiceName, DisplayName, UIParam, Flags, dataPtr)
 
         If _admin2 = 0 Then
             newGUID = CType(Marshal.PtrToStructure(dataPtr, GetType(Guid)), Guid)
