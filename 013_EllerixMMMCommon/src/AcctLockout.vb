@@ -198,7 +198,9 @@ Partial Public Class MigWizard
                 DirEntry = New DirectoryEntry("LDAP://" & FSMOdn, Domain + "\" & Username, Password)
                 Dim test As String = DirEntry.NativeGuid
                 ' The value is returned by assigning to the function name.
-                GetDomainPDC = GetStringProp(DirEntry.Parent, "dNSHostName", vbCr)
+                Using ParentEntry As DirectoryEntry = DirEntry.Parent
+                    GetDomainPDC = GetStringProp(ParentEntry, "dNSHostName", vbCr)
+                End Using
                 Try
                     DirEntry.Close()
                 Catch ex As Exception
@@ -208,6 +210,8 @@ Partial Public Class MigWizard
 
                 ' Any failure in the FSMO chain is reported as "no PDC".
                 Return String.Empty
+            Finally
+                If DirEntry IsNot Nothing Then DirEntry.Dispose()
             End Try
         End Function
 
