@@ -157,7 +157,7 @@ Public Class DistinguishedName
     End Function
 
     Public Overrides Function Equals(ByVal obj As Object) As Boolean
-        If Not Me.GetHashCode() = obj.GetHashCode() Then
+        If obj Is Nothing OrElse Not Me.GetHashCode() = obj.GetHashCode() Then
             Return False
         End If
 
