@@ -35,7 +35,7 @@ Public Class Rdn
     End Function
 
     Public Overrides Function Equals(ByVal obj As Object) As Boolean
-        If Not Me.hashCode = obj.GetHashCode() Then
+        If obj Is Nothing OrElse Not Me.hashCode = obj.GetHashCode() Then
             Return False
         End If
 
@@ -46,8 +46,8 @@ Public Class Rdn
                     If Not rdn._components(x).Equals(Me._components(x)) Then
                         Return False
                     End If
-                    Return True
                 Next
+                Return True
             Else
                 Return False
             End If
