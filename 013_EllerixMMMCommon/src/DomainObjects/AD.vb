@@ -18,7 +18,9 @@ Namespace DomainObjects
                 Return MyBase.Item(index)
             End Get
             Set(ByVal Value As Object)
-                MyBase.Add(Value)
+                _KeyPair.Remove(MyBase.Item(index).sourcerecipient.dn)
+                MyBase.Item(index) = Value
+                _KeyPair(Value.sourcerecipient.dn) = Value
 
             End Set
         End Property
@@ -90,9 +92,9 @@ Namespace DomainObjects
         ''' three entries leaves it third.
         ''' </summary>
         Public Overloads Sub AddRange(ByVal c As System.Collections.ICollection, ByVal RemoveAndReplace As Boolean)
+            Dim _arrlist As New ArrayList
             Try
 
-                Dim _arrlist As New ArrayList
 
                 Dim items() As MigrationSelection
                 ' Copying into a MigrationSelection array makes CopyTo throw when any element of c
@@ -123,6 +125,9 @@ Namespace DomainObjects
                 MyBase.AddRange(_arrlist.ToArray())
 
             Catch ex As Exception
+                For Each added As MigrationSelection In _arrlist
+                    _KeyPair.Remove(added.SourceRecipient.DN)
+                Next
                 Throw ex
             End Try
         End Sub
@@ -308,6 +313,7 @@ Namespace DomainObjects
                         Return ii
                     End If
                 Next
+                Return -1
             End Get
         End Property
         ''' <summary>
