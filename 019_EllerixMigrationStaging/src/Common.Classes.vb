@@ -213,8 +213,8 @@ Imports System.IO
                     Catch ex As Exception
                         _DCInfo = Nothing
                     End Try
-                    DcObject.Dispose()
                 End If
+                DcObject.Dispose()
             End If
         Else
             Me._DCFQDN = Me._domainController

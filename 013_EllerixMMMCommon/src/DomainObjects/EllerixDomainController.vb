@@ -357,8 +357,8 @@ Namespace DomainObjects
                             Catch ex As Exception
                                 Me._DCInfo = Nothing
                             End Try
-                            DC.Dispose()
                         End If
+                        DC.Dispose()
                     End If
                 Else
                     Me._DCFQDN = Me._domainController
