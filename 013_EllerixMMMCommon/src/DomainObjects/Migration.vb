@@ -910,7 +910,7 @@ Public Class MigrationType
 
                 If GuidSwapDone = True Then
                     If SourceExchangeVersion = MigrationType.ExchangeVersion.Exchange2010 OrElse _
-                        Me._targetExchangeVersion = MigrationType.ExchangeVersion.Exchange2013 Then
+                        SourceExchangeVersion = MigrationType.ExchangeVersion.Exchange2013 Then
                         Return True
                     Else
                         Return False
