@@ -341,7 +341,7 @@ Namespace DomainObjects
         End Property
         Public Function GetParameterValues(ByVal parameters As Object) As String
             If parameters Is Nothing Then
-                Return True
+                Return String.Empty
             End If
             Try
                 ' The result starts as a space and two double quotes. Each matching value is
