@@ -297,7 +297,7 @@ Namespace DomainObjects
         ''' <returns>True if all the folder's string equivalent is provided by user</returns>
         ''' <remarks>Calls the method, 'getActualAndTranslation(...)' as part of its processing</remarks>
         Public Function VerifyTranslationFile(ByVal fileName As String) As Boolean
-            Dim objReader As System.IO.StreamReader
+            Dim objReader As System.IO.StreamReader = Nothing
             Dim strLine As String = String.Empty
             Dim strActual As String = String.Empty
             Dim strTranslation As String = String.Empty
@@ -344,6 +344,8 @@ Namespace DomainObjects
                 ' Every exception reaches the caller, including the one for a missing file. Unlike
                 ' in ReadTranslationFile, none is turned into an MmmException.
                 Throw ex
+            Finally
+                If objReader IsNot Nothing Then objReader.Close()
             End Try
         End Function
     End Class
