@@ -266,7 +266,7 @@ Namespace DomainObjects
             Get
                 If (Not String.IsNullOrEmpty(_PrimarySmtp)) Then
                     Dim ParsedSMTP As String = String.Empty
-                    ParsedSMTP = _PrimarySmtp.Replace("SMTP:", String.Empty)
+                    ParsedSMTP = Regex.Replace(_PrimarySmtp, "^smtp:", String.Empty, RegexOptions.IgnoreCase)
                     ParsedSMTP = ParsedSMTP.Replace("@", "-at-")
                     Return ParsedSMTP
                 Else
@@ -279,8 +279,13 @@ Namespace DomainObjects
                 If _PrimarySmtp <> String.Empty AndAlso _PrimarySmtp IsNot Nothing Then
                     'value is similar to this SMTP:GroupWise.user1@example.com. SMTP before @ is not required for our porpuse. 
                     Dim ParsedValue As New List(Of String)()
-                    ParsedValue.Add(_PrimarySmtp.Split(New Char() {"@"c})(0).Replace("SMTP:", String.Empty))
-                    ParsedValue.Add(_PrimarySmtp.Split(New Char() {"@"c})(1))
+                    Dim smtpParts As String() = _PrimarySmtp.Split(New Char() {"@"c})
+                    ParsedValue.Add(Regex.Replace(smtpParts(0), "^smtp:", String.Empty, RegexOptions.IgnoreCase))
+                    If smtpParts.Length > 1 Then
+                        ParsedValue.Add(smtpParts(1))
+                    Else
+                        ParsedValue.Add(String.Empty)
+                    End If
                     Return ParsedValue
                 Else
                     Return Nothing
@@ -387,13 +392,14 @@ Namespace DomainObjects
                     _manager = value
                     If _manager <> String.Empty Then
                         Dim adError As Exception = Nothing
-                        Dim managerAdobject As DirectoryEntry = EllerixADHelperClass.EllerixADHelper.GetAdObject(_manager, "", "", "", False, False, adError)
-                        If managerAdobject IsNot Nothing Then
-                            Dim managerDisplayName As String = EllerixADHelperClass.GetStringProp(managerAdobject, "displayName", vbCr)
-                            If managerDisplayName <> "" Then
-                                _ManagerDisplayName = managerDisplayName
+                        Using managerAdobject As DirectoryEntry = EllerixADHelperClass.EllerixADHelper.GetAdObject(_manager, "", "", "", False, False, adError)
+                            If managerAdobject IsNot Nothing Then
+                                Dim managerDisplayName As String = EllerixADHelperClass.GetStringProp(managerAdobject, "displayName", vbCr)
+                                If managerDisplayName <> "" Then
+                                    _ManagerDisplayName = managerDisplayName
+                                End If
                             End If
-                        End If
+                        End Using
                     End If
                 End If
             End Set
