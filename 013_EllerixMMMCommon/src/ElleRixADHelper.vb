@@ -106,6 +106,9 @@ Partial Public Class EllerixADHelperClass
                 Dim configs As String = "LDAP://" & ServerName & ":" & Port.ToString & "/" & GetConfigLocation(ServerName, Port, domain, Username, Password)
                 Dim configObject As System.DirectoryServices.DirectoryEntry = EllerixADHelper.GetAdObject(configs, domain, Username, Password, False, False, Nothing)
                 Dim schemasNC As System.DirectoryServices.DirectoryEntry = Nothing
+                Dim schema As DirectoryEntry = Nothing
+                Dim rootDSE As DirectoryEntry = Nothing
+                Try
                 Try
                     ' This container name must match the one used for creation further down, or a
                     ' new container is added on every run.
@@ -146,10 +149,10 @@ Partial Public Class EllerixADHelperClass
                 ' Existing names are checked against this schema object, so attributes or classes
                 ' that already exist there are skipped.
                 Dim schemas As String = GetSchemaLocation(ServerName, Port, domain, Username, Password)
-                Dim schema As DirectoryEntry = EllerixADHelper.GetAdObject("LDAP://" & ServerName & ":" & Port.ToString & "/" & schemas, domain, Username, Password, False, False, Nothing)
+                schema = EllerixADHelper.GetAdObject("LDAP://" & ServerName & ":" & Port.ToString & "/" & schemas, domain, Username, Password, False, False, Nothing)
                 DoAttributes(schema, schemas)
 
-                Dim rootDSE As DirectoryEntry = EllerixADHelper.GetAdObject("LDAP://" & ServerName & ":" & Port.ToString & "/RootDSE", domain, Username, Password, False, False, Nothing)
+                rootDSE = EllerixADHelper.GetAdObject("LDAP://" & ServerName & ":" & Port.ToString & "/RootDSE", domain, Username, Password, False, False, Nothing)
                 ' Setting schemaUpdateNow on RootDSE forces the schema cache to reload. Without
                 ' this, the classes created next could not reference the attributes just added.
                 rootDSE.Properties("schemaUpdateNow").Value = 1
@@ -162,15 +165,6 @@ Partial Public Class EllerixADHelperClass
                 ' automatic cache refresh.
                 rootDSE.Properties("schemaUpdateNow").Value = 1
                 rootDSE.CommitChanges()
-
-                Try
-                    ' Close and Dispose failures are ignored, so cleanup never hides the result of
-                    ' the schema update.
-                    rootDSE.Close()
-                    rootDSE.Dispose()
-                Catch ex As Exception
-
-                End Try
 
                 'Update the Last Issued IDs
                 If schemasNC IsNot Nothing Then
@@ -187,13 +181,22 @@ Partial Public Class EllerixADHelperClass
                     schemasNC.Properties("adminDescription").Add("This object is required by the Ellerix Migration Suite for Exchange - Do not remove or modify")
                     schemasNC.CommitChanges()
                 End If
+                Finally
+                Try
+                    ' Close and Dispose failures are ignored, so cleanup never hides the result of
+                    ' the schema update.
+                    rootDSE.Close()
+                    rootDSE.Dispose()
+                Catch ex As Exception
+
+                End Try
                 Try
                     configObject.Close()
                     configObject.Dispose()
                 Catch ex As Exception
 
                 End Try
-                ' schemasNC is set on both branches above, so it is not Nothing here.
+                ' schemasNC can still be Nothing here if an earlier step failed; the Catch below ignores that.
                 Try
                     schemasNC.Close()
                     schemasNC.Dispose()
@@ -205,6 +208,7 @@ Partial Public Class EllerixADHelperClass
                     schema.Dispose()
                 Catch ex As Exception
 
+                End Try
                 End Try
             End Sub
             ''' <summary>
