@@ -157,7 +157,10 @@ Partial Class EllerixADHelperClass
                     If de Is Nothing Then
                         Throw New Exception("Could not locate the RootDSE object on " & ServerName & " using port " & Port.ToString)
                     End If
-                    Return de.Properties("configurationNamingContext").Value
+                    Dim res As String = de.Properties("configurationNamingContext").Value
+                    de.Close()
+                    de.Dispose()
+                    Return res
                 Catch ex As Exception
                     ' Every failure, including the Nothing check, reaches callers as this one
                     ' message with the cause as InnerException.
@@ -191,6 +194,8 @@ Partial Class EllerixADHelperClass
                         Throw New Exception("Could not locate the RootDSE object on " & ServerName & " using port " & Port.ToString)
                     End If
                     Dim confignamingcontext As String = de.Properties.Item("configurationNamingContext").Value
+                    de.Close()
+                    de.Dispose()
                     ' A null or empty context stops here, so no path is built on an empty
                     ' base.
                     If String.IsNullOrEmpty(confignamingcontext) Then Throw New Exception("Could not locate the configurationNamingContext on " & ServerName & " using port " & Port.ToString)
@@ -364,6 +369,7 @@ Partial Class EllerixADHelperClass
         Private _Responces As Dictionary(Of Guid, Object), _SentForResolve As Dictionary(Of String, Guid)
         Private _sent As Integer = 0
         Private _Received As Integer = 0
+        Private ReadOnly _ResponseLock As New Object
         Private _Exceptions As List(Of Exception)
         Private _ResolvingHosts As Boolean = False
         Public ReadOnly Property IsRunning() As Boolean
@@ -404,8 +410,8 @@ Partial Class EllerixADHelperClass
                     If s.Value.Status = IPStatus.Success Then
 
                         ' Round trips under 1 ms are shown as "<1ms". Only successful replies
-                        ' print an address and TTL.
-                        results_s.Append(vbTab & "Host:" & s.Key & " Status: " & System.Enum.GetName(GetType(IPStatus), CType(s.Value.Status, IPStatus)) & " Address: " & s.Value.Address.ToString & " Time: " & IIf(s.Value.RoundtripTime < 1, "<1ms", s.Value.RoundtripTime.ToString & "ms") & " TTL=" & s.Value.Options.Ttl.ToString & vbCrLf)
+                        ' print an address and, when available, a TTL.
+                        results_s.Append(vbTab & "Host:" & s.Key & " Status: " & System.Enum.GetName(GetType(IPStatus), CType(s.Value.Status, IPStatus)) & " Address: " & s.Value.Address.ToString & " Time: " & IIf(s.Value.RoundtripTime < 1, "<1ms", s.Value.RoundtripTime.ToString & "ms") & If(s.Value.Options IsNot Nothing, " TTL=" & s.Value.Options.Ttl.ToString, "") & vbCrLf)
                     Else
 
                         Warning.Append(vbTab & "Host:" & s.Key & " Status: " & System.Enum.GetName(GetType(IPStatus), CType(s.Value.Status, IPStatus)) & " Time: " & IIf(s.Value.RoundtripTime < 1, "<1ms", s.Value.RoundtripTime.ToString & "ms") & vbCrLf)
@@ -484,20 +490,32 @@ Partial Class EllerixADHelperClass
                 If _SentForResolve.ContainsKey(h) Then Continue For
                 Dim MyGuid As Guid = Guid.NewGuid
                 _SentForResolve.Add(h, MyGuid)
+                Dim P_client As Ping = Nothing
                 Try
-                    Dim P_client As New Ping
+                    P_client = New Ping
                     AddHandler P_client.PingCompleted, AddressOf P_client_PingCompleted
                     ' The Guid is passed as the user state so the callback can store its
                     ' result under the matching host.
                     P_client.SendAsync(h, MyGuid)
 
                 Catch ex As Exception
+                    If P_client IsNot Nothing Then P_client.Dispose()
+                    SyncLock _ResponseLock
+                        _Responces.Add(MyGuid, ex)
+                        _Received += 1
+                        If _Received >= _sent Then
+                            _ResolvingHosts = False
+                            _StopTime = DateTime.Now
+                            RaiseEvent ResolveComplete()
+                        End If
+                    End SyncLock
                 End Try
 
             Next
         End Sub
 
         Private Sub P_client_PingCompleted(ByVal sender As Object, ByVal e As System.Net.NetworkInformation.PingCompletedEventArgs)
+            SyncLock _ResponseLock
             Try
                 _Received += 1
                 If e.Error IsNot Nothing Then
@@ -518,6 +536,7 @@ Partial Class EllerixADHelperClass
                 Try
                     ' Each Ping sends only once, so its handler is detached after its reply.
                     RemoveHandler CType(sender, Ping).PingCompleted, AddressOf P_client_PingCompleted
+                    CType(sender, Ping).Dispose()
                 Catch ex As Exception
                     _Exceptions.Add(ex)
                 End Try
@@ -535,6 +554,7 @@ Partial Class EllerixADHelperClass
                 ' collected instead.
                 _Exceptions.Add(ex)
             End Try
+            End SyncLock
         End Sub
 
         Event ResolveComplete()
