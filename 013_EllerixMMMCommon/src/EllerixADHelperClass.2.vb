@@ -221,11 +221,14 @@ Partial Public Class EllerixADHelperClass
                 ' Takes a EllerixMutex with the same name LoadSynchTable uses, around the delete
                 ' and the rewrite.
                 Dim handle As New EllerixMutex(EnumAndConstant.MatchUsersDataSetName)
-                If IO.File.Exists(path) Then IO.File.Delete(path)
-                ' The schema is written with the data so LoadSynchTable gets LastUpdated back as
-                ' DateTime and not as text.
-                Data.WriteXml(path, XmlWriteMode.WriteSchema)
-                handle.Dispose()
+                Try
+                    If IO.File.Exists(path) Then IO.File.Delete(path)
+                    ' The schema is written with the data so LoadSynchTable gets LastUpdated back as
+                    ' DateTime and not as text.
+                    Data.WriteXml(path, XmlWriteMode.WriteSchema)
+                Finally
+                    handle.Dispose()
+                End Try
             Else
                 Throw New SyntaxErrorException("The dataset is not in the correct format for use.")
             End If
@@ -287,9 +290,12 @@ Partial Public Class EllerixADHelperClass
         If System.IO.File.Exists(Path) Then
             LoadSynchTable = New DataSet
             Dim handle As New EllerixMutex(EnumAndConstant.MatchUsersDataSetName)
-            ' Auto picks up the schema embedded by SaveSynchTable.
-            LoadSynchTable.ReadXml(Path, XmlReadMode.Auto)
-            handle.Dispose()
+            Try
+                ' Auto picks up the schema embedded by SaveSynchTable.
+                LoadSynchTable.ReadXml(Path, XmlReadMode.Auto)
+            Finally
+                handle.Dispose()
+            End Try
 
             If LoadSynchTable.Tables.Contains(EnumAndConstant.MatchUsersDataSetName) = False Then
                 LoadSynchTable = Nothing
@@ -565,7 +571,7 @@ Partial Public Class EllerixADHelperClass
                         ElseIf TypeOf results Is ValueType Then
                             'collapse any array handling to avoid redundancy
                             Try
-                                work.Append(": " & results.ToString)
+                                work.Append(results.ToString)
                             Catch ex As Exception
                                 work.Append("<property type, " & TypeName(results) & ", not representable as string")
                             End Try
