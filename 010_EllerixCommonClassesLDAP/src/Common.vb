@@ -1948,8 +1948,9 @@ Public Class Common
             If server <> "" Then
                 serverize &= server
                 If port <> "" Then
-                    serverize &= ":" & port & "/"
+                    serverize &= ":" & port
                 End If
+                serverize &= "/"
             End If
         End If
 
@@ -2043,7 +2044,7 @@ Public Class Common
 
             'process the second pattern.
             'We check for values that need mapping
-            inputStr = EncodeTokenIntoHexByPattern(inputStr, "(?<!\\)(?<reserved>[/<>;""=,+\r\n*])|(?<reserved>\\)(?![1-9a-f]{2})", "reserved", False)
+            inputStr = EncodeTokenIntoHexByPattern(inputStr, "(?<!\\)(?<reserved>[/<>;""=,+\r\n*])|(?<reserved>\\)(?![0-9a-f]{2})", "reserved", False)
 
         Catch ex As Exception
             'critical error here

@@ -9,8 +9,8 @@ Partial Public Class EllerixADHelperClass
         Dim searchBase As String
         Dim searchFilter As String
         Dim siteEntry As DirectoryEntry
-        Dim searcher As DirectorySearcher
-        Dim results As SearchResultCollection
+        Dim searcher As DirectorySearcher = Nothing
+        Dim results As SearchResultCollection = Nothing
         Dim dcName As String = Nothing
 
         ' Searches one level below the site's Servers container for computer objects. It returns
@@ -21,9 +21,15 @@ Partial Public Class EllerixADHelperClass
         ' Is55 True makes the bind use the "cn=...,dc=...,cn=admin" name form with ServerBind
         ' only.
         siteEntry = EllerixADHelper.GetAdObject("LDAP://" & currentDc & "/" & searchBase, domain, username, password, True, False)
-        searcher = Ellerix.CommonClasses.LDAP.Common.CreateDirectorySearcher(True, siteEntry, SearchScope.OneLevel, searchFilter, New String() {})
-        results = searcher.FindAll()
-        If results.Count > 0 Then dcName = GetSRStringProp(results(0), "rdn", vbCr)
+        Try
+            searcher = Ellerix.CommonClasses.LDAP.Common.CreateDirectorySearcher(True, siteEntry, SearchScope.OneLevel, searchFilter, New String() {})
+            results = searcher.FindAll()
+            If results.Count > 0 Then dcName = GetSRStringProp(results(0), "rdn", vbCr)
+        Finally
+            If results IsNot Nothing Then results.Dispose()
+            If searcher IsNot Nothing Then searcher.Dispose()
+            If siteEntry IsNot Nothing Then siteEntry.Dispose()
+        End Try
         Return dcName
     End Function
 
@@ -39,6 +45,8 @@ Partial Public Class EllerixADHelperClass
             added = True
         Catch ex As System.Runtime.InteropServices.COMException
             added = False
+        Finally
+            If groupEntry IsNot Nothing Then groupEntry.Dispose()
         End Try
         Return added
     End Function
@@ -269,7 +277,7 @@ Partial Public Class EllerixADHelperClass
                 ' "Smith, John" becomes "Smith\2C John". A backslash not followed by two hex-like
                 ' characters becomes \5C. Escapes written by the first pass, such as \2C, are
                 ' followed by two such characters and stay as they are.
-                Return EncodeTokenIntoHexByPattern(inputStr, "(?<!\\)(?<reserved>[/<>;""=,+\r\n])|(?<reserved>\\)(?![1-9a-f]{2})", "reserved", False, Text.RegularExpressions.RegexOptions.IgnoreCase Or RegexOptions.Singleline)
+                Return EncodeTokenIntoHexByPattern(inputStr, "(?<!\\)(?<reserved>[/<>;""=,+\r\n])|(?<reserved>\\)(?![0-9a-f]{2})", "reserved", False, Text.RegularExpressions.RegexOptions.IgnoreCase Or RegexOptions.Singleline)
 
             Catch _ex As Exception
                 ' The empty result makes TranslateDNPath throw ArgumentException for this RDN.
@@ -321,8 +329,9 @@ Partial Public Class EllerixADHelperClass
                 If server <> "" Then
                     adsPrefix = adsPrefix & String.Format("{0}", server)
                     If port <> "" Then
-                        adsPrefix = adsPrefix & String.Format(":{0}/", port)
+                        adsPrefix = adsPrefix & String.Format(":{0}", port)
                     End If
+                    adsPrefix = adsPrefix & "/"
                 End If
             End If
             Try

@@ -1465,8 +1465,9 @@ Public Class LDAP
                 If Server <> "" Then
                     adsPrefix = adsPrefix & Server
                     If Port <> "" Then
-                        adsPrefix = adsPrefix & ":" & Port & "/"
+                        adsPrefix = adsPrefix & ":" & Port
                     End If
+                    adsPrefix = adsPrefix & "/"
                 End If
             End If
 
@@ -1503,7 +1504,7 @@ Public Class LDAP
         Private Shared Function TranslateToken(ByVal inputStr As String) As String
             Const RESERVED_CHAR_SET As String = "[/<>;""=,+\r\n]"
             Const NO_CHANGE_PATTERN_FORBACKSLASH As String = "(?<=\\)(?<reserved>[/<>;""=,+\r\n])|(?<=\\)(?<reserved>\\)(?![/<>;""=,+\r\n])"
-            Const NO_CHANGE_PATTERN As String = "(?<!\\)(?<reserved>[/<>;""=,+\r\n])|(?<reserved>\\)(?![1-9a-f]{2})"
+            Const NO_CHANGE_PATTERN As String = "(?<!\\)(?<reserved>[/<>;""=,+\r\n])|(?<reserved>\\)(?![0-9a-f]{2})"
 
             Dim Encoded As String
 
@@ -1531,7 +1532,7 @@ Public Class LDAP
                     inputStr = EncodeTokenIntoHexByPattern(inputStr, NO_CHANGE_PATTERN_FORBACKSLASH, "reserved", True)
                     ' The second pass escapes bare reserved characters as "\" plus hex, so
                     ' "a,b" becomes "a\2Cb" and "a+b" becomes "a\2Bb". A backslash not
-                    ' followed by two characters from [1-9a-f] becomes "\5C".
+                    ' followed by two characters from [0-9a-f] becomes "\5C".
                     Encoded = EncodeTokenIntoHexByPattern(inputStr, NO_CHANGE_PATTERN, "reserved", False)
                 Catch
                     ' Any failure yields an empty string, which TranslateDNPath rejects with
