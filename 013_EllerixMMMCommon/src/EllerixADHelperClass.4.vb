@@ -270,11 +270,14 @@ Partial Public Class EllerixADHelperClass
                     ' performs the create; creating it is the write check itself.
                     _Container.Children.Remove(_dummyContact)
                     _Container.CommitChanges()
-                    ' The container is closed only on the success path.
+                    ' The container is also released in the Finally below.
                     _Container.Close()
                     _Container.Dispose()
                     _Success = True
                 Catch ex As Exception
+                Finally
+                    If _dummyContact IsNot Nothing Then _dummyContact.Dispose()
+                    _Container.Dispose()
                 End Try
             End If
 
@@ -306,8 +309,8 @@ Partial Public Class EllerixADHelperClass
             Catch ex As Exception
                 Exit Function
             End Try
+            Dim dirSearch As System.DirectoryServices.DirectorySearcher = Nothing
             Try
-                Dim dirSearch As System.DirectoryServices.DirectorySearcher = Nothing
 
                 If Not IsExchange2010OrHigher Then
                     dirSearch = Common.CreateDirectorySearcher(True, storageGroup, System.DirectoryServices.SearchScope.Subtree, "(objectClass=msExchPrivateMDB)", New String() {})
@@ -342,7 +345,7 @@ Partial Public Class EllerixADHelperClass
                                 Dim exst As New EXStore
                                 ' Item(0) throws when a database lacks one of these attributes;
                                 ' the outer Catch then ends the loop and returns the databases
-                                ' read so far, with the storage group entry left open.
+                                ' read so far, and the Finally releases the storage group entry.
                                 exst.DistinguishedName = sr.Properties("distinguishedName").Item(0).ToString
                                 exst.LegacyExchangeDN = sr.Properties("legacyExchangeDN").Item(0).ToString
                                 exst.Name = sr.Properties("name").Item(0).ToString
@@ -363,6 +366,9 @@ Partial Public Class EllerixADHelperClass
                 End With
             Catch ex As Exception
 
+            Finally
+                If dirSearch IsNot Nothing Then dirSearch.Dispose()
+                If storageGroup IsNot Nothing Then storageGroup.Dispose()
             End Try
             Return stList
         End Function
@@ -402,13 +408,15 @@ Partial Public Class EllerixADHelperClass
                                         Dim dryruner As New DryRunUser(GetSRStringProp(sr, "cn", vbCr), GetSRStringProp(sr, "distinguishedName", vbCr), GetSRStringProp(sr, "adminDescription", vbCr))
                                         dryRuns.Add(dryruner)
                                     Next
-                                    ' The root entry is closed only when the search completes.
+                                    ' The root entry is also closed in the Finally below.
                                     rootOU.Close()
                                 End If
                             End Using
                         End With
                     End Using
                 Catch ex As Exception
+                Finally
+                    rootOU.Close()
                 End Try
             End If
 
