@@ -66,8 +66,7 @@ Partial Public Class EllerixADHelperClass
                 End Try
 
                 Try
-                    Dim oDirSearcher As DirectorySearcher
-                    oDirSearcher = New DirectorySearcher(oRootDSE)
+                    Using oDirSearcher As DirectorySearcher = New DirectorySearcher(oRootDSE)
 
                     Dim ResultsEXStorageGroups As SearchResultCollection = Nothing
 
@@ -87,6 +86,7 @@ Partial Public Class EllerixADHelperClass
                         .ReferralChasing = ReferralChasingOption.External
                         .Filter = "(objectClass=msExchStorageGroup)"
                         ResultsEXStorageGroups = .FindAll()
+                        Using ResultsEXStorageGroups
                         If Not (ResultsEXStorageGroups Is Nothing) Then
 
                             oArrayListEXStorageGroups = New ArrayList
@@ -107,7 +107,9 @@ Partial Public Class EllerixADHelperClass
                             ' the other Close calls in this file.
                             oRootDSE.Close()
                         End If
+                        End Using
                     End With
+                    End Using
 
                 Catch ex As Exception
 
@@ -217,6 +219,7 @@ Finish:
                                 ' list. Callers see the same value for no servers as for no result
                                 ' collection.
                                 If resultsEXServers.Count = 0 Then
+                                    oRootDSE.Close()
                                 Else
                                     oArrayListEXServers = New ArrayList
                                     Dim oEXServerInfo As EXServerInfo = Nothing
@@ -448,12 +451,12 @@ Finish:
                             Case Else
 
                                 ' The prefix test looks at the decimal text, so any code whose
-                                ' digits begin with 14 or 15 lands here whatever its size.
+                                ' digits begin with 14 or 15 lands here whatever its size, as does 17000 or more.
                                 ' Examples: 15316 gives "2013", 15317 to 16999 give "2016", and
                                 ' 17000 or more gives "2019".
                                 If exOrgInfo2.ExchangeVersionCode.StartsWith("14") Then
                                     exOrgInfo2.ExchangeVersionString = "2010"
-                                ElseIf exOrgInfo2.ExchangeVersionCode.StartsWith("15") Then
+                                ElseIf exOrgInfo2.ExchangeVersionCode.StartsWith("15") OrElse CDbl(exOrgInfo2.ExchangeVersionCode) >= 17000 Then
                                     If CDbl(exOrgInfo2.ExchangeVersionCode) < 15317 Then
                                         exOrgInfo2.ExchangeVersionString = "2013"
                                     ElseIf CDbl(exOrgInfo2.ExchangeVersionCode) < 17000 Then
@@ -532,9 +535,9 @@ Finish:
                     Dim strAdminGroupObject As String = "LDAP://" & domainController & ":" & ldapPort & "/" & oEXAdminGroup.DistinguishedName
                     Dim rootAdminGroupAbstract As DirectoryServices.DirectoryEntry
                     Dim strPDCADSPGuid As String
-                    ' Unlike the other binds in this file, credentials are passed here only when
-                    ' both domain and userName are set.
-                    If domain = String.Empty Or userName = String.Empty Then
+                    ' As with the other binds in this file, credentials are passed here unless
+                    ' both domain and userName are empty.
+                    If domain = String.Empty And userName = String.Empty Then
                         rootAdminGroupAbstract = GetAdObject(strAdminGroupObject, "", "", "", False, False, Nothing)
                     Else
                         rootAdminGroupAbstract = GetAdObject(strAdminGroupObject, domain, userName, password, False, False, Nothing)
