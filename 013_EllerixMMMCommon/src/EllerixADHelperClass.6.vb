@@ -49,6 +49,7 @@ Partial Public Class EllerixADHelperClass
                 Dim guid As String = recipientDe.Guid.ToString()
 
             Catch ex As Exception
+                If recipientDe IsNot Nothing Then recipientDe.Dispose()
                 Return Nothing
             End Try
 
@@ -86,6 +87,7 @@ Partial Public Class EllerixADHelperClass
                 End With
 
                 filter = String.Format("(&(objectclass=user)({0}={1}))", targetObjectProperty, EscapeLdapFilterValue(EllerixADHelperClass.GetStringProp(ncDeFromDb, sourceObjectProperty)))
+                If ncDeFromDb IsNot Nothing Then ncDeFromDb.Dispose()
             Else
                 ' With a source address, a target matches on sAMAccountName, mail, any smtp proxy
                 ' address or mailNickname. Without one, only sAMAccountName and mailNickname are
@@ -98,6 +100,7 @@ Partial Public Class EllerixADHelperClass
                 End If
             End If
 
+            Using recipientDe
             Using sr = Common.CreateDirectorySearcher(False, recipientDe, SearchScope.Subtree, filter, props)
                 Dim tempRecipient As SearchResult = Nothing
                 Try
@@ -114,6 +117,7 @@ Partial Public Class EllerixADHelperClass
                     Return Nothing
                 End Try
                 Return tempRecipient
+            End Using
             End Using
 
         End Function
@@ -245,6 +249,8 @@ Partial Public Class EllerixADHelperClass
 
                         ' keep system mailbox info per target recipient - populate system mailbox details from AD
                         Dim targetSystemMailboxdetails As Utilities.SystemMailboxDetails = Utilities.SystemMailboxDetailsFromDatabase(MigrationStoreDEClone, IsOffice365)
+                        If MigrationStoreDEOwningServer IsNot Nothing Then MigrationStoreDEOwningServer.Dispose()
+                        If MigrationStoreDEClone IsNot Nothing Then MigrationStoreDEClone.Dispose()
                         ' Rethrowing sends the failure to the outer Catch, which logs it and
                         ' returns False for this recipient.
                         If targetSystemMailboxdetails.HadError Then
@@ -270,7 +276,7 @@ Partial Public Class EllerixADHelperClass
                         ' regard to case. For example,
                         ' "/o=Org/ou=AG/cn=Configuration/cn=Servers/cn=EX01" gives "EX01".
                         positionOfCn = EllerixADHelperClass.GetStringProp(MigrationStoreResult, "msExchHomeServerName").LastIndexOf("CN=", StringComparison.OrdinalIgnoreCase)
-                        If positionOfCn <> 0 Then
+                        If positionOfCn > 0 Then
                             recipient.TargetRecipient.TargetServerName = EllerixADHelperClass.GetStringProp(MigrationStoreResult, "msExchHomeServerName").Substring(positionOfCn + 3)
                         Else
                             recipient.TargetRecipient.TargetServerName = EllerixADHelperClass.GetStringProp(MigrationStoreResult, "msExchHomeServerName")
@@ -311,6 +317,8 @@ NotMatched:
                 IO.File.AppendAllText(My.Application.Info.DirectoryPath & "\MatchUserFailures.txt", DateAndTime.Now.ToString("s") & ":: " & Process.GetCurrentProcess.ProcessName & " - " & _
                                       recipient.SourceRecipient.DisplayName & " - " & ex.Message & vbCrLf & Replace(ex.StackTrace, "Ellerix", "Application", , , vbTextCompare) & vbCrLf & vbCrLf)
                 Return False
+            Finally
+                If UseThisDEForMatch Is Nothing AndAlso MigrationStoreResult IsNot Nothing Then MigrationStoreResult.Dispose()
             End Try
 
             Return recipient.Matched
