@@ -349,13 +349,17 @@ Partial Public Class EllerixADHelperClass
         Public Shared Function GetNamingContextFromRootDse(ByVal env As ADEnvironment, ByVal contextName As String) As String
             If env Is Nothing Then Return String.Empty
             Dim entry As DirectoryEntry = GetAdObject("LDAP://" & env.DomainController.DomainControllerFQDN & ":" & env.DomainController.LdapPort.ToString & "/RootDse", env.DomainController.Domain, env.DomainController.UserName, env.DomainController.Password, False, False, Nothing)
-            ' Returns an empty string when RootDSE has no such attribute. It also returns an
-            ' empty string when env is Nothing.
-            If entry.Properties.Contains(contextName) Then
-                Return entry.Properties(contextName).Value
-            Else
-                Return String.Empty
-            End If
+            Try
+                ' Returns an empty string when RootDSE has no such attribute. It also returns an
+                ' empty string when env is Nothing.
+                If entry.Properties.Contains(contextName) Then
+                    Return entry.Properties(contextName).Value
+                Else
+                    Return String.Empty
+                End If
+            Finally
+                entry.Dispose()
+            End Try
         End Function
 
         Public Shared Function GetConfigNamingContextDn(ByVal domainCredentials As ADEnvironment) As String
@@ -375,8 +379,8 @@ Partial Public Class EllerixADHelperClass
             Dim exchangeDN As String
             Dim orgSchemaBaseDN As String
             Dim exchangeOrgSchemaDN As String
-            Dim exchangeSchemaObject As DirectoryEntry
-            Dim exchangeOrgSchema As DirectoryEntry
+            Dim exchangeSchemaObject As DirectoryEntry = Nothing
+            Dim exchangeOrgSchema As DirectoryEntry = Nothing
             Dim guid As Object
             Dim exchangeSchemaVersion As Integer
             Try
@@ -416,6 +420,9 @@ Partial Public Class EllerixADHelperClass
                 Return Nothing
             Catch ex As Exception
                 Return Nothing
+            Finally
+                If exchangeSchemaObject IsNot Nothing Then exchangeSchemaObject.Dispose()
+                If exchangeOrgSchema IsNot Nothing Then exchangeOrgSchema.Dispose()
             End Try
 
         End Function

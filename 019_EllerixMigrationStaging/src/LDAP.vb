@@ -1827,11 +1827,12 @@ Public Class LDAP
         Public Shared Function GetNamingContextFromRootDse(ByVal DC As String, ByVal contextName As String, Optional ByVal Port As Integer = 389, Optional ByVal Username As String = "", Optional ByVal password As String = "", Optional ByVal domain As String = "") As String
             If DC = String.Empty Then Throw New ArgumentNullException("DC")
 
-            Dim de As System.DirectoryServices.DirectoryEntry = LDAP.Common.GetAdObject("LDAP://" & DC & ":" & Port.ToString & "/RootDse", domain, Username, password)
-            If de.Properties.Contains(contextName) Then
-                Return CType(de.Properties(contextName).Value, String)
-            Else : Return String.Empty
-            End If
+            Using de As System.DirectoryServices.DirectoryEntry = LDAP.Common.GetAdObject("LDAP://" & DC & ":" & Port.ToString & "/RootDse", domain, Username, password)
+                If de.Properties.Contains(contextName) Then
+                    Return CType(de.Properties(contextName).Value, String)
+                Else : Return String.Empty
+                End If
+            End Using
         End Function
 
         ''' <summary>

@@ -203,6 +203,9 @@ Partial Public Class Logic
 
     Public Shared Function GetExchangeVersion(credentials As EllerixDomainController) As Integer
         If credentials Is Nothing Then Return 0
+        Dim rootDSE As DirectoryEntry = Nothing
+        Dim exchangeSchemaContainer As DirectoryEntry = Nothing
+        Dim targetSchemaContainerForExchange As DirectoryEntry = Nothing
 
         Try
 
@@ -210,7 +213,6 @@ Partial Public Class Logic
             Dim MsExchSchemaContainer As String = "CN=ms-Exch-Schema-Version-Pt,CN=Schema,CN=Configuration"
 
             'Pull down the RootDSE
-            Dim rootDSE As DirectoryEntry = Nothing
             rootDSE = LDAP.Common.GetAdObject("LDAP://" & credentials.DomainControllerName & ":" & credentials.LdapPort.ToString & "/RootDse", credentials.Domain, credentials.UserName, credentials.Password, False, False, Nothing)
             Dim targetFullPathToConfigComponents As String = String.Empty
             Dim targetFullPathToExchangeSchemaParent As String = String.Empty
@@ -224,10 +226,10 @@ Partial Public Class Logic
             rootDSE.Close()
 
             'Get the configuration container guid
-            Dim exchangeSchemaContainer As DirectoryEntry = LDAP.Common.GetAdObject("LDAP://" & credentials.DomainControllerName & ":" & credentials.LdapPort.ToString & "/" & targetFullPathToConfigComponents, credentials.Domain, credentials.UserName, credentials.Password, False, False, Nothing)
+            exchangeSchemaContainer = LDAP.Common.GetAdObject("LDAP://" & credentials.DomainControllerName & ":" & credentials.LdapPort.ToString & "/" & targetFullPathToConfigComponents, credentials.Domain, credentials.UserName, credentials.Password, False, False, Nothing)
             Dim exchangeSchemaContainerGuid As Object = exchangeSchemaContainer.Guid
             'Connect to the SchemaContainerForExchange in Targer viz a Viz the Exchange Schema Version Parent Node
-            Dim targetSchemaContainerForExchange As DirectoryEntry = LDAP.Common.GetAdObject("LDAP://" & credentials.DomainControllerName & ":" & credentials.LdapPort.ToString & "/" & targetFullPathToExchangeSchemaParent, credentials.Domain, credentials.UserName, credentials.Password, False, False, Nothing)
+            targetSchemaContainerForExchange = LDAP.Common.GetAdObject("LDAP://" & credentials.DomainControllerName & ":" & credentials.LdapPort.ToString & "/" & targetFullPathToExchangeSchemaParent, credentials.Domain, credentials.UserName, credentials.Password, False, False, Nothing)
             Dim targetSchemaContainerForExchangeGuid As Object = targetSchemaContainerForExchange.Guid
 
 
@@ -237,6 +239,10 @@ Partial Public Class Logic
             Return 0
         Catch ex As Exception
             Return 0
+        Finally
+            If rootDSE IsNot Nothing Then rootDSE.Dispose()
+            If exchangeSchemaContainer IsNot Nothing Then exchangeSchemaContainer.Dispose()
+            If targetSchemaContainerForExchange IsNot Nothing Then targetSchemaContainerForExchange.Dispose()
         End Try
     End Function
 
