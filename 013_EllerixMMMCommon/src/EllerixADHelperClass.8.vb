@@ -110,6 +110,7 @@ Partial Public Class EllerixADHelperClass
                     _MonitoringForReStarts = False
                     Exit Sub
                 Else
+                    Try
                     Do Until _Stop
                         ' _MonitoringForReStarts is set only in this branch and is cleared on
                         ' every way out of the loop. This keeps the wait in Dispose from hanging
@@ -144,6 +145,13 @@ Partial Public Class EllerixADHelperClass
                             _SvcMgr.Refresh()
                         End If
                     Loop
+                    Catch e As Exception
+                        _MonitoringForReStarts = False
+                        If Not _Stop Then
+                            StatusChanged(ServiceStatus.WatchError)
+                        End If
+                        Exit Sub
+                    End Try
                     _MonitoringForReStarts = False
                 End If
             End Sub
@@ -158,8 +166,9 @@ Partial Public Class EllerixADHelperClass
                     _MonitoringForStops = False
                     Exit Sub
                 Else
+                    Try
                     Do Until _Stop
-                        If _SvcMgr.Status = ServiceControllerStatus.Running Then
+                        If _SvcMgr.Status = ServiceControllerStatus.Running OrElse _SvcMgr.Status = ServiceControllerStatus.StopPending Then
                             _MonitoringForStops = True
                             Try
                                 _SvcMgr.WaitForStatus(ServiceControllerStatus.Stopped, New System.TimeSpan(0, 0, 5))
@@ -182,6 +191,13 @@ Partial Public Class EllerixADHelperClass
                             _SvcMgr.Refresh()
                         End If
                     Loop
+                    Catch e As Exception
+                        _MonitoringForStops = False
+                        If Not _Stop Then
+                            StatusChanged(ServiceStatus.WatchError)
+                        End If
+                        Exit Sub
+                    End Try
                     _MonitoringForStops = False
                 End If
             End Sub
