@@ -217,6 +217,7 @@ Partial Public Class EllerixADHelperClass
 
                 ObjNewAttribute.Properties("attributeID").Add(String.Format(RootAttributeOID, LastIssuedAttributeID))
                 ObjNewAttribute.Properties("attributeSyntax").Add("2.5.5.10")
+                ObjNewAttribute.Properties("isSingleValued").Add(True)
                 ObjNewAttribute.Properties("showInAdvancedViewOnly").Add(True)
 
                 ObjNewAttribute.Properties("adminDisplayName").Add(strAttributeName)
@@ -264,16 +265,15 @@ Partial Public Class EllerixADHelperClass
                 ObjNewAttribute.Properties("objectCategory").Add("CN=Attribute-Schema," & strSchemaNamingContext)
 
 
-                ' Any exception from the commit is swallowed, so the caller cannot tell
-                ' whether this attribute was created. When that happens the ID is not advanced
-                ' and the next attribute is formatted with the same OID.
+                ' Any exception from the commit is passed on to the caller. When that happens
+                ' the ID is not advanced.
                 Try
                     ObjNewAttribute.CommitChanges()
                     IncrementLastIssuedAttributeID()
 
 
                 Catch ex As Exception
-
+                    Throw
                 End Try
 
 
