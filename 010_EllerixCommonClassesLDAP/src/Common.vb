@@ -116,8 +116,9 @@ Public Class Common
 
         If DeToBeRemoved Is Nothing Then Throw New ArgumentException("DE")
 
+        Dim ParentEntry As DirectoryEntry = Nothing
         Try
-            Dim ParentEntry As DirectoryEntry = DeToBeRemoved.Parent
+            ParentEntry = DeToBeRemoved.Parent
 
             If DontDeleteIfHasChildern = True Then
                 Dim ChildCount As Integer = 0
@@ -146,6 +147,8 @@ Public Class Common
 
         Catch ex As Exception
             DeleteContainer = False
+        Finally
+            If ParentEntry IsNot Nothing Then ParentEntry.Dispose()
         End Try
 
     End Function

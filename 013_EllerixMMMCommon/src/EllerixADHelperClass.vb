@@ -5,6 +5,7 @@ Imports System.Text
 Imports Ellerix.CommonClasses.LDAP.Common
 Imports System.Runtime.InteropServices
 Imports System.Text.RegularExpressions
+Imports System.Collections.Generic
 
 #End Region
 
@@ -25,9 +26,11 @@ Partial Public Class EllerixADHelperClass
             Return False
         End If
 
+        Dim created As New List(Of DirectoryEntry)
+        Try
         ' FirstOrDefault stops at the first match, so if several shared protocol containers
         ' exist only the first one is used.
-        Dim protocolSharedContainer = From c In CAS.Children.Cast(Of DirectoryEntry)()
+        Dim protocolSharedContainer = From c In Track(created, CAS.Children)
                                       Where c.SchemaClassName.Equals("protocolCfgSharedServer", StringComparison.OrdinalIgnoreCase)
                                       Select c
 
@@ -35,7 +38,7 @@ Partial Public Class EllerixADHelperClass
 
         If sharedContainer IsNot Nothing Then
 
-            Dim protocolSharedHTTPContainer = From c As DirectoryEntry In sharedContainer.Children.Cast(Of DirectoryEntry)()
+            Dim protocolSharedHTTPContainer = From c As DirectoryEntry In Track(created, sharedContainer.Children)
                                               Where c.SchemaClassName.Equals("msExchProtocolCfgHTTPContainer",
                                                                              StringComparison.OrdinalIgnoreCase)
                                               Select c
@@ -44,7 +47,7 @@ Partial Public Class EllerixADHelperClass
 
             If sharedHTTPContainer IsNot Nothing Then
 
-                Dim RPChttpvdirs = From c As DirectoryEntry In sharedHTTPContainer.Children.Cast(Of DirectoryEntry)()
+                Dim RPChttpvdirs = From c As DirectoryEntry In Track(created, sharedHTTPContainer.Children)
                                    Where c.SchemaClassName.Equals("msExchRpcHttpVirtualDirectory",
                                                                   StringComparison.OrdinalIgnoreCase) AndAlso
                                          GetStringProp(c, "msExchMetabasePath", vbCr).ToLower() Like "*w3svc/1/root/rpc"
@@ -66,7 +69,18 @@ Partial Public Class EllerixADHelperClass
         Else
             Return False
         End If
+        Finally
+            For Each entry As DirectoryEntry In created
+                entry.Dispose()
+            Next
+        End Try
 
+    End Function
+
+    Private Shared Function Track(ByVal created As List(Of DirectoryEntry), ByVal children As DirectoryEntries) As List(Of DirectoryEntry)
+        Dim items As List(Of DirectoryEntry) = children.Cast(Of DirectoryEntry)().ToList()
+        created.AddRange(items)
+        Return items
     End Function
 
     ''' <summary>
@@ -78,7 +92,9 @@ Partial Public Class EllerixADHelperClass
             Return Nothing
         End If
 
-        Dim protocolSharedContainer = From c In CAS.Children.Cast(Of DirectoryEntry)()
+        Dim created As New List(Of DirectoryEntry)
+        Try
+        Dim protocolSharedContainer = From c In Track(created, CAS.Children)
                                       Where c.SchemaClassName.Equals("protocolCfgSharedServer", StringComparison.OrdinalIgnoreCase)
                                       Select c
 
@@ -86,7 +102,7 @@ Partial Public Class EllerixADHelperClass
 
         If sharedContainer IsNot Nothing Then
 
-            Dim protocolSharedHTTPContainer = From c As DirectoryEntry In sharedContainer.Children.Cast(Of DirectoryEntry)()
+            Dim protocolSharedHTTPContainer = From c As DirectoryEntry In Track(created, sharedContainer.Children)
                                               Where c.SchemaClassName.Equals("msExchProtocolCfgHTTPContainer",
                                                                              StringComparison.OrdinalIgnoreCase)
                                               Select c
@@ -95,7 +111,7 @@ Partial Public Class EllerixADHelperClass
 
             If sharedHTTPContainer IsNot Nothing Then
 
-                Dim RPChttpvdirs = From c As DirectoryEntry In sharedHTTPContainer.Children.Cast(Of DirectoryEntry)()
+                Dim RPChttpvdirs = From c As DirectoryEntry In Track(created, sharedHTTPContainer.Children)
                                    Where c.SchemaClassName.Equals("msExchRpcHttpVirtualDirectory",
                                                                   StringComparison.OrdinalIgnoreCase) AndAlso
                                          GetStringProp(c, "msExchMetabasePath", vbCr).ToLower() Like "*w3svc/1/root/rpc"
@@ -119,6 +135,11 @@ Partial Public Class EllerixADHelperClass
         Else
             Return Nothing
         End If
+        Finally
+            For Each entry As DirectoryEntry In created
+                entry.Dispose()
+            Next
+        End Try
 
     End Function
 
@@ -128,7 +149,9 @@ Partial Public Class EllerixADHelperClass
             Return IISAuthenticationMode.Unknown
         End If
 
-        Dim protocolSharedContainer = From c In CAS.Children.Cast(Of DirectoryEntry)()
+        Dim created As New List(Of DirectoryEntry)
+        Try
+        Dim protocolSharedContainer = From c In Track(created, CAS.Children)
                                       Where c.SchemaClassName.Equals("protocolCfgSharedServer", StringComparison.OrdinalIgnoreCase)
                                       Select c
 
@@ -136,7 +159,7 @@ Partial Public Class EllerixADHelperClass
 
         If sharedContainer IsNot Nothing Then
 
-            Dim protocolSharedHTTPContainer = From c As DirectoryEntry In sharedContainer.Children.Cast(Of DirectoryEntry)()
+            Dim protocolSharedHTTPContainer = From c As DirectoryEntry In Track(created, sharedContainer.Children)
                                               Where c.SchemaClassName.Equals("msExchProtocolCfgHTTPContainer",
                                                                              StringComparison.OrdinalIgnoreCase)
                                               Select c
@@ -145,7 +168,7 @@ Partial Public Class EllerixADHelperClass
 
             If sharedHTTPContainer IsNot Nothing Then
 
-                Dim RPChttpvdirs = From c As DirectoryEntry In sharedHTTPContainer.Children.Cast(Of DirectoryEntry)()
+                Dim RPChttpvdirs = From c As DirectoryEntry In Track(created, sharedHTTPContainer.Children)
                                    Where c.SchemaClassName.Equals("msExchRpcHttpVirtualDirectory",
                                                                   StringComparison.OrdinalIgnoreCase) AndAlso
                                          GetStringProp(c, "msExchMetabasePath", vbCr).ToLower() Like "*w3svc/1/root/rpc"
@@ -175,6 +198,11 @@ Partial Public Class EllerixADHelperClass
             End If
 
         End If
+        Finally
+            For Each entry As DirectoryEntry In created
+                entry.Dispose()
+            Next
+        End Try
 
     End Function
 
@@ -184,7 +212,9 @@ Partial Public Class EllerixADHelperClass
             Return IISAuthenticationMode.Unknown
         End If
 
-        Dim protocolSharedContainer = From c In CAS.Children.Cast(Of DirectoryEntry)()
+        Dim created As New List(Of DirectoryEntry)
+        Try
+        Dim protocolSharedContainer = From c In Track(created, CAS.Children)
                                       Where c.SchemaClassName.Equals("protocolCfgSharedServer", StringComparison.OrdinalIgnoreCase)
                                       Select c
 
@@ -192,7 +222,7 @@ Partial Public Class EllerixADHelperClass
 
         If sharedContainer IsNot Nothing Then
 
-            Dim protocolSharedHTTPContainer = From c As DirectoryEntry In sharedContainer.Children.Cast(Of DirectoryEntry)()
+            Dim protocolSharedHTTPContainer = From c As DirectoryEntry In Track(created, sharedContainer.Children)
                                               Where c.SchemaClassName.Equals("msExchProtocolCfgHTTPContainer",
                                                                              StringComparison.OrdinalIgnoreCase)
                                               Select c
@@ -201,7 +231,7 @@ Partial Public Class EllerixADHelperClass
 
             If sharedHTTPContainer IsNot Nothing Then
 
-                Dim RPChttpvdirs = From c As DirectoryEntry In sharedHTTPContainer.Children.Cast(Of DirectoryEntry)()
+                Dim RPChttpvdirs = From c As DirectoryEntry In Track(created, sharedHTTPContainer.Children)
                                    Where c.SchemaClassName.Equals("msExchRpcHttpVirtualDirectory",
                                                                   StringComparison.OrdinalIgnoreCase) AndAlso
                                          GetStringProp(c, "msExchMetabasePath", vbCr).ToLower() Like "*w3svc/1/root/rpc"
@@ -219,6 +249,11 @@ Partial Public Class EllerixADHelperClass
             End If
 
         End If
+        Finally
+            For Each entry As DirectoryEntry In created
+                entry.Dispose()
+            Next
+        End Try
 
     End Function
 
@@ -230,9 +265,10 @@ Partial Public Class EllerixADHelperClass
             Throw New ArgumentException("DE")
         End If
 
+        Dim Pde As DirectoryEntry = Nothing
         Try
 
-            Dim Pde As DirectoryEntry = DeToBeRemoved.Parent
+            Pde = DeToBeRemoved.Parent
 
             If DontDeleteIfHasChildern Then
                 Dim ChildsCount As Integer = 0
@@ -240,6 +276,7 @@ Partial Public Class EllerixADHelperClass
                 ' them.
                 For Each Child As DirectoryEntry In DeToBeRemoved.Children
                     ChildsCount += 1
+                    Child.Dispose()
                 Next
 
                 If ChildsCount = 0 Then
@@ -266,6 +303,10 @@ Partial Public Class EllerixADHelperClass
             Return True
         Catch ex As Exception
             Return False
+        Finally
+            If Pde IsNot Nothing Then
+                Pde.Dispose()
+            End If
         End Try
 
     End Function
@@ -359,6 +400,9 @@ Partial Public Class EllerixADHelperClass
             TempContainer.Dispose()
             Return True
         Catch Ex As Exception
+            If TempContainer IsNot Nothing Then
+                TempContainer.Dispose()
+            End If
             Return False
         End Try
     End Function
@@ -400,6 +444,7 @@ Partial Public Class EllerixADHelperClass
 
         If ContainerDE IsNot Nothing Then
             result = VerifyWriteContainer(ContainerDE, Is55)
+            ContainerDE.Dispose()
             GoTo ReturnBehaviour
         End If
 
@@ -632,6 +677,7 @@ ReturnBehaviour:
         If CommmitChanges Then
             DE.CommitChanges()
         End If
+        Return True
     End Function
 
 #End Region

@@ -509,8 +509,9 @@ Public Class LDAP
             ' returns False.
             If DeToBeRemoved Is Nothing Then Throw New ArgumentException("DE")
 
+            Dim prntEntry As DirectoryEntry = Nothing
             Try
-                Dim prntEntry As DirectoryEntry = DeToBeRemoved.Parent
+                prntEntry = DeToBeRemoved.Parent
 
                 If DontDeleteIfHasChildern Then
                     Dim items As DirectoryEntries = DeToBeRemoved.Children
@@ -534,6 +535,8 @@ Public Class LDAP
                 Return True
             Catch ex As Exception
                 Return False
+            Finally
+                If prntEntry IsNot Nothing Then prntEntry.Dispose()
             End Try
         End Function
 
@@ -2012,6 +2015,7 @@ Public Class LDAP
                 ' was committed, in which case the probe stays in the container.
                 Return True
             Catch ex As Exception
+                If DE2 IsNot Nothing Then DE2.Dispose()
                 Return False
             End Try
         End Function
@@ -2056,7 +2060,10 @@ Public Class LDAP
                     End Try
                 End If
 
-                If DE IsNot Nothing Then retBool = VerifyWriteContainer(DE, Is55)
+                If DE IsNot Nothing Then
+                    retBool = VerifyWriteContainer(DE, Is55)
+                    DE.Dispose()
+                End If
             End If
 
             Return retBool
