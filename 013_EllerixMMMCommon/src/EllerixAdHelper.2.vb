@@ -280,8 +280,10 @@ Partial Public Class EllerixADHelperClass
                 End If
 
                 'dispose of resources
-                MigSel_BaseLevelContainer.Close()
-                MigSel_BaseLevelContainer.Dispose()
+                If Not MigSel_BaseLevelContainer Is Nothing Then
+                    MigSel_BaseLevelContainer.Close()
+                    MigSel_BaseLevelContainer.Dispose()
+                End If
                 Return Me_DN
             End Function
             ''' <summary>
@@ -298,6 +300,7 @@ Partial Public Class EllerixADHelperClass
 
                 'get the root container for this app in ADLDS
                 Dim ADLDS_Root As DirectoryEntry = GetApplicationRoot(Ci, ExchangeOrgsContainerName)
+                If ADLDS_Root Is Nothing Then Exit Sub
                 Dim ADLDS_OrgContainer As DirectoryEntry = Nothing
                 Dim orgIdentifierName As String = String.Empty
 
@@ -482,6 +485,7 @@ Partial Public Class EllerixADHelperClass
                 ' When the partition or host object is not available, nothing is written and
                 ' ADLDS_ConsoleDN keeps its incoming value.
                 If Not ADLDS_HostObject Is Nothing Then
+                    Try
                     'This should stay set because its an exchange 2000 limitation of 20 characters for certain fields
                     'if we apply this limitation and the name has more than 20 character (not the norm in NetBos), then trim the extra characters
                     SetProp(ADLDS_HostObject, "PS-HostName", My.Computer.Name, True)
@@ -570,11 +574,13 @@ Partial Public Class EllerixADHelperClass
                     ADLDS_HostObject.CommitChanges()
                     'get the DN
                     ADLDS_ConsoleDN = ADLDS_HostObject.Properties("distinguishedName").Value
+                    Finally
                     'dispose of resources
                     ADLDS_HostObject.Close()
                     ADLDS_HostObject.Dispose()
                     ADLDS_Root.Close()
                     ADLDS_Root.Dispose()
+                    End Try
                 End If
             End Sub
             ''' <summary>
@@ -644,6 +650,8 @@ Partial Public Class EllerixADHelperClass
                             newContainer.Dispose()
                         End If
                     End If
+                    appRoot.Close()
+                    appRoot.Dispose()
 
                 Else
                     Throw New Exception("Could not locate the application partition.")
@@ -683,9 +691,11 @@ Partial Public Class EllerixADHelperClass
                 ' DirectoryEntries.Find throws when the child does not exist, so "not found"
                 ' normally arrives through the Catch. Name must be a full RDN such as "CN=x".
                 Try
-                    If Location.Children.Find(Name) Is Nothing Then
+                    Dim found As DirectoryEntry = Location.Children.Find(Name)
+                    If found Is Nothing Then
                         Return False
                     End If
+                    found.Dispose()
                     Return True
                 Catch ex As Exception
                     Return False
