@@ -68,7 +68,7 @@ Public Class FileProps
         If Name = "__PROPLEN__" OrElse Name = "__USING_OLD_PROPS_METHOD__" Then
             Throw New NotSupportedException("Cannot use the reserved name of __PROPLEN__ or __USING_OLD_PROPS_METHOD__ for property names")
         End If
-        SetData(Name, Value)
+        Return SetData(Name, Value)
     End Function
 
     Private Function SetData(ByVal Name As String, ByVal Value As Object) As Boolean
@@ -99,6 +99,7 @@ Public Class FileProps
             Return True
         End If
         If _Data.ContainsKey(Prop) Then
+            _dirty = True
             _Data.Remove(Prop)
             Return True
         Else
@@ -198,6 +199,10 @@ Public Class FileProps
                                 _Data.Add(name, br.ReadBoolean())
                             Case GetType(Byte()).FullName
                                 _Data.Add(name, br.ReadBytes(br.ReadInt32()))
+                            Case GetType(Char).FullName
+                                _Data.Add(name, br.ReadChar())
+                            Case GetType(Char()).FullName
+                                _Data.Add(name, br.ReadChars(br.ReadInt32()))
                             ' This type marks a value that could not be written. It holds the
                             ' error message and reads back as a String.
                             Case GetType(Exception).FullName
@@ -259,6 +264,11 @@ Public Class FileProps
                         ' bytes to read.
                         bw.Write(DirectCast(data.Value, Byte()).Length)
                         bw.Write(data.Value)
+                    ElseIf TypeOf (data.Value) Is Char() Then
+                        ' A length prefix is written because the reader needs it to know how many
+                        ' chars to read.
+                        bw.Write(DirectCast(data.Value, Char()).Length)
+                        bw.Write(DirectCast(data.Value, Char()))
                     Else
                         Try
                             ' This call binds at run time. A type with no BinaryWriter overload
@@ -308,6 +318,7 @@ Public Class FileProps
                             m.ReleaseMutex()
                         Catch
                         End Try
+                        m.Close()
                     End If
                 End If
             End If

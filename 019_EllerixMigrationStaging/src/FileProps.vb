@@ -34,8 +34,8 @@ Public Class FileProps
             If _Data.ContainsKey(Name) Then
                 _Data.Item(Name) = Value
             Else
-                ' Only adding a new name marks the store dirty. Replacing a value or removing a
-                ' name does not.
+                ' Adding a new name or removing one marks the store dirty. Replacing a value
+                ' does not.
                 _dirty = True
                 _Data.Add(Name, Value)
             End If
@@ -54,6 +54,7 @@ Public Class FileProps
         If _Data Is Nothing Then Return True
         ' Returns True whether or not the name existed.
         If _Data.ContainsKey(Prop) Then
+            _dirty = True
             _Data.Remove(Prop)
             Return True
         Else
@@ -129,6 +130,10 @@ Public Class FileProps
                         ElseIf g = GetType(Byte()).FullName Then
                             Dim l As Integer = rdr.ReadInt32
                             _Data.Add(Name, CType(rdr.ReadBytes(l), Byte()))
+                        ElseIf g = GetType(Char).FullName Then
+                            _Data.Add(Name, rdr.ReadChar)
+                        ElseIf g = GetType(Char()).FullName Then
+                            _Data.Add(Name, rdr.ReadChars(rdr.ReadInt32))
 
                         ElseIf g = GetType(Exception).FullName Then
                             ' A value that failed to save is read back as its message string.
@@ -177,6 +182,10 @@ Public Class FileProps
                         ' relies on it.
                         wtr.Write(CType(kvp.Value, Byte()).Length) 'right now, this is 32 bit, may need to make this 64 later if it is a problem
                         wtr.Write(kvp.Value)
+                    ElseIf TypeOf kvp.Value Is Char() Then
+                        ' Write(Char()) adds no length either, so the reader needs this count.
+                        wtr.Write(CType(kvp.Value, Char()).Length)
+                        wtr.Write(CType(kvp.Value, Char()))
 
                     Else
                         Try
@@ -255,6 +264,7 @@ Public Class FileProps
                             m.ReleaseMutex()
                         Catch
                         End Try
+                        m.Close()
                     End If
                 End If
             End If
