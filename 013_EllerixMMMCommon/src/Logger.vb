@@ -24,7 +24,9 @@ Public NotInheritable Class Logger
 
             Using m As Mutex = Ellerix.MMMCommon.HelperClass.ObtainEventLogMutex
 
-                EventLog.CreateEventSource(defaultSource, defaultLog.LogDisplayName)
+                If Not EventLog.SourceExists(defaultSource) Then
+                    EventLog.CreateEventSource(defaultSource, defaultLog.LogDisplayName)
+                End If
 
             End Using
 
