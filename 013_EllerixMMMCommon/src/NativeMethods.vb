@@ -3,7 +3,7 @@ Public NotInheritable Class NativeMethods
 #Region "WinAPI"
     Private Declare Ansi Function FindExecutableA Lib "shell32.dll" (ByVal lpFile As String, _
      ByVal lpdirectory As String, _
-     ByVal lpResult As String) As Long
+     ByVal lpResult As String) As IntPtr
 #End Region
 
     Private Sub New()
@@ -17,7 +17,7 @@ Public NotInheritable Class NativeMethods
             Dim ret As New String(" "c, 1025)
             Dim code As Long = 0
             Dim t As String = Nothing
-            code = FindExecutableA(fileName, t, ret)
+            code = FindExecutableA(fileName, t, ret).ToInt64()
 
             ' Codes below 32 are returned as "Error: (n)" text rather than thrown.
             If code >= 32 Then

@@ -258,7 +258,7 @@ Partial Public Class FrmWiz
             Dim dir As String = Nothing
 
             'get the executable name
-            rc = FindExecutableA(fileName, dir, fileS)
+            rc = FindExecutableA(fileName, dir, fileS).ToInt64()
 
             'if Error
             If rc < ERROR_SUCCESS Then Return String.Format("Error: ({0})", rc)

@@ -21,7 +21,7 @@ Partial Public Class FrmWiz
     Private Declare Function GetCurrentProcess Lib "kernel32" () As IntPtr
     Private Declare Ansi Function GetModuleHandle Lib "kernel32" Alias "GetModuleHandleA" (ByVal moduleName As String) As IntPtr
     Private Declare Ansi Function GetProcAddress Lib "kernel32" (ByVal hModule As IntPtr, ByVal procName As String) As IntPtr
-    Private Declare Ansi Function FindExecutableA Lib "shell32.dll" (ByVal lpFile As String, ByVal lpdirectory As String, ByVal lpResult As String) As Long
+    Private Declare Ansi Function FindExecutableA Lib "shell32.dll" (ByVal lpFile As String, ByVal lpdirectory As String, ByVal lpResult As String) As IntPtr
 
     Public Sub New()
         InitializeComponent()
