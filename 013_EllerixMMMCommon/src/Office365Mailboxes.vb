@@ -59,7 +59,7 @@ Public Class Office365Mailboxes
 
         Dim Data As Ellerix.MSOL.Office365Mailbox = Nothing
         For Each User As Ellerix.MSOL.Office365Mailbox In Me._Users
-            If User.ExternalDirectoryObjectId.ToLower = Id.ToLower Then
+            If User.ExternalDirectoryObjectId IsNot Nothing AndAlso User.ExternalDirectoryObjectId.ToLower = Id.ToLower Then
                 Data = User
                 Exit For
             End If
