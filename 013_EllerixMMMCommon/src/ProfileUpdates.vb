@@ -6,7 +6,7 @@ Public Class ProfileUpdates
             Return MyBase.Item(index)
         End Get
         Set(ByVal Value As Object)
-            MyBase.Add(Value)
+            MyBase.Item(index) = Value
         End Set
     End Property
     Public ReadOnly Property ContainsUpdate(ByVal FileName As String) As Boolean
@@ -23,12 +23,12 @@ Public Class ProfileUpdates
         If Dir = String.Empty Then GetUpdates = 0 : Exit Function
         If IO.Directory.Exists(Dir) Then
             Dim dp As New IO.DirectoryInfo(Dir)
-            Dim Fyls As IO.FileSystemInfo() = dp.GetFileSystemInfos
+            Dim Fyls As IO.FileSystemInfo() = dp.GetFileSystemInfos(Filter)
 
             If Not (Fyls Is Nothing) AndAlso Fyls.Length > 0 Then
                 Dim MyArray As New ArrayList()
                 For Each IdxFile As IO.FileSystemInfo In Fyls
-                    If IdxFile.Attributes <> IO.FileAttributes.Directory AndAlso IdxFile.Name.StartsWith("idx.") Then
+                    If IdxFile.Attributes <> IO.FileAttributes.Directory Then
                         MyArray.Add(New ProfileUpdate(IdxFile))
                         ' Each index file is deleted right after it is wrapped, so a later call on
                         ' the same folder never reads those records again.
