@@ -22,7 +22,7 @@ Public Class FrmGridviewInventory
     Private Sub ViewLogsToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ViewLogsToolStripMenuItem.Click
         If KryptonDataGridView1.SelectedRows Is Nothing Then Exit Sub
         ' MultiSelect is off, so SelectedRows(0) is the only selected row.
-        If KryptonDataGridView1.SelectedRows(0).Cells("LogsPathDataGridViewTextBoxColumn").Value <> Nothing Then
+        If KryptonDataGridView1.SelectedRows(0).Cells("LogsPathDataGridViewTextBoxColumn").Value IsNot Nothing AndAlso Not IsDBNull(KryptonDataGridView1.SelectedRows(0).Cells("LogsPathDataGridViewTextBoxColumn").Value) Then
             If KryptonDataGridView1.SelectedRows(0).Cells("LogsPathDataGridViewTextBoxColumn").Value <> String.Empty Then
                 'Open logs directory
                 Try
