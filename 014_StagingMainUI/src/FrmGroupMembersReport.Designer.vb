@@ -72,6 +72,7 @@ Partial Class FrmGroupMembersReport
         Me.KryptonDataGridView1.AutoGenerateColumns = False
         Me.KryptonDataGridView1.AutoSizeColumnsMode = System.Windows.Forms.DataGridViewAutoSizeColumnsMode.AllCells
         Me.KryptonDataGridView1.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.DisplayNameDataGridViewTextBoxColumn, Me.MemberDNDataGridViewTextBoxColumn, Me.MemberStatusDataGridViewTextBoxColumn, Me.MemberTypeDataGridViewTextBoxColumn, Me.MailDataGridViewTextBoxColumn, Me.SamAccountNameDataGridViewTextBoxColumn, Me.FailedReasonDataGridViewTextBoxColumn, Me.IdDataGridViewTextBoxColumn, Me.GroupGUIDBLDataGridViewTextBoxColumn})
+        Me.KryptonDataGridView1.ContextMenuStrip = Me.ContextMenuStrip1
         Me.KryptonDataGridView1.DataSource = Me.TSGroupMemberStatusBindingSource
         Me.KryptonDataGridView1.Dock = System.Windows.Forms.DockStyle.Fill
         Me.KryptonDataGridView1.Location = New System.Drawing.Point(0, 25)
