@@ -127,6 +127,18 @@ Public Class MapiTests
         session.Dispose()
     End Sub
     <Fact>
+    Public Sub MessageAddedToFolderIsSaved()
+        Dim session As Session = Nothing
+        Using store = OpenAnnsStore(session),
+              projects = store.IPMSubtree.NewSubFolder("Projects", FolderClass.FolderTypes.Generic, "\", False)
+            Using added = projects.Messages.Add()
+                added(StringTags.PR_SUBJECT_W, "|") = "Added"
+            End Using
+            Assert.Equal("Added", projects.MessageList().Values.Single)
+        End Using
+        session.Dispose()
+    End Sub
+    <Fact>
     Public Sub RpcOverHttpSettingsReadBack()
         Dim profile = NewAnnsProfile()
         profile.ROHSettings = New MAPI33.Helpers.Profile.RpcOnHttp With {.UseRpcOnHttpMode = True, .UseSslOnly = True, .HttpFirstOnSlow = True,
