@@ -184,6 +184,26 @@ Public Class MapiTests
         session.Dispose()
     End Sub
     <Fact>
+    Public Sub FolderAclEntryChangedOrDeletedBeforeSave()
+        Dim session As Session = Nothing
+        Using store = OpenAnnsStore(session),
+              teamFolder = store.IPMSubtree.NewSubFolder("Shared", FolderClass.FolderTypes.Generic, "\", False)
+            Const CarlDN As String = "/o=Contoso/ou=Exchange Administrative Group/cn=Recipients/cn=carl"
+            Using acl As New ACLClass(teamFolder)
+                acl.AddACE(MAPI33.EntryIds.ABUSERPERMANENTENTRYID.Create(BobDN), ACLClass.ACEClass.AceRights.RightsNone, ACLClass.ACEClass.AceRoles.RoleReviewer)
+                acl.AddACE(MAPI33.EntryIds.ABUSERPERMANENTENTRYID.Create(BobDN), ACLClass.ACEClass.AceRights.RightsNone, ACLClass.ACEClass.AceRoles.RoleEditor)
+                acl.AddACE(MAPI33.EntryIds.ABUSERPERMANENTENTRYID.Create(CarlDN), ACLClass.ACEClass.AceRights.RightsNone, ACLClass.ACEClass.AceRoles.RoleAuthor)
+                acl.DeleteACE(CarlDN)
+                acl.SaveChanges()
+            End Using
+            Using acl As New ACLClass(teamFolder)
+                Assert.Equal({BobDN}, acl.UserDNs)
+                Assert.Equal(ACLClass.ACEClass.AceRoles.RoleEditor, acl(BobDN).Role)
+            End Using
+        End Using
+        session.Dispose()
+    End Sub
+    <Fact>
     Public Sub EntryIDsParseAndBuild()
         ' A mailbox store entry ID built by MapiNET is read back by 012's own parser and by MapiNET.
         Dim storeID As New MapiNET.EIDs.MailboxStoreEntryID(AnnDN, "MBX1")
