@@ -180,6 +180,11 @@ Public Class MapiTests
             Dim reread = New RulesTable(teamFolder).rows.Cast(Of RulesTable.RuleItemClass).Single
             Assert.Equal("Move reports", reread.PR_RULE_NAME)
             Assert.Equal(10, reread.PR_RULE_SEQUENCE)
+            ' A rule deleted from the table is removed from the folder when the table is saved.
+            Dim current As New RulesTable(teamFolder)
+            current.rows(0).DeleteRule()
+            teamFolder.Rules = current
+            Assert.Equal(0, New RulesTable(teamFolder).rows.Count)
         End Using
         session.Dispose()
     End Sub
@@ -241,6 +246,8 @@ Public Class MapiTests
             Assert.Equal({service.UID}, copy.ManifestSection.PR_SERVICES)
             Assert.Equal(pst, CStr(copied.Providers.Cast(Of RegProfs.ProfileProvider).Single()(RegProfs.Utility.PR_PST_PATH_W)))
             Assert.True(RegProfs.Profile.Exists(name & " copy"))
+            ' Copying again onto the existing profile without overwrite is refused.
+            Assert.Throws(Of ArgumentException)(Function() original.Copy(name & " copy"))
         Finally
             copy.Delete()
             original.Delete()
