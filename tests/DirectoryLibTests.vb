@@ -138,6 +138,7 @@ Public Class DirectoryLibTests
         Assert.Equal(New DistinguishedName("ou=sales,dc=X"), user.Parent)
         Assert.True(New DistinguishedName("DC=x").ContainsChild(user))
         Assert.False(New DistinguishedName("OU=Sales,DC=y").ContainsChild(user))
+        Assert.NotEqual(New DistinguishedName("CN=a+SN=b+OU=c,DC=x"), New DistinguishedName("CN=a+SN=c+OU=b,DC=x"))
     End Sub
 
 End Class
