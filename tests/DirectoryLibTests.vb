@@ -83,6 +83,22 @@ Public Class DirectoryLibTests
         Assert.False(EllerixADHelperClass.EllerixADHelper.MatchUser(False, source, target, Selection("Bob Brown", "bbrown", "bob.brown@source.example"), False))
     End Sub
 
+    ''' <summary>
+    ''' A path with a server and no port whose name holds a leading space and a comma binds
+    ''' through the escaped retry of GetAdObject.
+    ''' </summary>
+    <Fact>
+    Public Sub BindsAPathWhoseNameNeedsEscaping()
+        Dim migrated As New DirectoryEntry("LDAP://127.0.0.2/OU=Migrated,DC=target,DC=example", "TARGET\Administrator", "Target#Pass1")
+        Dim contact = migrated.Children.Add("CN=\20Smith\, John", "contact")
+        contact.Properties("mail").Value = "jsmith@target.example"
+        contact.CommitChanges()
+
+        Dim entry = EllerixADHelperClass.EllerixADHelper.GetAdObject("LDAP://127.0.0.2/CN= Smith, John,OU=Migrated,DC=target,DC=example", "TARGET", "Administrator", "Target#Pass1")
+        Assert.NotNull(entry)
+        Assert.Equal("jsmith@target.example", entry.Properties("mail").Value)
+    End Sub
+
     Private Shared Function Selection(displayName As String, samAccountName As String, mail As String) As MigrationSelection
         Dim result As New MigrationSelection
         result.SourceRecipient.DisplayName = displayName
