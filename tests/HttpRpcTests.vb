@@ -58,6 +58,19 @@ Public Class HttpRpcTests
     End Sub
 
     <Fact>
+    Public Sub ConnectWithoutTimeOffsetIsAnsweredAndTheServerGoesOn()
+        Using server = StartServer(New Dictionary(Of String, Object))
+            Dim req As Net.HttpWebRequest = DirectCast(Net.WebRequest.Create("http://localhost:" & server.Port & "/Tests/connect"), Net.HttpWebRequest)
+            req.Headers.Add("X-AuthID", "tester")
+            req.Timeout = 10000
+            Dim ex = Assert.Throws(Of Net.WebException)(Sub() req.GetResponse().Close())
+            Assert.Equal(Net.WebExceptionStatus.ProtocolError, ex.Status)
+            Assert.Equal(Net.HttpStatusCode.BadRequest, DirectCast(ex.Response, Net.HttpWebResponse).StatusCode)
+            Assert.True(New Client(server.Port).Connect("tester", True))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ServerExceptionIsThrownAtTheClient()
         Using server = StartServer(New Dictionary(Of String, Object))
             Dim c As New Client(server.Port)
