@@ -226,6 +226,29 @@ Public Class ContactCleanupTests
                   End Sub)
     End Sub
 
+    ''' <summary>Two groups that are members of each other, listed with groups as containers and subcontainers on.</summary>
+    <Fact>
+    Public Sub GroupsThatAreMembersOfEachOtherOpenAsContainers()
+        Dim doc = XDocument.Load(_directoryFile)
+        doc.Root.Elements("forest").Last().Add(<object dn=<%= "CN=Ring A" & Ou %> class="group" displayName="Ring A" groupType="8"><a n="member"><%= "CN=Ring B" & Ou %></a></object>,
+            <object dn=<%= "CN=Ring B" & Ou %> class="group" displayName="Ring B" groupType="8"><a n="member"><%= "CN=Ring A" & Ou %></a></object>)
+        doc.Save(_directoryFile)
+        Dim picker As New frmAccountPicker(False)
+        picker._PublicItems.SetRoot("127.0.0.2:389", "TARGET\Administrator", "Target#Pass1", "", False)
+        picker._PublicItems.AvailableObjectTypes = frmObjectTypes.DefaultType.Groups
+        picker._PublicItems.EnabledObjectTypes = frmObjectTypes.DefaultType.Groups
+        Answering(Sub() picker.ShowDialog(),
+                  Sub(f)
+                      picker.btnShowTree.PerformClick()
+                      picker.AdTree.TopNode.Nodes.Cast(Of UltraTreeNode).First(Function(n) n.Text = "Contacts").Selected = True
+                      picker.popTree.Close()
+                      picker.chkSubcontainers.Checked = True
+                      picker.chkGroupsAsContainers.Checked = True
+                      Assert.Equal({"Partners", "Ring A", "Ring B"}, picker.dsMain.Rows.Cast(Of Infragistics.Win.UltraWinDataSource.UltraDataRow).Select(Function(r) CStr(r("DisplayName"))).OrderBy(Function(n) n))
+                      picker.btnCancel.PerformClick()
+                  End Sub)
+    End Sub
+
     <Fact>
     Public Sub TheScanCountsReadyContactsAndThoseWithIssuesAndExportsTheList()
         Dim wiz = Connect("Target#Pass1")
