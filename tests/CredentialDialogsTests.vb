@@ -37,6 +37,37 @@ Public Class CredentialDialogsTests
     End Sub
 
     <Fact>
+    Public Sub EditedCredential_KeepsItsPassword()
+        Dim server As String = "dc-" & Guid.NewGuid.ToString
+        Dim stored As clsCredentials = clsCredentials.Load
+        stored.AddCredential("SOURCE\Administrator", "Source#Pass1", server)
+        stored.Save()
+        Using store As New frmCredentials
+            ' Edit changes only the server; the password box is left as it opens.
+            Dim timer As New Timer With {.Interval = 50}
+            AddHandler timer.Tick, Sub()
+                                       Dim entry As frmNewCreds = Application.OpenForms.OfType(Of frmNewCreds).FirstOrDefault
+                                       If entry Is Nothing OrElse Not entry.Visible Then Return
+                                       timer.Stop()
+                                       entry.ConnectionEditor1.Server = server & "-moved"
+                                       entry.btnOk.PerformClick()
+                                   End Sub
+            store.Show()
+            For Each item As Infragistics.Win.UltraWinListView.UltraListViewItem In store.lvCredentials.Items
+                item.Selected = (item.Value = server)
+            Next
+            timer.Start()
+            store.btnEdit.PerformClick()
+            timer.Dispose()
+        End Using
+        Dim saved As clsCredentials = clsCredentials.Load
+        Dim credential As Connection = saved.Single(Function(c) c.Server = server & "-moved")
+        saved.Remove(credential)
+        saved.Save()
+        Assert.Equal("Source#Pass1", credential.Password)
+    End Sub
+
+    <Fact>
     Public Sub Connect_ListsTheDomainControllers()
         Using entry As New frmCredentialsEntryForm
             Dim connected As Connection = Nothing
