@@ -174,6 +174,7 @@ Public Class FrmStaleAccounts
                 ' Catch reports it and nothing is purged.
                 Dim op As Staging.options = Staging.options.DeSerializeFromFile(CType(Me._ConnectionAgreement, FrmMainUI.ConnectionAgreement).OptionsFilePath)
                 Dim GroupTargetBase As String = String.Empty
+                Dim removedAny As Boolean = False
                 ' One global catalog connection is opened and shared by every selected row.
                 Using GC As DirectoryServices.DirectoryEntry = Staging.LDAP.GetFirstGCInDomain(op.TargetCreds.ServerName, op.TargetCreds.NetworkCreds, True, op.TargetCreds.LdapPort, DirectoryServices.AuthenticationTypes.Secure Or DirectoryServices.AuthenticationTypes.ServerBind, GroupTargetBase)
                     For Each row As DataGridViewRow In KryptonDataGridView1.SelectedRows
@@ -195,12 +196,14 @@ Public Class FrmStaleAccounts
                                     ' Rows deleted from the target are dropped from the dataset so
                                     ' they leave the report.
                                     _ds.Tables.Item(0).Rows.Remove(CType(row.DataBoundItem, DataRowView).Row)
+                                    removedAny = True
                                 Else
                                     ' A row missing from the target counts as a warning (HasError
                                     ' True) but is still dropped from the dataset, since nothing
                                     ' is left to purge.
                                     results.Add(New PurgeResults(row.Cells(0).Value, row.Cells(1).Value, row.Cells(2).Value, "Completed with warnings - Could not be found in target forest.", True))
                                     _ds.Tables.Item(0).Rows.Remove(CType(row.DataBoundItem, DataRowView).Row)
+                                    removedAny = True
                                 End If
                             End Using
                         Catch ex As Exception
@@ -212,7 +215,7 @@ Public Class FrmStaleAccounts
                 End Using
                 'We finished 
                 'Accept changes in the db
-                If _ds.HasChanges Then
+                If removedAny OrElse _ds.HasChanges Then
                     ' AcceptChanges commits the removals so the written XML no longer holds the
                     ' deleted rows. The file is rewritten only when at least one row was removed.
                     _ds.AcceptChanges()
