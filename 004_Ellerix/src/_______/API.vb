@@ -40,11 +40,11 @@ Module API
     Public Declare Auto Function SetMailslotInfo Lib "kernel32.dll" (ByVal Mailslot As IntPtr, ByVal ReadTimeout As Integer) As Boolean
 
     <StructLayout(LayoutKind.Sequential)> Public Structure OVERLAPPED
-        Dim [internal] As Integer
-        Dim internalHigh As Integer
+        Dim [internal] As IntPtr
+        Dim internalHigh As IntPtr
         Dim offset As Integer
         Dim OffsetHigh As Integer
-        Dim hEvent As Integer
+        Dim hEvent As IntPtr
     End Structure
 
     <StructLayout(LayoutKind.Sequential)> Private Structure SECURITY_ATTRIBUTES

@@ -20,11 +20,11 @@ Namespace ЛИСЭНСЬ
         ''' to one of these structures, never a null pointer.
         ''' </summary>
         Structure OVERLAPPED
-            Dim internal As Int32
-            Dim internalHigh As Int32
+            Dim internal As IntPtr
+            Dim internalHigh As IntPtr
             Dim offset As Int32
             Dim OffsetHigh As Int32
-            Dim hEvent As Int32
+            Dim hEvent As IntPtr
         End Structure
 
         ''' <summary>
