@@ -69,7 +69,7 @@ Namespace ЛИСЭНСЬ
 
             Do While (info.MessageCount <> 0)
 
-                If (info.NextSize <> 0) Then
+                If (info.NextSize >= 0) Then
 
                     pbuff = Marshal.AllocHGlobal(info.NextSize)
 
@@ -104,7 +104,7 @@ Namespace ЛИСЭНСЬ
             If (info.MessageCount = 0) Then Return New String() {}
             Do While (info.MessageCount <> 0)
 
-                If (info.NextSize <> 0) Then
+                If (info.NextSize >= 0) Then
                     strData = New StringBuilder(info.NextSize)
                     API.ReadFile(hMailslot, strData, info.NextSize, numRead, Nothing)
                     info = MailSlotInfo(hMailslot)
@@ -121,6 +121,7 @@ Namespace ЛИСЭНСЬ
         Public Sub Start()
             thReadSlot = New Thread(AddressOf ReadSlot)
             thReadSlot.Name = "readslot"
+            thReadSlot.IsBackground = True
             thReadSlot.Start()
         End Sub
         Public ReadOnly Property Started() As Boolean
@@ -146,7 +147,7 @@ Namespace ЛИСЭНСЬ
 
                     Do While (info.MessageCount <> 0)
 
-                        If (info.NextSize <> 0) Then
+                        If (info.NextSize >= 0) Then
 
                             pbuff = Marshal.AllocHGlobal(info.NextSize)
 
