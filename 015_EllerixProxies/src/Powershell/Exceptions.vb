@@ -18,6 +18,19 @@ Namespace Powershell
         End Sub
 
         ''' <summary>
+        ''' Needed so the exception can be rebuilt when it is deserialized, including its inner exceptions.
+        ''' </summary>
+        Protected Sub New(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext)
+            MyBase.New(info, context)
+            Me.Exceptions = DirectCast(info.GetValue("Exceptions", GetType(Exception())), Exception())
+        End Sub
+
+        Public Overrides Sub GetObjectData(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext)
+            MyBase.GetObjectData(info, context)
+            info.AddValue("Exceptions", Me.Exceptions, GetType(Exception()))
+        End Sub
+
+        ''' <summary>
         ''' Copies the sequence into an array, so later changes to the source are not seen here. A
         ''' Nothing sequence throws from ToArray.
         ''' </summary>
@@ -105,6 +118,20 @@ Namespace Powershell
 
         Protected Sub New(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext)
             MyBase.New(info, context)
+            _activity = info.GetString("Activity")
+            _category = info.GetString("Category")
+            _reason = info.GetString("Reason")
+            _target = info.GetString("Target")
+            _targetType = info.GetString("TargetType")
+        End Sub
+
+        Public Overrides Sub GetObjectData(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext)
+            MyBase.GetObjectData(info, context)
+            info.AddValue("Activity", _activity)
+            info.AddValue("Category", _category)
+            info.AddValue("Reason", _reason)
+            info.AddValue("Target", _target)
+            info.AddValue("TargetType", _targetType)
         End Sub
 
         Public ReadOnly Property Activity As String
