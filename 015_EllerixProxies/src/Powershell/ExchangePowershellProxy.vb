@@ -76,15 +76,17 @@ Public Class ExchangePowershellProxy : Implements IDisposable
     Public Sub AddRef()
         ' A session closed for lack of references leaves the monitor waiting. The first new
         ' reference wakes it so the session is rebuilt.
-        If (_refCount = 0) AndAlso (Not Ready) Then _sessionReactivationEvent.Set()
-        _refCount += 1
+        If Interlocked.Increment(_refCount) = 1 Then _sessionReactivationEvent.Set()
     End Sub
 
     Public Sub ReleaseRef()
-        _refCount -= 1
         ' Extra releases stop at zero. At zero the monitor closes the session at the next idle
         ' cycle instead of rebuilding it.
-        If _refCount < 0 Then _refCount = 0
+        Dim cur As Integer
+        Do
+            cur = Thread.VolatileRead(_refCount)
+            If cur <= 0 Then Exit Sub
+        Loop While Interlocked.CompareExchange(_refCount, cur - 1, cur) <> cur
     End Sub
 
     Private _serverName As String
@@ -202,12 +204,12 @@ Public Class ExchangePowershellProxy : Implements IDisposable
         ''    gets restarted while the client holds a reference
         ''    to it
         _sessionRestartEvent.WaitOne()
-        Interlocked.Increment(_activeCallCount)
 
         Try
             Dim res As New Collection(Of PSObject)
 
             If PipeTogether Then
+                Interlocked.Increment(_activeCallCount)
                 SyncLock _ps
                     _ps.Commands.Clear()
                     _ps.Streams.ClearStreams()
@@ -266,7 +268,7 @@ Public Class ExchangePowershellProxy : Implements IDisposable
                 Return res
             End If
         Finally
-            Interlocked.Decrement(_activeCallCount)
+            If PipeTogether Then Interlocked.Decrement(_activeCallCount)
         End Try
     End Function
 
@@ -515,6 +517,7 @@ Public Class ExchangePowershellProxy : Implements IDisposable
             Next
 
             _ps.Dispose()
+            _runspace.Dispose()
             ' _ready False also ends the monitor thread at its next check.
             _ready = False
         End SyncLock
@@ -542,7 +545,8 @@ Public Class ExchangePowershellProxy : Implements IDisposable
             ' With no references the session is closed and not rebuilt until AddRef is called;
             ' otherwise it is rebuilt right away.
             Dim forceTerminate As Boolean = False
-            If _refCount = 0 Then
+            _sessionReactivationEvent.Reset()
+            If Thread.VolatileRead(_refCount) = 0 Then
                 '' Flag the session for terminating
                 forceTerminate = True
 
@@ -573,7 +577,11 @@ Public Class ExchangePowershellProxy : Implements IDisposable
             System.Diagnostics.Trace.TraceInformation("Closing current session: " + _serverName)
 
             '' Close the session
-            CloseSession()
+            Try
+                CloseSession()
+            Catch ex As Exception
+                System.Diagnostics.Trace.TraceWarning("Error closing session on " + _serverName + ": " + ex.Message)
+            End Try
 
             ' The restart event stays reset while this thread is parked here. Calls from every
             ' other thread block until AddRef wakes it and the session is rebuilt.
@@ -581,15 +589,18 @@ Public Class ExchangePowershellProxy : Implements IDisposable
                 System.Diagnostics.Trace.TraceInformation("Session closed on " + _serverName + ".  Waiting for reactivation...")
                 '' Wait for the reactivation
 
-                _sessionReactivationEvent.Reset()
                 _sessionReactivationEvent.WaitOne()
             End If
 
             '' Recreate the session
             System.Diagnostics.Trace.TraceInformation("Creating new session: " + _serverName)
 
-            RecreateSession()
-            System.Diagnostics.Trace.TraceInformation("New session created: " + _serverName)
+            Try
+                RecreateSession()
+                System.Diagnostics.Trace.TraceInformation("New session created: " + _serverName)
+            Catch ex As Exception
+                System.Diagnostics.Trace.TraceError("Error creating new session on " + _serverName + ": " + ex.Message)
+            End Try
             ' Restarts the countdown before opening the gate, so the next wait starts from the
             ' full timeout.
             _idleTimeLeftSeconds = _idleTimeoutSeconds
@@ -754,10 +765,12 @@ Public Class ExchangePowershellProxy : Implements IDisposable
             ' The monitor starts before the session exists. If connecting fails, _ready stays
             ' False, and the thread exits at its first check, which comes only after its first
             ' idle wait.
-            _thIdleChecker = New System.Threading.Thread(AddressOf IdleExpireRecreate)
-            _thIdleChecker.IsBackground = True
-            _thIdleChecker.Name = "Session Idle Monitor"
-            _thIdleChecker.Start()
+            If _thIdleChecker Is Nothing OrElse Not _thIdleChecker.IsAlive Then
+                _thIdleChecker = New System.Threading.Thread(AddressOf IdleExpireRecreate)
+                _thIdleChecker.IsBackground = True
+                _thIdleChecker.Name = "Session Idle Monitor"
+                _thIdleChecker.Start()
+            End If
             Dim res1 = _ps.Invoke()
             If (_ps.Streams.Error.Count <> 0) Then
                 Throw _ps.Streams.Error(0).Exception
@@ -881,10 +894,12 @@ Public Class ExchangePowershellProxy : Implements IDisposable
             ' Unlike the Office 365 path, the monitor starts only after the session options script
             ' has succeeded.
             _idleTimeLeftSeconds = _idleTimeoutSeconds
-            _thIdleChecker = New System.Threading.Thread(AddressOf IdleExpireRecreate)
-            _thIdleChecker.IsBackground = True
-            _thIdleChecker.Name = "Session Idle Monitor"
-            _thIdleChecker.Start()
+            If _thIdleChecker Is Nothing OrElse Not _thIdleChecker.IsAlive Then
+                _thIdleChecker = New System.Threading.Thread(AddressOf IdleExpireRecreate)
+                _thIdleChecker.IsBackground = True
+                _thIdleChecker.Name = "Session Idle Monitor"
+                _thIdleChecker.Start()
+            End If
 
             _ps.Commands.Clear()
             _ps.AddCommand("New-PSSession")
