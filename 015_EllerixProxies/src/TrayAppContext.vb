@@ -116,11 +116,16 @@ Public Class TrayAppContext
         MyBase.OnMainFormClosed(sender, e)
     End Sub
     Protected Overrides Sub Dispose(disposing As Boolean)
+        If disposing Then
+            If _trayIcon IsNot Nothing Then _trayIcon.Dispose()
+            If _menuStrip IsNot Nothing Then _menuStrip.Dispose()
+        End If
         MyBase.Dispose(disposing)
     End Sub
 
     Private Sub AppContext_ThreadExit(ByVal sender As Object, ByVal e As EventArgs) Handles Me.ThreadExit
-
+        If _trayIcon IsNot Nothing Then _trayIcon.Dispose()
+        If _menuStrip IsNot Nothing Then _menuStrip.Dispose()
 
     End Sub
 
