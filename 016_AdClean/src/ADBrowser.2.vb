@@ -96,8 +96,15 @@ Public Class ADHelper
             ' Sorting is requested from the server on displayName, so entries that lack it are
             ' ordered by the server's rules.
             .Sort = New SortOption("displayName", SortDirection.Ascending)
-            theseresults = .FindAll
+            Try
+                theseresults = .FindAll
+            Catch
+                If Not Me.entry Is Nothing Then entry.Close()
+                TheSearcher.Dispose()
+                Throw
+            End Try
         End With
+        TheSearcher.Dispose()
         TheSearcher = Nothing
 
         Try
@@ -154,6 +161,8 @@ Public Class ADHelper
             End If
         Catch ex As Exception
         End Try
+
+        If Not theseresults Is Nothing Then theseresults.Dispose()
 
         Try
             If Not Me.entry Is Nothing Then
