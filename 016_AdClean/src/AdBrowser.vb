@@ -39,6 +39,8 @@ Public Class AdBrowser
         OnlyAllUsers = 7
     End Enum
     Private _selectedDirectoryObject As DirectoryEntry
+    Private _designSelectionType As Infragistics.Win.UltraWinTree.SelectType
+    Private _pendingSelection As Infragistics.Win.UltraWinTree.SelectEventArgs
 
 #Region " Windows Form Designer generated code "
 
@@ -49,6 +51,7 @@ Public Class AdBrowser
         InitializeComponent()
 
         'Add any initialization after the InitializeComponent() call.
+        _designSelectionType = treeview2.Override.SelectionType
         Images = New Hashtable
         oSelectedNodesCollection = New Infragistics.Win.UltraWinTree.SelectedNodesCollection
         alAllowedObjectClasses = New ArrayList
@@ -85,6 +88,7 @@ Public Class AdBrowser
                 de = New DirectoryEntry(Path)
             End If
             FullDomainName = Ellerix.Migration.Staging.LDAP.Common.GetStringProp(de, "defaultNamingContext", vbCr)
+            de.Close()
         Catch ex As Exception
         End Try
         Return FullDomainName
@@ -141,7 +145,7 @@ Public Class AdBrowser
         End If
 
         RootNode.LeftImages.Add(Me.Images("DOMAIN"))
-        Dim DomainName As String = GetDomainName("LDAP://" & Authpackage.ServerName, Authpackage)
+        Dim DomainName As String = If(Authpackage Is Nothing, String.Empty, GetDomainName("LDAP://" & Authpackage.ServerName, Authpackage))
         If DomainName <> "" Then RootNode.Text = DomainName
         treeview2.Nodes.Add(RootNode)
         treeview2.Nodes(0).Expanded = True
@@ -155,6 +159,8 @@ Public Class AdBrowser
         ' Every other case keeps the single selection set in the designer.
         If AllowedObjects = 2 And allowMultiSelection Then
             treeview2.Override.SelectionType = Infragistics.Win.UltraWinTree.SelectType.Extended
+        Else
+            treeview2.Override.SelectionType = _designSelectionType
         End If
         DoDummyNode(RootNode)
     End Sub
@@ -186,6 +192,8 @@ Public Class AdBrowser
 
             If AllowedObjects = 2 And allowMultiSelection Then
                 treeview2.Override.SelectionType = Infragistics.Win.UltraWinTree.SelectType.Extended
+            Else
+                treeview2.Override.SelectionType = _designSelectionType
             End If
 
             DoDummyNode(RootNode)
@@ -327,6 +335,8 @@ Public Class AdBrowser
                 adh.GetChildEntries(CStr(node.Tag), AllowedObject, AuthPackage, alexceptions, mode)
             End If
         Catch ex As Exception
+            treeview2.EndUpdate()
+            System.Windows.Forms.Cursor.Current = Cursors.Default
             Throw New Exception("Error connecting: " & If(ex.InnerException, ex).ToString, ex)
         End Try
         Dim myenumerator As IDictionaryEnumerator = adh.Children.GetEnumerator()
@@ -360,7 +370,7 @@ Public Class AdBrowser
                     child.LeftImages.Add(Me.Images("GROUP"))
                 Case "computer"
                     child.LeftImages.Add(Me.Images("COMPUTER"))
-                Case "publicfolder"
+                Case "publicFolder"
                     child.LeftImages.Add(Me.Images("CONT"))
                 Case "foreignSecurityPrincipal"
                     child.LeftImages.Add(Me.Images("FOREIGNSECURITY"))
@@ -398,6 +408,10 @@ Public Class AdBrowser
     End Sub
 
     Private Sub treeview2_AfterSelect(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinTree.SelectEventArgs) Handles treeview2.AfterSelect
+        If BwAddNodes.IsBusy Then
+            _pendingSelection = e
+            Exit Sub
+        End If
         _SelectedObject = Nothing
         ' The entry for the previous selection is closed before a new one can be opened.
         If Not Me._selectedDirectoryObject Is Nothing Then
@@ -406,6 +420,7 @@ Public Class AdBrowser
             Catch ex As Exception
 
             End Try
+            _selectedDirectoryObject = Nothing
         End If
         'add selection to array
         MultiSelection = New ArrayList
@@ -453,10 +468,10 @@ Public Class AdBrowser
             End If
             RaiseEvent SelectionMade()
         End If
-        ' Opens an entry for the current selection with the stored credentials and authentication
-        ' type. Any failure is ignored and raises no event.
+        ' Unless the worker is filling the selection, opens an entry for the current selection with
+        ' the stored credentials and authentication type. Any failure is ignored and raises no event.
         Try
-            _selectedDirectoryObject = New DirectoryEntry(_SelectedObject.ObjectPath, _Authpackage.Domain & "\" & _Authpackage.UserName, _Authpackage.Password, _Authpackage.authenticationType)
+            If Not BwAddNodes.IsBusy Then _selectedDirectoryObject = New DirectoryEntry(_SelectedObject.ObjectPath, _Authpackage.Domain & "\" & _Authpackage.UserName, _Authpackage.Password, _Authpackage.authenticationType)
 
         Catch ex As Exception
 
@@ -627,7 +642,7 @@ Public Class AdBrowser
     End Sub
 
     ''' <summary>
-    ''' completedWorkAsync is raised before the UI is restored. SelectionMade comes last, once
+    ''' completedWorkAsync is raised before the UI is restored. SelectionMade comes after that, once
     ''' MultiSelection holds every filled object.
     ''' </summary>
     Private Sub BwAddNodes_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BwAddNodes.RunWorkerCompleted
@@ -637,6 +652,11 @@ Public Class AdBrowser
         treeview2.EndUpdate()
         PB.Visible = False
         RaiseEvent SelectionMade()
+        If _pendingSelection IsNot Nothing Then
+            Dim pending As Infragistics.Win.UltraWinTree.SelectEventArgs = _pendingSelection
+            _pendingSelection = Nothing
+            treeview2_AfterSelect(treeview2, pending)
+        End If
 
     End Sub
 

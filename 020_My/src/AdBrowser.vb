@@ -62,6 +62,7 @@ Public Class AdBrowser
       End If
       ' Returns empty on any failure, and callers then keep the default "Root" caption.
       GetDomainName = Ellerix.Migration.Staging.LDAP.Common.GetStringProp(oRootDSE, "defaultNamingContext", vbCr)
+      oRootDSE.Close()
     Catch ex As Exception
 
     End Try
@@ -271,6 +272,8 @@ Public Class AdBrowser
         adh.GetChildEntries(CStr(node.Tag), AllowedObject, AuthPackage, alexceptions, mode)
       End If
     Catch ex As Exception
+      treeview2.EndUpdate()
+      Cursor.Current = System.Windows.Forms.Cursors.Default
       Throw New Exception("Error connecting: " & If(ex.InnerException, ex).ToString())
     End Try
     nodeIterator = adh.Children.GetEnumerator()
