@@ -145,6 +145,14 @@ Partial Public Class FrmAdClean
             End With
             TRet.Add(RollBackPropTargetaddress)
 
+            'mail existing (rollback support)
+            Dim RollBackPropMail As New RollBackProp
+            With RollBackPropMail
+                .PropName = "mail"
+                .Value = Ellerix.Migration.Staging.LDAP.Common.GetProp(Sde, "mail", False)
+            End With
+            TRet.Add(RollBackPropMail)
+
             _Proxyaddresses.Add("SMTP:" & _Targetaddress)
 
             Sde.Properties("proxyAddresses").Value = _Proxyaddresses.ToArray
@@ -182,6 +190,8 @@ Partial Public Class FrmAdClean
                 Sde.Properties("mailNickname").Value = "MIG$" & Ellerix.Migration.Staging.LDAP.Common.GetStringProp(Sde, "mailNickname", vbCr)
                 Sde.CommitChanges()
             Catch ex As Exception
+                Sde.RefreshCache()
+                DoRollBack(Sde, TRet)
                 Throw New Exception("Could not modify source contacts MailNickName for conversion", ex)
             End Try
 
@@ -204,6 +214,8 @@ Partial Public Class FrmAdClean
                 Sde.Properties("legacyExchangeDN").Value &= "$MIGRATED"
                 Sde.CommitChanges()
             Catch ex As Exception
+                Sde.RefreshCache()
+                DoRollBack(Sde, TRet)
                 Throw New Exception("Could not modify source contacts legacyExchangeDN for conversion", ex)
             End Try
 
@@ -235,6 +247,8 @@ Partial Public Class FrmAdClean
         Try
             Ellerix.Migration.Staging.LDAP.Common.SetProp(Sde, "msExchHideFromAddressLists", True, True)
         Catch ex As Exception
+            Sde.RefreshCache()
+            DoRollBack(Sde, TRet)
             Throw New Exception("Could not modify source contacts msExchHideFromAddressLists for conversion", ex)
         End Try
 
@@ -274,6 +288,8 @@ Partial Public Class FrmAdClean
             End If
             Sde.CommitChanges()
         Catch ex As Exception
+            Sde.RefreshCache()
+            DoRollBack(Sde, TRet)
             Throw New Exception("Could not modify source contacts info for conversion", ex)
         End Try
 
@@ -288,9 +304,9 @@ Partial Public Class FrmAdClean
         'badchars are '*=+[]\|;:"<>,./?
         Try
             ' Length is checked before replacement; replacing characters never changes the length.
-            ' A Nothing input throws here, is caught, and Nothing comes back with onError
+            ' A Nothing input throws inside this Try, is caught, and Nothing comes back with onError
             ' unchanged.
-            If inputStr.Length > 20 Then
+            If Not IsAliasNotSamAccountName AndAlso inputStr.Length > 20 Then
                 onError = "SamAccountName is larger than 20 characters"
                 Return Nothing
             End If
