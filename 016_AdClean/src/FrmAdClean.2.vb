@@ -96,7 +96,7 @@ Partial Public Class FrmAdClean
                     End If
                 Next
             Catch ex As Exception
-
+                MsgBox("Error adding the selected contacts. The error was: " & ex.ToString, MsgBoxStyle.Critical, "Error adding contacts")
             Finally
                 RefrestSelectionListView()
                 Me.Cursor = tmpcur
@@ -279,11 +279,20 @@ Partial Public Class FrmAdClean
         End Try
         Try
             For Each _3Item As KeyValuePair(Of Guid, ContactSelection) In _SelectedItems
+                Dim SrcContactObject As DirectoryEntry = Nothing
                 'NOT READY/SELECTED FOR MIGRATION
                 If _3Item.Value.Status = ObjectStatus.HasIssues Or _3Item.Value.Status = ObjectStatus.Pending Then
                     'RELOAD THE SOURCE USER OBJECT
                     Dim Exc As Exception = Nothing
-                    Dim SrcContactObject As DirectoryEntry = GetAdObject("LDAP://" & _TargetOrg.Creds.ServerName & ":" & _TargetOrg.Creds.LdapPort.ToString & "/" & _3Item.Value.BrowseDataRow("Distinguished Name"), _TargetOrg.Creds.Domain, _TargetOrg.Creds.Username, _TargetOrg.Creds.Password, False, False, Exc)
+                    SrcContactObject = GetAdObject("LDAP://" & _TargetOrg.Creds.ServerName & ":" & _TargetOrg.Creds.LdapPort.ToString & "/" & _3Item.Value.BrowseDataRow("Distinguished Name"), _TargetOrg.Creds.Domain, _TargetOrg.Creds.Username, _TargetOrg.Creds.Password, False, False, Exc)
+                    If SrcContactObject Is Nothing Then
+                        Dim tmpMessage As String = "The contact object " & CStr(_3Item.Value.BrowseDataRow("Distinguished Name")) & " could not be loaded."
+                        If Exc IsNot Nothing Then tmpMessage &= " Error:" & Exc.ToString
+                        BGW.ReportProgress(543, New BGWReportError(_3Item.Value.ScanListViewItem, tmpMessage))
+                        _3Item.Value.Status = ObjectStatus.HasIssues
+                        _3Item.Value.LastScanNotes = tmpMessage
+                        GoTo NextItem
+                    End If
                     Dim DupeIssue As String = String.Empty
                     ' The checks run in a fixed order: alias present and not migrated, alias
                     ' length, duplicate alias, alias against sAMAccountName, proxy addresses, then
@@ -400,10 +409,6 @@ Partial Public Class FrmAdClean
 
                     End If
 
-                    If SrcContactObject IsNot Nothing Then
-                        SrcContactObject.Close()
-                        SrcContactObject.Dispose()
-                    End If
                     BGW.ReportProgress(22, _3Item.Value.ScanListViewItem) 'OK
                     ' Ready is set only after every check has passed.
                     _3Item.Value.Status = ObjectStatus.Ready
@@ -412,6 +417,10 @@ Partial Public Class FrmAdClean
                     BGW.ReportProgress(22, _3Item.Value.ScanListViewItem)
                 End If
 NextItem:
+                If SrcContactObject IsNot Nothing Then
+                    SrcContactObject.Close()
+                    SrcContactObject.Dispose()
+                End If
                 ' Cancellation is checked once per item, after that item's result and the updated
                 ' counts are reported.
                 If BGW.CancellationPending Then Exit Sub
