@@ -148,6 +148,7 @@ Partial Public Class FrmAdClean
             Case 1 'Check the target connection information before moving next.
                 ' Clearing the org, the selections and the list before validating means a failed
                 ' or changed connection never leaves selections tied to an earlier target.
+                If _TargetOrg IsNot Nothing AndAlso _TargetOrg.ExchangePowerShell IsNot Nothing Then _TargetOrg.ExchangePowerShell.dispose()
                 _TargetOrg = Nothing 'Clear the _TargetOrg Var in case someone is changing the information they provided already without restarting the application.  If someone tries this then we MUST dump the prior selections.
                 _SelectedItems.Clear()
                 ListView1.Items.Clear()
@@ -199,6 +200,7 @@ Partial Public Class FrmAdClean
                                     If testupdate <> String.Empty Then
                                         MsgBox("A remote Powershell instance was created, however, the user provided is not a member of the Recipient Management roll group. Please add the user to the group and try again.", MsgBoxStyle.Exclamation, "Missing role group")
                                         CanMoveNext = False
+                                        NewRunspace.dispose()
                                         ' Exit Sub inside this Try still runs the outer Finally,
                                         ' so the checks label is hidden and the cursor is restored
                                         ' on every early exit.
