@@ -339,7 +339,7 @@ Public Class FormBrowseAD
             For i As Integer = 0 To SelectedRecipients.Count - 1
                 Obj = SelectedRecipients(i)
                 If Not IsNothing(Obj) Then
-                    ' Top is not checked here, so the root passes in multi mode.
+                    ' Top is checked here too, so the root is refused as in single mode.
                     Select Case Obj.ObjectClass
                         Case "organizationalUnit"
                             If Not AllowContainerSelection Then
@@ -351,7 +351,7 @@ Public Class FormBrowseAD
                                 Beep()
                                 Exit Sub
                             End If
-                        Case "builtinDomain"
+                        Case "builtinDomain", "Top"
                             If Not AllowContainerSelection Then
                                 Beep()
                                 Exit Sub
