@@ -199,6 +199,7 @@ Public Class Exchange2010Administration
         Catch ex As Exception
             Errors = ex.ToString
             bReturn = False
+            shell.Dispose()
             GoTo exit_
         End Try
 
@@ -208,6 +209,8 @@ Public Class Exchange2010Administration
         Catch ex As Exception
             Errors = ex.ToString
             bReturn = False
+        Finally
+            shell.Dispose()
         End Try
 
 
@@ -259,9 +262,7 @@ exit_:
             shell.Commands.AddCommand("Add-MailboxPermission")
             shell.AddParameter("Identity", userDn)
             shell.AddParameter("User", trustee)
-            For Each p In Permissions
-                shell.AddParameter("AccessRights", p)
-            Next
+            shell.AddParameter("AccessRights", Permissions)
             ' The DirectoryServices inheritance enum is passed as is and bound by the cmdlet's
             ' InheritanceType parameter.
             shell.AddParameter("InheritanceType", inheritanceType)
@@ -520,9 +521,6 @@ exit_:
             ' A user that has no mailbox counts as success, so calling this again on an
             ' already-disabled user returns True.
             If shell.Streams.Error(0).Exception.Message.Contains(_GeneralError) OrElse shell.Streams.Error(0).Exception.Message.Contains(_DisableMailboxErrorUserHasNoMailbox) Then
-                shell.Dispose()
-                bReturn = True
-            ElseIf Errors = String.Empty Then
                 shell.Dispose()
                 bReturn = True
             Else
@@ -1278,7 +1276,10 @@ exit_:
             ElseIf shell.Streams.Error(0).Exception.Message.Contains(_CreateMailboxAlreadyHasMailboxError) Then
                 Dim strError As String = String.Empty
                 Dim Identity As PSObject = Nothing
-                Identity = CType(GetMailbox(UserDN, strError), PSObject)
+                Dim Mailboxes As Collection(Of PSObject) = TryCast(GetMailbox(UserDN, strError), Collection(Of PSObject))
+                If Not Mailboxes Is Nothing AndAlso Mailboxes.Count <> 0 Then
+                    Identity = Mailboxes(0)
+                End If
                 If Not Identity Is Nothing Then
                     If Identity.Members("IsMailboxEnabled").Value = True Then
 
@@ -1876,36 +1877,41 @@ exit_:
         Catch ex As Exception
             Errors = ex.ToString()
             bReturn = False
+            shell.Dispose()
             GoTo exit_
         End Try
 
 
         Dim ReturnMRObject As Collection(Of PSObject) = Nothing
-        ' This Invoke is outside any Try, so remote failures reach the caller as exceptions.
-        ReturnMRObject = shell.Invoke
+        Try
+            ' Invoke failures are not caught here, so remote failures reach the caller as exceptions.
+            ReturnMRObject = shell.Invoke
 
-        If ReturnMRObject.Count <> 0 AndAlso Not ReturnMRObject Is Nothing Then
-            ' Only the first address list returned is updated.
-            Dim PSO As PSObject = ReturnMRObject.Item(0)
-            If PSO.TypeNames.Contains(_TypeGAL) Then
-                ' The same PowerShell instance is reused. Clearing the commands first keeps the
-                ' second invoke from rerunning Get-GlobalAddressList.
-                shell.Commands.Clear()
-                shell.Commands.AddCommand("Update-GlobalAddressList")
-                ' The deserialized address list object itself is passed as the identity.
-                shell.AddParameter("Identity", PSO)
-                shell.Invoke()
-                If shell.Streams.Error Is Nothing OrElse shell.Streams.Error.Count = 0 Then
-                    Return True
+            If ReturnMRObject.Count <> 0 AndAlso Not ReturnMRObject Is Nothing Then
+                ' Only the first address list returned is updated.
+                Dim PSO As PSObject = ReturnMRObject.Item(0)
+                If PSO.TypeNames.Contains(_TypeGAL) Then
+                    ' The same PowerShell instance is reused. Clearing the commands first keeps the
+                    ' second invoke from rerunning Get-GlobalAddressList.
+                    shell.Commands.Clear()
+                    shell.Commands.AddCommand("Update-GlobalAddressList")
+                    ' The deserialized address list object itself is passed as the identity.
+                    shell.AddParameter("Identity", PSO)
+                    shell.Invoke()
+                    If shell.Streams.Error Is Nothing OrElse shell.Streams.Error.Count = 0 Then
+                        Return True
+                    Else
+                        Return False
+                    End If
                 Else
                     Return False
                 End If
             Else
                 Return False
             End If
-        Else
-            Return False
-        End If
+        Finally
+            shell.Dispose()
+        End Try
 exit_:
         Return bReturn
 
