@@ -122,6 +122,9 @@ Public Class Group
     End Property
     Protected Overridable Sub Dispose(ByVal disposing As Boolean)
         If Not Me.disposedValue Then
+            If disposing AndAlso Not Me._TargetDirObject Is Nothing Then
+                Me._TargetDirObject.Dispose()
+            End If
         End If
         Me.disposedValue = True
     End Sub
@@ -763,6 +766,10 @@ EndChecks:
         Else
             ' The link stage may run on a new instance, so GroupInfo is rebuilt here before member
             ' results are written.
+            If Me._TargetDirObject Is Nothing Then
+                Logic.LogEvent("The target object for source group " & LDAP.Common.GetStringProp(_BaseDirObject, My.Resources.Strings.DistinguishedName, vbCr) & " could not be found for the link stage.", Options.LogInfo, False, True, ConsoleColor.Green)
+                Return New iBase.Status(iBase.ErrStatus.Failed, "The target object for source group " & LDAP.Common.GetStringProp(_BaseDirObject, My.Resources.Strings.DistinguishedName, vbCr) & " could not be found for the link stage.", "")
+            End If
             If Me._GroupInfo Is Nothing Then BuildGroupInfoObjectForUseInReporting()
             'This is the link stage.
             If Me._Options.GroupOptions.PreserveGroupRestrictions = True Then
@@ -1534,7 +1541,7 @@ EndChecks:
                     'Here we resolve the target object into a SID and add it to the managedBy field.
                     Dim tDirEntry As DirectoryEntry = Nothing
                     Try
-                        Dim tDirServer As String = "LDAP://" & Me._TargetDirectory.ServerName & ":" & Me._TargetDirectory.LdapPort.ToString & "/" & Me._TargetUserData(memberGuid.ToString)
+                        Dim tDirServer As String = "LDAP://" & Me._TargetDirectory.ServerName & ":" & Me._TargetDirectory.LdapPort.ToString & "/" & Me._TargetUserData(memberGuid.ToString).Replace("/", "\/")
                         tDirEntry = LDAP.Common.GetAdObject(tDirServer, _TargetDirectory.Domain, _TargetDirectory.Username, _TargetDirectory.Password, False, False, Nothing)
                         If Not tDirEntry Is Nothing Then
                             Try
@@ -1560,6 +1567,10 @@ EndChecks:
                     Catch ex As Exception
                         Logic.LogEvent("Failed to resolve manager user's SID value.  Make sure the user " & System.Security.Principal.WindowsIdentity.GetCurrent.Name & " has administrative permission to the target domain." & ControlChars.NewLine & "Exception: " & ex.Message.ToString, Options.LogInfo, False, False, ConsoleColor.Green)
                         managerSID = String.Empty
+                    Finally
+                        If Not tDirEntry Is Nothing Then
+                            tDirEntry.Dispose()
+                        End If
                     End Try
                 Else
                     ' An unmapped manager ends DoManager with no change to managedBy.

@@ -567,7 +567,7 @@ Public Class User
                         ' This bind only confirms that the target manager exists and is reachable.
                         ' The value written below is the DN string itself. If the bind returns
                         ' Nothing, the manager is silently left unset.
-                        Dim TargetManagerDirObject As System.DirectoryServices.DirectoryEntry = LDAP.Common.GetAdObject(("LDAP://" & _TargetDirectory.ServerName & ":" & _TargetDirectory.LdapPort.ToString & "/" & (_TargetUserData(ResolvedApproverGuid.ToString))),
+                        Dim TargetManagerDirObject As System.DirectoryServices.DirectoryEntry = LDAP.Common.GetAdObject(("LDAP://" & _TargetDirectory.ServerName & ":" & _TargetDirectory.LdapPort.ToString & "/" & (_TargetUserData(ResolvedApproverGuid.ToString).Replace("/", "\/"))),
                                                              _TargetDirectory.Domain, _TargetDirectory.Username, _TargetDirectory.Password,
                                                              False, False, Nothing)
                         If Not TargetManagerDirObject Is Nothing Then
