@@ -199,11 +199,11 @@ Partial Public Class Logic
         Dim HashOutput As New Collections.Hashtable
         RetVal = Nothing
         Try
-            Dim WC As New WebClient
+            Using WC As New WebClient
             WC.Headers.Add("user-agent", "EllerixCollaborationSuiteForExchange/6.0 (compatible; MSIE 6.0; Windows NT 5.2; .NET CLR 1.0.3705;)")
             Dim IOStream As IO.Stream
             IOStream = WC.OpenRead(URI)
-            Dim sR As New StreamReader(IOStream)
+            Using sR As New StreamReader(IOStream)
             Dim ln As String
             Dim Value As String = String.Empty
             Dim Name As String = String.Empty
@@ -234,6 +234,8 @@ Partial Public Class Logic
             'close stream
             IOStream.Close()
             RetVal = HashOutput
+            End Using
+            End Using
 
         Catch exhttplistener As HttpListenerException
             Throw exhttplistener
@@ -543,9 +545,9 @@ Partial Public Class Logic
 
 
             Dim LDAPPrimaryStringUsers As String = String.Format("(|(&(objectCategory=person)(objectClass=user)({1}={0}))(&(objectCategory=person)(objectClass=contact)({1}={0}))(&(objectCategory=group)({1}={0}))(&(objectCategory=publicFolder)({1}={0})))", attribs)
-            Dim DomainFinder As DirectorySearcher = LDAP.Common.CreateDirectorySearcher(True, TargetGC, SearchScope.Subtree, LDAPPrimaryStringUsers, New String() {My.Resources.Strings.DistinguishedName, CStr(IIf(Options.LinkAttribute = iBase.LinkAttrib.Custom, Options.CustomLinkAttribute, [Enum].GetName(GetType(iBase.LinkAttrib), Options.LinkAttribute)))})
+            Using DomainFinder As DirectorySearcher = LDAP.Common.CreateDirectorySearcher(True, TargetGC, SearchScope.Subtree, LDAPPrimaryStringUsers, New String() {My.Resources.Strings.DistinguishedName, CStr(IIf(Options.LinkAttribute = iBase.LinkAttrib.Custom, Options.CustomLinkAttribute, [Enum].GetName(GetType(iBase.LinkAttrib), Options.LinkAttribute)))})
             If DomainFinder IsNot Nothing Then
-                Dim ourResultsGroups As SearchResultCollection = DomainFinder.FindAll
+                Using ourResultsGroups As SearchResultCollection = DomainFinder.FindAll
                 ' No hits returns Nothing, while hits with no usable GUID return an empty
                 ' dictionary, so callers must handle both.
                 If ourResultsGroups.Count <> 0 Then
@@ -565,9 +567,11 @@ Partial Public Class Logic
                 Else
                     Return Nothing
                 End If
+                End Using
             Else
                 Throw New Exception("The Search object could not be established")
             End If
+            End Using
         Else
             Throw New ArgumentException("Arguments cannot be null or empty")
         End If
@@ -631,6 +635,7 @@ Partial Public Class Logic
             End Try
             If CheckResult IsNot Nothing Then
                 LogEvent("Found actively migrating matching object based on Migrating:" & SourceUser.Guid.ToString & " in " & CStr(IIf(Options.LinkAttribute = iBase.LinkAttrib.Custom, Options.CustomLinkAttribute, [Enum].GetName(GetType(iBase.LinkAttrib), Options.LinkAttribute))) & " attribute. Matching user is: " & CheckResult.Path & ". This object will be skipped from any further processing", Options.LogInfo, False, False, ConsoleColor.Green)
+                CheckResult.Dispose()
                 RetVal = True
             Else
                 RetVal = False
