@@ -144,7 +144,13 @@ Partial Public Class Logic
 
                 ' A Nothing result keeps the agreement's root container, so creation still goes
                 ' ahead when the structure cannot be built.
-                If newPath IsNot Nothing Then targetContainer = newPath
+                If newPath IsNot Nothing Then
+                    If newPath IsNot targetContainer Then
+                        targetContainer.Close()
+                        targetContainer.Dispose()
+                    End If
+                    targetContainer = newPath
+                End If
             End If
 
 
@@ -179,6 +185,8 @@ Partial Public Class Logic
 
             LogEvent(My.Resources.Strings.NewObjectCreatedInTheTargetContainer & options.TargetLocation & My.Resources.Strings.ForSourceObject & LDAP.Common.GetStringProp(_basedirobject, My.Resources.Strings.DistinguishedName, vbCr), options.LogInfo, False, False, ConsoleColor.Green)
         Catch ex As Exception
+            targetContainer.Close()
+            targetContainer.Dispose()
             LogEvent(My.Resources.Strings.CouldNotCreateNewObjectInTheTargetContainer & options.TargetLocation & My.Resources.Strings.ForSourceObject & LDAP.Common.GetStringProp(_basedirobject, My.Resources.Strings.DistinguishedName, vbCr) & ". The error was: " & ex.ToString, options.LogInfo, False, True, ConsoleColor.Green)
             shouldReturn = True
             Return New iBase.Status(iBase.ErrStatus.Failed, My.Resources.Strings.CouldNotCreateNewObjectInTheTargetContainer & options.TargetLocation & My.Resources.Strings.ForSourceObject & LDAP.Common.GetStringProp(_basedirobject, My.Resources.Strings.DistinguishedName, vbCr) & ". The error was: " & ex.ToString, "")
@@ -200,8 +208,9 @@ Partial Public Class Logic
 
         LogEvent(My.Resources.Strings.RemovingPreviouslyCreatedObjectPerJobOptionsTargetTo & _TagretDirObject.Path & My.Resources.Strings.MatchingSource & LDAP.Common.GetStringProp(_Basedirobject, My.Resources.Strings.DistinguishedName, vbCr), Options.LogInfo, False, False, ConsoleColor.Yellow)
 
+        Dim _ParentDir As DirectoryEntry = Nothing
         Try
-            Dim _ParentDir = _TagretDirObject.Parent
+            _ParentDir = _TagretDirObject.Parent
             If _ParentDir IsNot Nothing Then
 
                 ' The object is removed through its parent's Children collection. Nothing changes
@@ -223,6 +232,10 @@ Partial Public Class Logic
                 Return New iBase.Status(iBase.ErrStatus.Failed, onObjectError, "")
             End If
         Catch ex As Exception
+            If _ParentDir IsNot Nothing Then
+                _ParentDir.Close()
+                _ParentDir.Dispose()
+            End If
             'if we had an original object, dont BAIL
             Dim onObjectError As String = My.Resources.Strings.ErrorRemovingPreviouslyCreatedObjectMatchingSource & LDAP.Common.GetStringProp(_Basedirobject, My.Resources.Strings.DistinguishedName, vbCr) & ". Error: " & ex.ToString
             LogEvent(onObjectError, Options.LogInfo, False, True, ConsoleColor.Green)
@@ -298,7 +311,7 @@ Partial Public Class Logic
             'For exisiting AD objects, we swtich their state with useraccountcontrol
             Dim UACvar = LDAP.Common.GetProp(TargetDirObject, My.Resources.Strings.Useraccountcontrol, False)
             ''because AD objects are disbaled by default unless STARTED with sm account, we scrag acttive anyway so we get a io pending context that supports the mailboxenable cmdlet, then we re-enable once mailboxed
-            LDAP.Common.SetProp(TargetDirObject, My.Resources.Strings.Useraccountcontrol, UACvar And 2, True)
+            LDAP.Common.SetProp(TargetDirObject, My.Resources.Strings.Useraccountcontrol, UACvar And -3, True)
             Dim sourceTrustee = GetTrusteFromDirectoryEntry(BaseDirObject, False, "")
             ' Linked mailboxes need the source account's trustee. An empty result fails the call
             ' before any mailbox is created.
@@ -371,9 +384,9 @@ Partial Public Class Logic
             ' uncleaned text, so CleanMailAlias may still change the value that was checked.
             While IsDupeMailNickName(_targetGC, Alias1)
                 If Alias1.EndsWith(tempint) Then
-                    Alias1 = Alias1.Remove(Alias1.Length - CDbl(tempint.ToString), 1)
-                    Alias1 = Alias1 & tempint.ToString
+                    Alias1 = Alias1.Remove(Alias1.Length - tempint.ToString.Length)
                     tempint += 1
+                    Alias1 = Alias1 & tempint.ToString
                 Else
                     Alias1 = Alias1 & tempint.ToString
                 End If
