@@ -36,7 +36,7 @@ Partial Public Class Logic
         l.Add(My.Resources.Strings.LegacyExchangeDN)
         l.Add("otherMailbox")
         l.Add("aCSPolicyName")
-        l.Add("cononicalName")
+        l.Add("canonicalName")
         l.Add("deliverAndRedirect")
         l.Add("destinationIndicator")
         l.Add("desktopProfile")
@@ -389,12 +389,14 @@ Partial Public Class Logic
                 ' the method returns Nothing through the jump.
                 Dim s As String = ServerDirEntry.Guid.ToString
             Catch ex As Exception
+                If ServerDirEntry IsNot Nothing Then ServerDirEntry.Close()
                 GoTo jump
             End Try
+            Dim searcher As DirectorySearcher = Nothing
+            Dim results As SearchResultCollection = Nothing
             Try
-                Dim searcher As New DirectorySearcher(ServerDirEntry)
+                searcher = New DirectorySearcher(ServerDirEntry)
 
-                Dim results As SearchResultCollection = Nothing
                 searcher.PropertiesToLoad.Add(My.Resources.Strings.DistinguishedName)
                 searcher.PropertiesToLoad.Add(My.Resources.Strings.LegacyExchangeDN)
                 searcher.PropertiesToLoad.Add("name")
@@ -433,6 +435,10 @@ Partial Public Class Logic
             Catch ex As Exception
 
 
+            Finally
+                If results IsNot Nothing Then results.Dispose()
+                If searcher IsNot Nothing Then searcher.Dispose()
+                If ServerDirEntry IsNot Nothing Then ServerDirEntry.Close()
             End Try
         End If
 jump:
@@ -504,6 +510,7 @@ jump:
             Dim PrimarySMTP As String = ""
             Dim JoinedProxys() As String = DoEmailAddresses(Sproxies2, Tproxies2, PreserveTargetPrimaryAddresses, PrimarySMTP)
             If JoinedProxys IsNot Nothing AndAlso JoinedProxys.Length > 0 Then
+                Dim OriginalProxys As New ArrayList(targetde.Properties(My.Resources.Strings.ProxyAddresses))
                 ' The clear is committed on its own so the new list replaces the stored values
                 ' instead of adding to them. A failure here is ignored.
                 targetde.Properties(My.Resources.Strings.ProxyAddresses).Clear()
@@ -530,6 +537,14 @@ jump:
                 Try
                     targetde.CommitChanges()
                 Catch ex As Exception
+                    Try
+                        targetde.RefreshCache()
+                        If OriginalProxys.Count > 0 Then
+                            targetde.Properties(My.Resources.Strings.ProxyAddresses).Value = OriginalProxys.ToArray()
+                            targetde.CommitChanges()
+                        End If
+                    Catch ex2 As Exception
+                    End Try
                     Return New ArrayList(JoinedProxys)
                 End Try
 
@@ -558,7 +573,7 @@ jump:
         'first collec the source and target primaries
         Try
 
-            For i3 As Integer = 0 To SourceProxyAddresses.Length
+            For i3 As Integer = 0 To SourceProxyAddresses.Length - 1
 
                 Dim parts() As String = SourceProxyAddresses(i3).Split(":".ToCharArray(), 2)
                 ' A primary is recognised by an uppercase first character: "SMTP:" is primary,
@@ -583,12 +598,14 @@ jump:
                 ' the hash of the lowercased address, so addresses that differ only in case
                 ' collapse into one. Values are stored without the prefix, which is added again
                 ' below.
-                AllProxys(parts(0).ToLower).Add(parts(1).ToLower.GetHashCode, parts(1))
+                If AllProxys(parts(0).ToLower).ContainsKey(parts(1).ToLower.GetHashCode) = False Then
+                    AllProxys(parts(0).ToLower).Add(parts(1).ToLower.GetHashCode, parts(1))
+                End If
             Next
         Catch ex As Exception
         End Try
         Try
-            For i2 As Integer = 0 To TargetProxyAddresses.Length
+            For i2 As Integer = 0 To TargetProxyAddresses.Length - 1
                 Dim parts() As String = TargetProxyAddresses(i2).Split(":".ToCharArray(), 2)
                 If Char.IsUpper(TargetProxyAddresses(i2)(0)) AndAlso TargetProxyAddresses(i2).Contains(":") Then
                     STargetProxys.Add(parts(0).ToLower, parts(1))
