@@ -99,7 +99,7 @@ Partial Public Class Logic
 
                         ' Case order matters. The three listed codes are split on objectVersion,
                         ' and only codes that fall outside every range reach the prefix tests. For
-                        ' example 14625 maps to Exchange2010, 15317 to Exchange2013, 15318 to
+                        ' example 14625 maps to Exchange2010, 15312 to Exchange2013, 15317 to
                         ' Exchange2016, and 5000 to Unknown.
                         Select Case exOrgInfo.ExchangeVersionCode
                             Case 4397 To 4405
@@ -120,7 +120,7 @@ Partial Public Class Logic
                                 If exOrgInfo.ExchangeVersionCode.ToString.StartsWith("14") Then
                                     exOrgInfo.ExchangeVersion = iBase.Exchange.Exchange2010
                                 ElseIf exOrgInfo.ExchangeVersionCode.ToString.StartsWith("15") Then
-                                    If exOrgInfo.ExchangeVersionCode <= 15317 Then
+                                    If exOrgInfo.ExchangeVersionCode < 15317 Then
                                         exOrgInfo.ExchangeVersion = iBase.Exchange.Exchange2013
                                     Else
                                         exOrgInfo.ExchangeVersion = iBase.Exchange.Exchange2016
@@ -195,7 +195,9 @@ Partial Public Class Logic
 
 
                         Next
+                        sResults.Dispose()
                     End If
+                    dirSearch.Dispose()
 
                     exOrgInfo.ExchangeServers = GetExchangeServers(exOrgInfo, domainController, ldapPort, domain, userName, password)
 
@@ -213,9 +215,9 @@ Partial Public Class Logic
                     ' In VB, comparing a Nothing string with String.Empty gives True, so this
                     ' fallback also runs when no server set the seed.
                     If exOrgInfo.NewObjectLegDNSeed = String.Empty Then
-                        ' Every version except Exchange2010, Unknown included, falls back to
+                        ' Every version before Exchange2010, Unknown included, falls back to
                         ' "First Administrative Group".
-                        If Not exOrgInfo.ExchangeVersion = iBase.Exchange.Exchange2010 Then
+                        If Not (exOrgInfo.ExchangeVersion = iBase.Exchange.Exchange2010 OrElse exOrgInfo.ExchangeVersion = iBase.Exchange.Exchange2013 OrElse exOrgInfo.ExchangeVersion = iBase.Exchange.Exchange2016 OrElse exOrgInfo.ExchangeVersion = iBase.Exchange.Exchange2019) Then
                             exOrgInfo.NewObjectLegDNSeed = String.Format("{0}/ou=First Administrative Group/cn=Recipients/cn=", exOrgInfo.LegacyExchangeDN)
                         Else
                             exOrgInfo.NewObjectLegDNSeed = String.Format("{0}/ou=Exchange Administrative Group (FYDIBOHF23SPDLT)/cn=Recipients/cn=", exOrgInfo.LegacyExchangeDN)
@@ -316,8 +318,10 @@ Partial Public Class Logic
             Else
                 ' Climbs two levels above the given DN, then keeps only databases whose owning
                 ' server matches, since these databases are not stored under a storage group.
-                myDeCO = myDeCO.Parent
-                myDeCO = myDeCO.Parent
+                Dim p As DirectoryEntry = myDeCO.Parent
+                myDeCO.Dispose()
+                myDeCO = p.Parent
+                p.Dispose()
 
                 dirSearch = New DirectorySearcher(myDeCO)
             End If
@@ -363,6 +367,7 @@ Partial Public Class Logic
                     End If
 
                 Next
+                sResults.Dispose()
 
                 myDeCO.Close()
 
@@ -509,7 +514,9 @@ Partial Public Class Logic
             objExStorageGroup.StorageGroupInstalled = String.Empty
 
 
-            objExStorageGroup.MailStores = GetExchangeStores(objExStorageGroup, domainController, ldapPort, domain, userName, password, False)
+            Dim ownerQuery As New EXStorageGroup
+            ownerQuery.StorageGroupDN = exServerInfo.DistinguishedName
+            objExStorageGroup.MailStores = GetExchangeStores(ownerQuery, domainController, ldapPort, domain, userName, password, True)
 
             exStorageGroup.Add(objExStorageGroup)
 
@@ -584,6 +591,7 @@ Partial Public Class Logic
 
                         exStorageGroup.Add(exStorageGroupEntry)
                     Next
+                    sResults.Dispose()
 
                     myDeCO.Close()
 
