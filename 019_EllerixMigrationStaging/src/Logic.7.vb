@@ -63,6 +63,7 @@ Partial Public Class Logic
             SearchObject.PageSize = 99
             SearchObject.ReferralChasing = ReferralChasingOption.External
             SearchObject.Filter = "(objectCategory=msExchExchangeServer)"
+            Using SearchObject
             Using resultCollection As SearchResultCollection = SearchObject.FindAll
                 If resultCollection IsNot Nothing Then
                     If resultCollection.Count = 0 Then
@@ -106,7 +107,10 @@ Partial Public Class Logic
 
                 End If
             End Using
+            End Using
         Catch ex As Exception
+        Finally
+            rootDSE.Close()
         End Try
         Return exServerList
     End Function
@@ -130,6 +134,7 @@ Partial Public Class Logic
                         exEntry = LDAP.Common.GetAdObject(ldapPath, domain, userName, password, False, False, Nothing)
                     End If
 
+                    Try
                     Dim strObjectGUID As String = exEntry.NativeGuid ' Get my own objects GUID
                     Dim opMode As Integer = CInt(exEntry.Properties("msExchAdminGroupMode").Value)
                     Select Case opMode
@@ -142,7 +147,9 @@ Partial Public Class Logic
                         Case Else
                             _OpMode = iBase.ExchangeOperatingMode.ExchangeModeUnknown
                     End Select
-                    exEntry.Close()
+                    Finally
+                        exEntry.Close()
+                    End Try
                 Catch ex As Exception
                 End Try
             Next
@@ -183,20 +190,28 @@ Partial Public Class Logic
             SearchObject.ReferralChasing = ReferralChasingOption.External
             SearchObject.Filter = "(objectClass=msExchAdminGroup)"
             resultCollection = SearchObject.FindAll
+            Using resultCollection
             If resultCollection IsNot Nothing Then
                 exServerList = New ArrayList
                 For Each sr As SearchResult In resultCollection
                     Dim exAG As New EXAdminGroup
                     exAG.DistinguishedName = (sr.Properties(My.Resources.Strings.DistinguishedName)(0).ToString)
-                    exAG.LegacyExchangeDN = (sr.Properties(My.Resources.Strings.LegacyExchangeDN)(0).ToString)
-                    exAG.Name = (sr.Properties("name")(0).ToString)
+                    If sr.Properties.Contains(My.Resources.Strings.LegacyExchangeDN) AndAlso sr.Properties(My.Resources.Strings.LegacyExchangeDN).Count > 0 Then
+                        exAG.LegacyExchangeDN = (sr.Properties(My.Resources.Strings.LegacyExchangeDN)(0).ToString)
+                    End If
+                    If sr.Properties.Contains("name") AndAlso sr.Properties("name").Count > 0 Then
+                        exAG.Name = (sr.Properties("name")(0).ToString)
+                    End If
                     exServerList.Add(exAG)
                 Next
                 rootDSE.Close()
             End If
+            End Using
 
         Catch ex As Exception
 
+        Finally
+            rootDSE.Close()
         End Try
         Return exServerList
     End Function
@@ -228,12 +243,15 @@ Partial Public Class Logic
             'Get the configuration container guid
             exchangeSchemaContainer = LDAP.Common.GetAdObject("LDAP://" & credentials.DomainControllerName & ":" & credentials.LdapPort.ToString & "/" & targetFullPathToConfigComponents, credentials.Domain, credentials.UserName, credentials.Password, False, False, Nothing)
             Dim exchangeSchemaContainerGuid As Object = exchangeSchemaContainer.Guid
+            exchangeSchemaContainer.Close()
             'Connect to the SchemaContainerForExchange in Targer viz a Viz the Exchange Schema Version Parent Node
             targetSchemaContainerForExchange = LDAP.Common.GetAdObject("LDAP://" & credentials.DomainControllerName & ":" & credentials.LdapPort.ToString & "/" & targetFullPathToExchangeSchemaParent, credentials.Domain, credentials.UserName, credentials.Password, False, False, Nothing)
             Dim targetSchemaContainerForExchangeGuid As Object = targetSchemaContainerForExchange.Guid
 
 
-            Return CInt(targetSchemaContainerForExchange.Properties("rangeUpper").Value)
+            Dim schemaRangeUpper As Integer = CInt(targetSchemaContainerForExchange.Properties("rangeUpper").Value)
+            targetSchemaContainerForExchange.Close()
+            Return schemaRangeUpper
 
         Catch ex As COMException
             Return 0
@@ -573,7 +591,7 @@ Public Class ParametersCollection
 
     End Function
 
-    Public Sub Insert(ByVal index As Integer, ByVal item As ScriptOptions)
+    Public Sub Insert(ByVal index As Integer, ByVal item As ScriptParameter)
 
         InnerList.Insert(index, item)
 
