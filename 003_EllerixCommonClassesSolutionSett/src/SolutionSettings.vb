@@ -288,8 +288,8 @@ Public Class SolutionSettings
 				If storedVal.Contains(propDelim) Then
 					Dim subVal = storedVal.Split(propDelim.ToCharArray)
 					If subVal.Length = 2 Then
-						If ret.ContainsKey(subVal(0)) Then
-							ret.Remove(subVal(0))
+						If ret.ContainsKey(subVal(0).Trim) Then
+							ret.Remove(subVal(0).Trim)
 						End If
 						ret.Add(subVal(0).Trim, subVal(1).Trim)
 					End If
@@ -328,7 +328,9 @@ Public Class SolutionSettings
 	Private Function TestForObject(ByVal Location As DirectoryEntry, ByVal Name As String) As Boolean
 		Try
 			' Find throws when the child is missing, so any failure reads as "not present".
-			If Location.Children.Find(Name) IsNot Nothing Then
+			Dim TestObj As DirectoryEntry = Location.Children.Find(Name)
+			If TestObj IsNot Nothing Then
+				TestObj.Dispose()
 				Return True
 			Else
 				Return False

@@ -62,8 +62,8 @@ Public Class SolutionSettings
                     ' A value with no delimiter, or with more than one, is skipped. A key or value
                     ' that contains "≥" is never read back.
                     If d.Length = 2 Then
-                        If rv.ContainsKey(d(0)) Then
-                            rv.Remove(d(0))
+                        If rv.ContainsKey(d(0).Trim) Then
+                            rv.Remove(d(0).Trim)
                         End If
                         rv.Add(d(0).Trim, d(1).Trim)
                     End If
@@ -114,6 +114,8 @@ Public Class SolutionSettings
         Try
             Dim TestObj As DirectoryEntry = Location.Children.Find(Name)
             If TestObj IsNot Nothing Then
+                TestObj.Close()
+                TestObj.Dispose()
                 Return True
             Else
                 Return False
