@@ -122,7 +122,7 @@ Partial Public Class Logic
             'WE ONLY SET THIS HERE FOR NEW ACCOUNTS IF REQUIRED SO THAT IF THE TARGET IS CREATED ON A CHILD DC OF THE CHILD DOMAIN THEN THE UPN IS GENUINE
             If ObjClassString = "user" Then
 
-                If TargetDC.DcInfo IsNot Nothing Then
+                If TargetDC IsNot Nothing AndAlso TargetDC.DcInfo IsNot Nothing Then
                     If Common.ObtainAppSetting("DontSetUPNonNewObjects", Common.AppSettingType.LOGICALTYPE, "Control", False, "") = False Then
                         'READ THE SOURCE to CREATE A NEW UPN NAME RATHER THAN COPYING IT - THIS ALLOWS FOR NON MATCHING TARGET NAMES
                         Dim SourceUPNName As String = String.Empty

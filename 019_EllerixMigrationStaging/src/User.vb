@@ -185,9 +185,9 @@ Public Class User
             If UserDataBase Is Nothing Then Throw New ArgumentNullException("DatatableIsNull")
         End If
         
-        ' Maps source objectGUID strings to target DNs and replaces the empty dictionary created
-        ' with the field. DoManager reads it to find the target manager.
-        _TargetUserData = TargetSyncedObjects
+        ' Maps source objectGUID strings to target DNs and, when supplied, replaces the empty
+        ' dictionary created with the field. DoManager reads it to find the target manager.
+        If Not TargetSyncedObjects Is Nothing Then _TargetUserData = TargetSyncedObjects
 
 
         ' Check if my incoming DirectoryEntry object is bound correctly
@@ -581,6 +581,7 @@ Public Class User
                                          "Exception: " & ex2.Message.ToString, _Options.LogInfo)
                                 ManagerTargetStr = String.Empty
                             End Try
+                            TargetManagerDirObject.Dispose()
 
                         End If
                     Catch ex As Exception
@@ -874,7 +875,7 @@ TargetNotMatchingSkipRest:
             ' data-table updates do not run in this call for a newly created object. When
             ' MailEnableTargetObject comes back False, DoCreateObject's status is replaced by
             ' Provisioned.
-            tmpStatus = DoCreateObject(_TargetExchangeOrg.EllerixDC, CreateTargetObject, MailEnableTargetObject, _Options, _TargetDirectory, _BaseDirObject, _TargetObjectTypeToCreate, _LinkAttribute, _UseLinkAttribute, _TargetDirObject)
+            tmpStatus = DoCreateObject(If(_TargetExchangeOrg Is Nothing, Nothing, _TargetExchangeOrg.EllerixDC), CreateTargetObject, MailEnableTargetObject, _Options, _TargetDirectory, _BaseDirObject, _TargetObjectTypeToCreate, _LinkAttribute, _UseLinkAttribute, _TargetDirObject)
             If MailEnableTargetObject Then
                 Return tmpStatus
 
@@ -1099,7 +1100,15 @@ TargetNotMatchingSkipRest:
                         _BaseDirObject.CommitChanges()
                     Catch ex As Exception
                         LogEvent(My.Resources.Strings.ErrorAddingCoExistenceSmtpAddress & ExtMailAddress & My.Resources.Strings.ToSourceObjectsProxyaddressesCollectionError & ex.ToString, _Options.LogInfo)
-                        _BaseDirObject.RefreshCache()
+                        Try
+                            _BaseDirObject.RefreshCache()
+                            If _BaseDirObject.Properties(My.Resources.Strings.ProxyAddresses).Count = 0 Then
+                                tmpPxyAddresses.Remove(My.Resources.Strings.Smtp & ExtMailAddress)
+                                _BaseDirObject.Properties(My.Resources.Strings.ProxyAddresses).AddRange(tmpPxyAddresses.ToArray)
+                                _BaseDirObject.CommitChanges()
+                            End If
+                        Catch ex2 As Exception
+                        End Try
                     End Try
                 End If
             End If
@@ -1184,13 +1193,17 @@ TargetNotMatchingSkipRest:
             Try
 
                 ' The resource text is used as a regular expression and every match is removed,
-                ' not only a leading prefix. If the lookup throws, ExtMailAddress keeps its
-                ' incoming value and the status is still None.
+                ' not only a leading prefix. If the lookup throws or finds no primary SMTP
+                ' address, the object fails and shouldReturn is set.
                 ExtMailAddress = Regex.Replace(LDAP.Common.GetPrimarySMTPFromProxyAddresses(_BaseDirObject, False), My.Resources.Strings.Smtp, String.Empty, RegexOptions.IgnoreCase)
 
             Catch ex As Exception
-                LogEvent(My.Resources.Strings.CouldNotGetThePrimarySMTPAddressFromTheSourceObject, _Options.LogInfo)
             End Try
+            If ExtMailAddress = String.Empty Then
+                LogEvent(My.Resources.Strings.CouldNotGetThePrimarySMTPAddressFromTheSourceObject, _Options.LogInfo)
+                shouldReturn = True
+                Return New iBase.Status(iBase.ErrStatus.Failed, My.Resources.Strings.CouldNotGetThePrimarySMTPAddressFromTheSourceObject, "")
+            End If
 
 
         End If
