@@ -120,7 +120,15 @@ Public Class ADHelper
             .PropertiesToLoad.Add("objectClass")
 
             .Sort = New SortOption("displayName", DirectoryServices.SortDirection.Ascending)
-            srcCollection = .FindAll()
+            Try
+                srcCollection = .FindAll()
+            Catch
+                selector.Dispose()
+                If Not (entry Is Nothing) Then
+                    entry.Close()
+                End If
+                Throw
+            End Try
 
         End With
 
@@ -191,6 +199,14 @@ Public Class ADHelper
                     _htChildren.Add(child.Path, obj)
                 Next
             End If
+        Catch ex As System.Exception
+        End Try
+
+        Try
+            If Not (srcCollection Is Nothing) Then
+                srcCollection.Dispose()
+            End If
+            selector.Dispose()
         Catch ex As System.Exception
         End Try
 
