@@ -108,6 +108,8 @@ Public Class EllerixADStorageGroupBrowser
         Me.Cursor = Cursors.WaitCursor
         Try
             If domainController Is Nothing Then
+                Me.TvSGMS.EndUpdate()
+                Me.Cursor = Cursors.Default
                 Exit Sub
             End If
             ' Each server that matches the target version gets a clone of this node as a
@@ -160,6 +162,14 @@ Public Class EllerixADStorageGroupBrowser
                                 ' target value with no matching Case leaves the node visible but
                                 ' without a placeholder.
                                 Select Case TargetVersion
+                                    Case "2010"
+                                        If server.ServerIs2010 Then
+                                            xn.Nodes.Add(DummyNode.Clone)
+                                        Else
+                                            xn.Override.NodeAppearance.AlphaLevel = 75
+                                            xn.Enabled = False
+                                            xn.Visible = False
+                                        End If
                                     Case "2000"
                                         If server.ServerIs2000 Then
                                             xn.Nodes.Add(DummyNode.Clone)
@@ -325,7 +335,7 @@ Public Class EllerixADStorageGroupBrowser
                         ' This is the node text, which can carry the version in brackets.
                         ' Selecting a store later replaces it with the bare ServerName.
                         SelectedServer = e.TreeNode.Text
-                        If TypeName(e.TreeNode.Nodes.Item(0).Tag) = "String" Then
+                        If e.TreeNode.Nodes.Count <> 0 AndAlso TypeName(e.TreeNode.Nodes.Item(0).Tag) = "String" Then
                             ' Loading happens only while the placeholder is the first child. After
                             ' the first expansion the children are real groups, so collapsing and
                             ' expanding again does not query the directory a second time.
