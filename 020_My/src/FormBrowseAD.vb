@@ -308,6 +308,11 @@ Public Class FormBrowseAD
                                 Beep()
                                 Exit Sub
                             End If
+                        Case "Top"
+                            If Not AllowContainerSelection Then
+                                Beep()
+                                Exit Sub
+                            End If
                         Case Else
                     End Select
                 End If
