@@ -278,7 +278,7 @@ Partial Public Class FrmWiz
 
     Private Function GetFileNameFromOpenFileDialog() As String
         Dim SelectedFileName As String = String.Empty
-        Dim oScriptFileBrowseDialog As New OpenFileDialog
+        Using oScriptFileBrowseDialog As New OpenFileDialog
         Dim sdf As String = STR_ScriptDialogFilter
         Const STR_TITLE As String = "Select a script file to use"
         With oScriptFileBrowseDialog
@@ -303,6 +303,7 @@ Partial Public Class FrmWiz
             Case DialogResult.Cancel
                 SelectedFileName = String.Empty
         End Select
+        End Using
 
         Return SelectedFileName
 
@@ -379,7 +380,7 @@ Partial Public Class FrmWiz
                 MessageBox.Show(mEx.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Return
             End Try
-            If FileEngine <> String.Empty Then
+            If FileEngine <> String.Empty AndAlso Not (FileName.EndsWith(".lnk") AndAlso FileEngine.StartsWith("Error: (")) Then
                 FileEngine = FileEngine.Remove(FileEngine.Length - 1, 1)
                 If IsPathValid(FileEngine) = True Then
                     txtPostJobScriptEngine.Text = FileEngine
