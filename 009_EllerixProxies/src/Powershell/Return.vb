@@ -157,11 +157,13 @@ Namespace Powershell
         Public Shared Narrowing Operator CType(value As [Return]) As Byte()
             ' Value may have dropped the bytes after thawing, so they are frozen again here.
             ' Without this the serialized Return would carry no value.
-            If value._thawedValue IsNot Nothing AndAlso value._value Is Nothing Then
-                value._value = FZ.Freeze(value._thawedValue, True, Nothing).ToArray
-            End If
+            SyncLock value._valueLocker
+                If value._thawedValue IsNot Nothing AndAlso value._value Is Nothing Then
+                    value._value = FZ.Freeze(value._thawedValue, True, Nothing).ToArray
+                End If
 
-            Return FZ.Freeze(value, False, Nothing).ToArray
+                Return FZ.Freeze(value, False, Nothing).ToArray
+            End SyncLock
         End Operator
 
     End Class

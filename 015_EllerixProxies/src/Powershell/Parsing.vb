@@ -198,10 +198,12 @@ Namespace Powershell
         ''' first and the outer freeze still carries the result. This changes the instance.
         ''' </summary>
         Public Shared Narrowing Operator CType(ByVal value As [Return]) As Byte()
-            If (value._thawedValue IsNot Nothing AndAlso value._value Is Nothing) Then
-                value._value = FZ.Freeze(value._thawedValue, True, Nothing).ToArray
-            End If
-            Return FZ.Freeze(value, False, Nothing).ToArray
+            SyncLock value._valueLocker
+                If (value._thawedValue IsNot Nothing AndAlso value._value Is Nothing) Then
+                    value._value = FZ.Freeze(value._thawedValue, True, Nothing).ToArray
+                End If
+                Return FZ.Freeze(value, False, Nothing).ToArray
+            End SyncLock
         End Operator
     End Class
 End Namespace
