@@ -271,13 +271,17 @@ Public Class ContactCleanupTests
         Dim doc = XDocument.Load(_directoryFile)
         doc.Root.Elements("forest").Last().Add(<object dn="OU=Issues,DC=target,DC=example" class="organizationalUnit"/>,
             <object dn="CN=Ivy Alt,CN=Users,DC=target,DC=example" class="user" sAMAccountName="ivyalt"><a n="altRecipient"><%= "CN=Alt Contact,OU=Issues,DC=target,DC=example" %></a></object>)
-        For Each c In {Contact("Migrated Already", "MIG$migrated"), Contact("Long Alias", "abcdefghijklmnopqrstu"), Contact("Same Alias", "ffreign"), Contact("Same Address", "saddress", <a n="proxyAddresses">smtp:gguest@partner.example</a>), Contact("Alt Contact", "altcontact"), Contact("Clean Contact", "clean")}
+        For Each c In {Contact("Migrated Already", "MIG$migrated"), Contact("Long Alias", "abcdefghijklmnopqrstu"), Contact("Same Alias", "ffreign"), Contact("Same Address", "saddress", <a n="proxyAddresses">smtp:gguest@partner.example</a>), Contact("Alt Contact", "altcontact"), Contact("Gone Contact", "gone"), Contact("Clean Contact", "clean")}
             c.@dn = c.@dn.Replace(Ou, ",OU=Issues,DC=target,DC=example")
             doc.Root.Elements("forest").Last().Add(c)
         Next
         doc.Save(_directoryFile)
         Dim wiz = Connect("Target#Pass1")
         Pick(wiz, "Issues")
+        ' A picked contact removed before the scan is flagged alone; the others are still scanned.
+        Using gone As New System.DirectoryServices.DirectoryEntry("LDAP://127.0.0.2/CN=Gone Contact,OU=Issues,DC=target,DC=example", "TARGET\Administrator", "Target#Pass1")
+            gone.DeleteTree()
+        End Using
         ClickNext(wiz, 3)
         Scan(wiz)
         Dim notes = wiz.ListView2.Items.Cast(Of ListViewItem).ToDictionary(Function(i) i.Text, Function(i) i.SubItems(1).Text & ": " & i.SubItems(2).Text)
@@ -286,8 +290,9 @@ Public Class ContactCleanupTests
         Assert.StartsWith("Has Issues: Duplicate object found matching MailNickName (Alias) for CN=Same Alias", notes("Same Alias"))
         Assert.StartsWith("Has Issues: Duplicate object found matching one or more ProxyAddresses", notes("Same Address"))
         Assert.StartsWith("Has Issues: The contact object is listed as an alternate recipient (not supported) on the following object(s):  CN=Ivy Alt", notes("Alt Contact"))
+        Assert.StartsWith("Has Issues: The contact object CN=Gone Contact,OU=Issues,DC=target,DC=example could not be loaded.", notes("Gone Contact"))
         Assert.Equal("Ready: ", notes("Clean Contact"))
-        Assert.Equal("1 Ready, 0 Pending, 5 Have issues ", wiz.lblscanStatus.Text)
+        Assert.Equal("1 Ready, 0 Pending, 6 Have issues ", wiz.lblscanStatus.Text)
         wiz.Dispose()
     End Sub
 
