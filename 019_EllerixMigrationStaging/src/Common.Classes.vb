@@ -758,8 +758,10 @@ End Class
         _TargetProp = _SourceProp
         _IsOverRidden = False
         '' clear the back link
-        _OverRideBackLink.IsbeingBackLinked = False
-        _OverRideBackLink.BackLinkParent = Nothing
+        If _OverRideBackLink IsNot Nothing Then
+            _OverRideBackLink.IsbeingBackLinked = False
+            _OverRideBackLink.BackLinkParent = Nothing
+        End If
         '' clear back link to null
         _OverRideBackLink = Nothing
 
