@@ -32,10 +32,10 @@ Public Class FileProps
     Private Function SetData(Name As String, Value As Object) As Boolean
         Try
             If _Data.ContainsKey(Name) Then
+                _dirty = True
                 _Data.Item(Name) = Value
             Else
-                ' Adding a new name or removing one marks the store dirty. Replacing a value
-                ' does not.
+                ' Adding a new name, replacing a value or removing a name marks the store dirty.
                 _dirty = True
                 _Data.Add(Name, Value)
             End If
