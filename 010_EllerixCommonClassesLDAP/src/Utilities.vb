@@ -805,6 +805,7 @@ Public Class Utilities
             Throw New ArgumentNullException("DC")
         End If
         Using rootDse As DirectoryEntry = Common.GetAdObject("LDAP://" & DC & ":" & Port.ToString & "/RootDse", domain, Username, password, False, False, Nothing)
+            If rootDse Is Nothing Then Throw New ActiveDirectoryOperationException("Unable to bind to the RootDSE of " & DC & ".")
             ' Returns "" when the RootDSE does not publish the requested attribute.
             If rootDse.Properties.Contains(contextName) Then
                 Return CStr(rootDse.Properties(contextName).Value)
@@ -981,21 +982,22 @@ Public Class Utilities
         Dim displayName As String = String.Empty
         If adObjectPath <> String.Empty AndAlso gc IsNot Nothing Then
             Try
-                Dim searcher As DirectorySearcher = gc.GetDirectorySearcher
-                Dim result As SearchResult = Nothing
-                searcher.PropertiesToLoad.Add("DisplayName")
-                searcher.SearchScope = SearchScope.Subtree
-                searcher.PageSize = 99
-                searcher.ReferralChasing = ReferralChasingOption.External
-                ' The DN is escaped before it goes into the filter, so characters such as
-                ' parentheses in names cannot end the filter early.
-                searcher.Filter = "(distinguishedName=" & EscapeLdapFilterValue(adObjectPath) & ")"
-                result = searcher.FindOne
-                If result IsNot Nothing Then
-                    ' A missing DisplayName makes the index throw, and the empty Catch turns that
-                    ' into "".
-                    Return result.Properties("DisplayName")(0).ToString
-                End If
+                Using searcher As DirectorySearcher = gc.GetDirectorySearcher, searchRoot As DirectoryEntry = searcher.SearchRoot
+                    Dim result As SearchResult = Nothing
+                    searcher.PropertiesToLoad.Add("DisplayName")
+                    searcher.SearchScope = SearchScope.Subtree
+                    searcher.PageSize = 99
+                    searcher.ReferralChasing = ReferralChasingOption.External
+                    ' The DN is escaped before it goes into the filter, so characters such as
+                    ' parentheses in names cannot end the filter early.
+                    searcher.Filter = "(distinguishedName=" & EscapeLdapFilterValue(adObjectPath) & ")"
+                    result = searcher.FindOne
+                    If result IsNot Nothing Then
+                        ' A missing DisplayName makes the index throw, and the empty Catch turns that
+                        ' into "".
+                        Return result.Properties("DisplayName")(0).ToString
+                    End If
+                End Using
             Catch ex As Exception
             End Try
         End If

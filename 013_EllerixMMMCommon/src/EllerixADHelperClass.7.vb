@@ -349,6 +349,7 @@ Partial Public Class EllerixADHelperClass
         Public Shared Function GetNamingContextFromRootDse(ByVal env As ADEnvironment, ByVal contextName As String) As String
             If env Is Nothing Then Return String.Empty
             Dim entry As DirectoryEntry = GetAdObject("LDAP://" & env.DomainController.DomainControllerFQDN & ":" & env.DomainController.LdapPort.ToString & "/RootDse", env.DomainController.Domain, env.DomainController.UserName, env.DomainController.Password, False, False, Nothing)
+            If entry Is Nothing Then Throw New System.DirectoryServices.ActiveDirectory.ActiveDirectoryOperationException("Unable to bind to the RootDSE of " & env.DomainController.DomainControllerFQDN & ".")
             Try
                 ' Returns an empty string when RootDSE has no such attribute. It also returns an
                 ' empty string when env is Nothing.

@@ -883,7 +883,9 @@ Public Class LDAP
                     ' domain DN together with its netBIOSName, so the domain DN is escaped
                     ' into the filter.
                     Using ds As DirectorySearcher = CreateDirectorySearcher(False, ConfigDN, SearchScope.Subtree, "(ncname=" & EscapeFilterValue(dcName) & ")", "netBiosName")
-                        Return GetSRStringProp(ds.FindOne, "netbiosname", , False)
+                        Dim sr As SearchResult = ds.FindOne
+                        If sr Is Nothing Then Return String.Empty
+                        Return GetSRStringProp(sr, "netbiosname", , False)
                     End Using
                 End Using
             End Using
@@ -907,7 +909,9 @@ Public Class LDAP
                 Using ConfigDN As DirectoryEntry = CloneDirEntry(RootDE, GetStringProp(rDSE, "configurationNamingContext"))
 
                     Using ds As DirectorySearcher = CreateDirectorySearcher(False, ConfigDN, SearchScope.Subtree, "(ncname=" & EscapeFilterValue(dcName) & ")", "netBiosName")
-                        Return GetSRStringProp(ds.FindOne, "netbiosname", , False)
+                        Dim sr As SearchResult = ds.FindOne
+                        If sr Is Nothing Then Return String.Empty
+                        Return GetSRStringProp(sr, "netbiosname", , False)
                     End Using
                 End Using
             End Using
@@ -965,7 +969,8 @@ Public Class LDAP
                                 '/ we are done                            
                             End If
                         Else
-                            '/ on failure
+                            '/ on failure: a miss on the open-ended request means no values are left
+                            If noMoreValues Then sourceFound = True
                             noMoreValues = True
                             '/ same as Not found, then last call to retrieve remaining values
                         End If
@@ -1352,8 +1357,9 @@ Public Class LDAP
         ''' <remarks></remarks>
         Friend Shared Function EscapeFilterValue(ByVal value As String) As String
             If value Is Nothing Then Return value
-            ' "a*(b)" becomes "a\2a\28b\29", and Nothing is returned as Nothing.
-            Return value.Replace("*", "\2a").Replace("(", "\28").Replace(")", "\29").Replace(ChrW(0), "\00")
+            ' "a*(b)\" becomes "a\2a\28b\29\5c", and Nothing is returned as Nothing. The backslash goes
+            ' first, so the escapes added after it are not escaped again.
+            Return value.Replace("\", "\5c").Replace("*", "\2a").Replace("(", "\28").Replace(")", "\29").Replace(ChrW(0), "\00")
         End Function
 
 #End Region
@@ -1831,6 +1837,7 @@ Public Class LDAP
             If DC = String.Empty Then Throw New ArgumentNullException("DC")
 
             Using de As System.DirectoryServices.DirectoryEntry = LDAP.Common.GetAdObject("LDAP://" & DC & ":" & Port.ToString & "/RootDse", domain, Username, password)
+                If de Is Nothing Then Throw New ActiveDirectoryOperationException("Unable to bind to the RootDSE of " & DC & ".")
                 If de.Properties.Contains(contextName) Then
                     Return CType(de.Properties(contextName).Value, String)
                 Else : Return String.Empty
@@ -2081,22 +2088,23 @@ Public Class LDAP
 
             If Not adObjectPath = String.Empty AndAlso Not gc Is Nothing Then
                 Try
-                    Dim searcher As DirectorySearcher = gc.GetDirectorySearcher
-                    Dim matchingObject As SearchResult = Nothing
+                    Using searcher As DirectorySearcher = gc.GetDirectorySearcher, searchRoot As DirectoryEntry = searcher.SearchRoot
+                        Dim matchingObject As SearchResult = Nothing
 
-                    searcher.PropertiesToLoad.Add("DisplayName")
-                    searcher.SearchScope = SearchScope.Subtree
-                    searcher.PageSize = 99
-                    searcher.ReferralChasing = ReferralChasingOption.External
-                    ' The DN is escaped before it goes into the filter.
-                    searcher.Filter = "(distinguishedName=" & LDAP.Common.EscapeFilterValue(adObjectPath) & ")"
-                    matchingObject = searcher.FindOne
+                        searcher.PropertiesToLoad.Add("DisplayName")
+                        searcher.SearchScope = SearchScope.Subtree
+                        searcher.PageSize = 99
+                        searcher.ReferralChasing = ReferralChasingOption.External
+                        ' The DN is escaped before it goes into the filter.
+                        searcher.Filter = "(distinguishedName=" & LDAP.Common.EscapeFilterValue(adObjectPath) & ")"
+                        matchingObject = searcher.FindOne
 
-                    ' Was a search result found?
-                    If matchingObject IsNot Nothing Then
-                        ' An object without DisplayName throws here, and the catch returns "".
-                        displayName = matchingObject.Properties("DisplayName")(0).ToString()
-                    End If
+                        ' Was a search result found?
+                        If matchingObject IsNot Nothing Then
+                            ' An object without DisplayName throws here, and the catch returns "".
+                            displayName = matchingObject.Properties("DisplayName")(0).ToString()
+                        End If
+                    End Using
                 Catch ex As Exception
                 End Try
             End If
