@@ -150,6 +150,16 @@ Public Class DirectoryRunTests
     End Sub
 
     <Fact>
+    Public Sub MailboxEnablingAUserWhoAlreadyHasAMailboxOnTheDatabaseReturnsThatMailbox()
+        Dim target As New NetCredential With {.ServerName = "127.0.0.2", .LdapPort = 389, .Domain = "TARGET", .Username = "Administrator", .Password = "Target#Pass1"}
+        Dim exchange As New Exchange2010.Exchange2010Administration("http://tgtex1.target.example/PowerShell/?serializationLevel=Full", target)
+        Dim errors As String = Nothing
+        Dim mailbox = exchange.MailboxEnableExistingADUser("CN=Tara Tanner,CN=Users,DC=target,DC=example", "TargetDB01", "", errors)
+        Assert.Equal("", errors)
+        Assert.NotNull(mailbox)
+    End Sub
+
+    <Fact>
     Public Sub AWrongTargetPasswordEndsTheRunWithTheDirectorysError()
         Dim log = RunEngine(NewAgreement("BadPassword", False, False, "wrong"))
         Assert.Contains("The user name or password is incorrect.", log)
