@@ -99,7 +99,12 @@ Public Class DirectoryRunTests
     <Fact>
     Public Sub UserModeCreatesAndMailEnablesTargetUsersAndTheNextRunFindsThemLinked()
         Dim ca = NewAgreement("Users", False, False)
-        RunEngine(ca)
+        ' Alice's manager: the pass that enables new objects has no synced-objects map, so it leaves it to the next run.
+        Using source As New DirectoryServices.DirectoryEntry("LDAP://127.0.0.1/CN=Alice Adams,OU=Staff,DC=source,DC=example", "SOURCE\Administrator", "Source#Pass1")
+            source.Properties("manager").Value = "CN=Bob Brown,OU=Staff,DC=source,DC=example"
+            source.CommitChanges()
+        End Using
+        Assert.Contains("Source manager could not be resolved to target object", RunEngine(ca))
         Dim migrated = ObjectsUnder("OU=Migrated,DC=target,DC=example")
         Dim alice = migrated("CN=Alice Adams,OU=Migrated,DC=target,DC=example")
         Assert.Equal(3, migrated.Count)
@@ -114,6 +119,7 @@ Public Class DirectoryRunTests
         Assert.Equal(3, ObjectsUnder("OU=Migrated,DC=target,DC=example").Count)
         Assert.Equal(6, RunFile(ca, ".Completed").Length)
         Assert.Contains("Found matching object based on", second)
+        Assert.Equal("CN=Bob Brown,OU=Migrated,DC=target,DC=example", ObjectsUnder("OU=Migrated,DC=target,DC=example")("CN=Alice Adams,OU=Migrated,DC=target,DC=example")("manager").Single())
     End Sub
 
     <Fact>
