@@ -123,6 +123,16 @@ Public Class DirectoryRunTests
     End Sub
 
     <Fact>
+    Public Sub LinkedMailboxRunKeepsTheTargetAccountType()
+        Dim ca = NewAgreement("Linked", False, False)
+        Dim o = options.DeSerializeFromFile(Path.Combine(ca, "options.dat"))
+        o.TargetObjectType = iBase.ObjectType.MailboxEnabledUserLinked
+        o.SerializeToFile(Path.Combine(ca, "options.dat"))
+        RunEngine(ca)
+        Assert.Equal(512, CInt(ObjectsUnder("OU=Migrated,DC=target,DC=example")("CN=Alice Adams,OU=Migrated,DC=target,DC=example")("userAccountControl").Single()) And 512)
+    End Sub
+
+    <Fact>
     Public Sub WhatIfRunCreatesNothing()
         Dim log = RunEngine(NewAgreement("WhatIf", False, True))
         Assert.Empty(ObjectsUnder("OU=Migrated,DC=target,DC=example"))
