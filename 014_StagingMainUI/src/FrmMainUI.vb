@@ -130,9 +130,8 @@ Public Class FrmMainUI
     End Sub
 
     Private Sub DoTreeView()
-        ' WorkerComplete calls this from a thread-pool thread, so the rebuild is queued onto the
-        ' UI thread. BeginInvoke returns at once, so the caller continues before the tree is
-        ' rebuilt.
+        ' A call from another thread is queued onto the UI thread. BeginInvoke returns at once, so
+        ' the caller continues before the tree is rebuilt.
         If TreeView.InvokeRequired Then
             TreeView.BeginInvoke(New MethodInvoker(Sub()
                                                        DoTreeView()
@@ -611,12 +610,18 @@ Public Class FrmMainUI
     End Sub
 
     ''' <summary>
-    ''' Process.Exited is raised on a thread-pool thread, so this handler runs off the UI thread.
+    ''' Process.Exited is raised on a thread-pool thread, so this handler moves its work onto the UI thread.
     ''' Two tools can exit at nearly the same moment, and the named mutex makes their refreshes run
     ''' one at a time. A named mutex is visible system-wide, so it also serialises against other
     ''' running instances of this console.
     ''' </summary>
     Private Sub WorkerComplete(sender As Object, e As EventArgs)
+        If Me.InvokeRequired Then
+            Me.BeginInvoke(New MethodInvoker(Sub()
+                                                 WorkerComplete(sender, e)
+                                             End Sub))
+            Return
+        End If
         Try
             Using k As New MutexThis("Ellerix.CA.WorkerComplete")
                 Workers.Remove(sender)
@@ -637,6 +642,8 @@ Public Class FrmMainUI
                 Me.Invoke(New MethodInvoker(Sub()
                                                 Me.Enabled = True
                                             End Sub))
+            Else
+                Me.Enabled = True
             End If
         End Try
     End Sub
@@ -855,9 +862,9 @@ Public Class FrmMainUI
                             MsgBox("Error saving property changes to disk. The error was: " & ex.Message.ToString)
                         End Try
                     End If
-                    schemaprops.Dispose()
                 End If
             End If
+            schemaprops.Dispose()
         End If
     End Sub
 
@@ -1160,7 +1167,7 @@ Public Class FrmMainUI
                         If DirectCast(TreeView.SelectedNode.Tag, ConnectionAgreement).HasIncompleteMembers Then
                             IncompleteGroupMembersReportToolStripMenuItem.Enabled = True
                         Else
-                            IncompleteGroupMembersReportToolStripMenuItem.Enabled = True
+                            IncompleteGroupMembersReportToolStripMenuItem.Enabled = False
                         End If
                     Else
                         GroupReportsToolStripMenuItem.Enabled = False
@@ -1221,6 +1228,7 @@ Public Class FrmMainUI
             Else
                 PasteAgreementSchemaToolStripMenuItem.Enabled = False
             End If
+        Else
             PasteAgreementSchemaToolStripMenuItem.Enabled = False
         End If
     End Sub
@@ -1269,6 +1277,7 @@ Public Class FrmMainUI
 
                 ' Only files directly in the logs folder are listed, so subfolders are not
                 ' touched.
+                If Not IO.Directory.Exists(.LogsDir) Then Exit Sub
                 Dim Files() As String = IO.Directory.GetFiles(.LogsDir, "*.*")
                 Dim failed As New List(Of String)
 
@@ -1316,7 +1325,7 @@ Public Class FrmMainUI
                         ds.Dispose()
                     End Using
                 Catch ex As Exception
-
+                    MsgBox("Could not open the group report. The error was: " & ex.Message, MsgBoxStyle.Critical, "Error")
                 End Try
             End If
 
@@ -1341,7 +1350,7 @@ Public Class FrmMainUI
                         ds.Dispose()
                     End Using
                 Catch ex As Exception
-
+                    MsgBox("Could not open the group report. The error was: " & ex.Message, MsgBoxStyle.Critical, "Error")
                 End Try
             End If
 
