@@ -349,6 +349,11 @@ Public Class MainWindowTests
         Run(Sub() Handler("PurgeAllLogsToolStripMenuItem_Click"))
         Assert.Empty(Directory.GetFiles(Logs))
         Assert.Contains(Dialogs, Function(d) d.StartsWith("Confirm delete: "))
+        ' An agreement that has not run yet has no logs folder: its purge deletes nothing.
+        MakeAgreement("Not run", iBase.FilterSearchType.MailboxEnabledUser)
+        Handler("ToolStrip1_ItemClicked", e:=New ToolStripItemClickedEventArgs(Member(Of ToolStripItem)(Main, "TSRefresh")))
+        SelectAgreement("Not run")
+        Run(Sub() Handler("PurgeAllLogsToolStripMenuItem_Click"))
     End Sub
 
     <Fact>
@@ -505,6 +510,9 @@ Public Class MainWindowTests
         SelectAgreement("Source")
         Handler("CopyToolStripMenuItem_Click")
         SelectAgreement("Target")
+        ' A user schema is offered for a mail-enabled user agreement too.
+        Handler("mnyConnectAgreements_Opening", e:=New System.ComponentModel.CancelEventArgs)
+        Assert.True(Member(Of ToolStripMenuItem)(Main, "PasteAgreementSchemaToolStripMenuItem").Enabled)
         Run(Sub() Handler("PasteAgreementSchemaToolStripMenuItem_Click"))
         Assert.Equal({"Confirm paste"}, Dialogs.Select(Function(d) d.Split(":"c)(0)))
         Assert.Equal(File.ReadAllBytes(Source), File.ReadAllBytes(Target))
