@@ -1742,11 +1742,11 @@ Namespace Ellerix.CommonClasses.Exchange
                                                         CopiedMessage.AddProperty(testValue.Value, NamedPropID)
                                                     End If
                                                 ElseIf TypeOf currentProp Is PropertiesClass.MapiStreamRequired Then
-                                                    Using binReader As New IO.BinaryReader(MyBase.PropStream(CType(currentProp.PropTag, Tags)))
+                                                    Using binReader As New IO.BinaryReader(MyBase.PropStream(currentProp.PropTag))
                                                         ' Stream copies read the whole stream into memory,
                                                         ' so its length must fit an Int32.
                                                         If binReader.BaseStream.Length > 0 Then
-                                                            Using writeStream As MapiStream = CopiedMessage.PropStream(CType(currentProp.PropTag, Tags))
+                                                            Using writeStream As MapiStream = CopiedMessage.PropStream(currentProp.PropTag)
                                                                 writeStream.Write(binReader.ReadBytes(CInt(binReader.BaseStream.Length)), 0, CInt(binReader.BaseStream.Length))
                                                             End Using
                                                         ElseIf (currentProp.PropTag And &HFF) = &H1E Then
@@ -1805,9 +1805,9 @@ Namespace Ellerix.CommonClasses.Exchange
                                                     End If
 
                                                 ElseIf TypeOf currentProp Is PropertiesClass.MapiStreamRequired Then
-                                                    Using binReader As New IO.BinaryReader(MyBase.PropStream(CType(currentProp.PropTag, Tags)))
+                                                    Using binReader As New IO.BinaryReader(MyBase.PropStream(currentProp.PropTag))
                                                         If binReader.BaseStream.Length > 0 Then
-                                                            Using writeStream As MapiStream = CopiedMessage.PropStream(CType(currentProp.PropTag, Tags))
+                                                            Using writeStream As MapiStream = CopiedMessage.PropStream(currentProp.PropTag)
                                                                 writeStream.Write(binReader.ReadBytes(CInt(binReader.BaseStream.Length)), 0, CInt(binReader.BaseStream.Length))
                                                             End Using
                                                         ElseIf (currentProp.PropTag And &HFF) = &H1E Then

@@ -74,14 +74,14 @@ Public Class RulesTable
                                     ' code reads it through .value.
                                     newRow(j) = values(i, j)
                                 Next
-                                Dim intSequence As Integer = newRow(CType(Tags.PR_RULE_SEQUENCE, Tags).ToString("X")).value
+                                Dim intSequence As Integer = newRow(Tags.PR_RULE_SEQUENCE.ToString("X")).value
                                 If _highestSequenceNumber < intSequence Then
                                     _highestSequenceNumber = intSequence
                                 End If
                                 ' Ids and the highest sequence are taken from every rule,
                                 ' including ones the provider filter leaves out, so ContainsRuleID
                                 ' and HighestSequenceNumber reflect the whole folder.
-                                _ruleIDs.Add(newRow(CType(Tags.PR_RULE_ID, Tags).ToString("X")).value)
+                                _ruleIDs.Add(newRow(Tags.PR_RULE_ID.ToString("X")).value)
                                 If OnlyRulesOfType Is Nothing OrElse OnlyRulesOfType.Length = 0 Then
                                     MyBase.Rows.Add(newRow)
                                 Else
@@ -93,10 +93,10 @@ Public Class RulesTable
                                         ' Regex.IsMatch is not anchored: the pattern "OOF" matches
                                         ' the provider "MSFT:TDX OOF Rules". Without UseRegex the
                                         ' whole name must match, ignoring case.
-                                        If UseRegex AndAlso Regex.IsMatch(newRow(CType(Tags.PR_RULE_PROVIDER, Tags).ToString("X")).value, strName, RegexOptions.IgnoreCase) Then
+                                        If UseRegex AndAlso Regex.IsMatch(newRow(Tags.PR_RULE_PROVIDER.ToString("X")).value, strName, RegexOptions.IgnoreCase) Then
                                             MyBase.Rows.Add(newRow)
                                             Exit For
-                                        ElseIf Not UseRegex AndAlso String.Equals(newRow(CType(Tags.PR_RULE_PROVIDER, Tags).ToString("X")).value, strName, StringComparison.OrdinalIgnoreCase) Then
+                                        ElseIf Not UseRegex AndAlso String.Equals(newRow(Tags.PR_RULE_PROVIDER.ToString("X")).value, strName, StringComparison.OrdinalIgnoreCase) Then
                                             MyBase.Rows.Add(newRow)
                                             Exit For
                                         End If
@@ -170,7 +170,7 @@ Public Class RulesTable
         End If
         'step b:
         For Each row As DataRow In CType(targetFolder.Rules(False), DataTable).Rows
-            Dim objSeqNumber As UInteger = row(CType(Tags.PR_RULE_SEQUENCE, Tags).ToString("X")).value
+            Dim objSeqNumber As UInteger = row(Tags.PR_RULE_SEQUENCE.ToString("X")).value
             If objSeqNumber > uHighestSequenceNumberInFolder Then
                 uHighestSequenceNumberInFolder = objSeqNumber
             End If
@@ -179,60 +179,60 @@ Public Class RulesTable
             ' Rows with any RowError, including the "IsNew:" and "DELETED:" markers, are not sent.
             If String.IsNullOrEmpty(row.RowError) Then
                 Dim PropVals As New List(Of MAPI33.MapiTypes.Value)
-                Dim objProviderName As Object = row(CType(Tags.PR_RULE_PROVIDER, Tags).ToString("X")).value
+                Dim objProviderName As Object = row(Tags.PR_RULE_PROVIDER.ToString("X")).value
                 Dim flgRowFlags As RowEntry.FLAGS
                 ' A rule id found in the history has been saved before under a new id. That new id
                 ' replaces the old one in the row, and the rule is modified in place.
-                If Not row(CType(Tags.PR_RULE_ID, Tags).ToString("X")).value Is Nothing AndAlso objHistoryTable.ContainsKey(row(CType(Tags.PR_RULE_ID, Tags).ToString("X")).value) Then
-                    row(CType(Tags.PR_RULE_ID, Tags).ToString("X")).value = objHistoryTable.Item(row(CType(Tags.PR_RULE_ID, Tags).ToString("X")).value)
+                If Not row(Tags.PR_RULE_ID.ToString("X")).value Is Nothing AndAlso objHistoryTable.ContainsKey(row(Tags.PR_RULE_ID.ToString("X")).value) Then
+                    row(Tags.PR_RULE_ID.ToString("X")).value = objHistoryTable.Item(row(Tags.PR_RULE_ID.ToString("X")).value)
                     flgRowFlags = RowEntry.FLAGS.ROW_MODIFY
                 ElseIf Flags = FLAGS.APPEND OrElse Flags = FLAGS.REPLACE Then
                     'this is a new rule; add it to the history table
                     flgRowFlags = RowEntry.FLAGS.ROW_ADD
                     ' A new rule is recorded with 0 as its new id.
-                    objHistoryTable.Add(row(CType(Tags.PR_RULE_ID, Tags).ToString("X")).value, 0)
+                    objHistoryTable.Add(row(Tags.PR_RULE_ID.ToString("X")).value, 0)
                 Else
                     ' In MODIFY mode an id with no history entry is sent as it stands, to modify
                     ' that existing rule.
-                    If Not row(CType(Tags.PR_RULE_ID, Tags).ToString("X")).value Is Nothing Then
-                        PropVals.Add(Value.Create(Tags.PR_RULE_ID, row(CType(Tags.PR_RULE_ID, Tags).ToString("X")).value))
+                    If Not row(Tags.PR_RULE_ID.ToString("X")).value Is Nothing Then
+                        PropVals.Add(Value.Create(Tags.PR_RULE_ID, row(Tags.PR_RULE_ID.ToString("X")).value))
                     End If
                     flgRowFlags = RowEntry.FLAGS.ROW_MODIFY
                 End If
-                If Not row(CType(Tags.PR_RULE_SEQUENCE, Tags).ToString("X")).value Is Nothing Then
+                If Not row(Tags.PR_RULE_SEQUENCE.ToString("X")).value Is Nothing Then
                     If flgRowFlags = RowEntry.FLAGS.ROW_ADD Then
                         'PR_RULE_SEQUENCE is ignored on ROW_ADD
                     Else
-                        PropVals.Add(New MapiInt32(CType(Tags.PR_RULE_SEQUENCE, Tags), row(CType(Tags.PR_RULE_SEQUENCE, Tags).ToString("X")).value))
+                        PropVals.Add(New MapiInt32(Tags.PR_RULE_SEQUENCE, row(Tags.PR_RULE_SEQUENCE.ToString("X")).value))
                     End If
                 End If
                 If Not String.IsNullOrEmpty(objProviderName) Then
-                    PropVals.Add(New MapiString(CType(Tags.PR_RULE_PROVIDER, Tags), objProviderName))
+                    PropVals.Add(New MapiString(Tags.PR_RULE_PROVIDER, objProviderName))
                 End If
-                If Not row(CType(Tags.PR_RULE_STATE, Tags).ToString("X")).value Is Nothing Then
-                    PropVals.Add(New MapiInt32(CType(Tags.PR_RULE_STATE, Tags), row(CType(Tags.PR_RULE_STATE, Tags).ToString("X")).value))
+                If Not row(Tags.PR_RULE_STATE.ToString("X")).value Is Nothing Then
+                    PropVals.Add(New MapiInt32(Tags.PR_RULE_STATE, row(Tags.PR_RULE_STATE.ToString("X")).value))
                 End If
-                If Not row(CType(Tags.PR_RULE_USER_FLAGS, Tags).ToString("X")).value Is Nothing Then
-                    PropVals.Add(New MapiInt32(CType(Tags.PR_RULE_USER_FLAGS, Tags), row(CType(Tags.PR_RULE_USER_FLAGS, Tags).ToString("X")).value))
+                If Not row(Tags.PR_RULE_USER_FLAGS.ToString("X")).value Is Nothing Then
+                    PropVals.Add(New MapiInt32(Tags.PR_RULE_USER_FLAGS, row(Tags.PR_RULE_USER_FLAGS.ToString("X")).value))
                 End If
-                If Not row(CType(Tags.PR_RULE_CONDITION, Tags).ToString("X")).value Is Nothing Then
-                    PropVals.Add(New MapiRestriction(CType(Tags.PR_RULE_CONDITION, Tags), row(CType(Tags.PR_RULE_CONDITION, Tags).ToString("X")).value))
+                If Not row(Tags.PR_RULE_CONDITION.ToString("X")).value Is Nothing Then
+                    PropVals.Add(New MapiRestriction(Tags.PR_RULE_CONDITION, row(Tags.PR_RULE_CONDITION.ToString("X")).value))
                 End If
-                If Not row(CType(Tags.PR_RULE_ACTIONS, Tags).ToString("X")).value Is Nothing Then
-                    PropVals.Add(New MapiActions(CType(Tags.PR_RULE_ACTIONS, Tags), row(CType(Tags.PR_RULE_ACTIONS, Tags).ToString("X")).value))
+                If Not row(Tags.PR_RULE_ACTIONS.ToString("X")).value Is Nothing Then
+                    PropVals.Add(New MapiActions(Tags.PR_RULE_ACTIONS, row(Tags.PR_RULE_ACTIONS.ToString("X")).value))
                 End If
                 If Not String.IsNullOrEmpty(objProviderName) AndAlso objProviderName = "MSFT:TDX OOF Rules" Then
                     'trust what is in the table for this recipient...
                 Else
-                    If Not String.IsNullOrEmpty(row(CType(Tags.PR_RULE_NAME, Tags).ToString("X")).value) Then
-                        PropVals.Add(New MapiString(CType(Tags.PR_RULE_NAME, Tags), row(CType(Tags.PR_RULE_NAME, Tags).ToString("X")).value))
+                    If Not String.IsNullOrEmpty(row(Tags.PR_RULE_NAME.ToString("X")).value) Then
+                        PropVals.Add(New MapiString(Tags.PR_RULE_NAME, row(Tags.PR_RULE_NAME.ToString("X")).value))
                     End If
-                    If Not row(CType(Tags.PR_RULE_LEVEL, Tags).ToString("X")).value Is Nothing Then
-                        PropVals.Add(New MapiInt32(CType(Tags.PR_RULE_LEVEL, Tags), row(CType(Tags.PR_RULE_LEVEL, Tags).ToString("X")).value))
+                    If Not row(Tags.PR_RULE_LEVEL.ToString("X")).value Is Nothing Then
+                        PropVals.Add(New MapiInt32(Tags.PR_RULE_LEVEL, row(Tags.PR_RULE_LEVEL.ToString("X")).value))
                     End If
                     ' Provider data is sent only when it holds at least one byte.
-                    If Not row(CType(Tags.PR_RULE_PROVIDER_DATA, Tags).ToString("X")).value Is Nothing AndAlso row(CType(Tags.PR_RULE_PROVIDER_DATA, Tags).ToString("X")).value.length > 0 Then
-                        PropVals.Add(Value.Create(CType(Tags.PR_RULE_PROVIDER_DATA, Tags), row(CType(Tags.PR_RULE_PROVIDER_DATA, Tags).ToString("X")).value))
+                    If Not row(Tags.PR_RULE_PROVIDER_DATA.ToString("X")).value Is Nothing AndAlso row(Tags.PR_RULE_PROVIDER_DATA.ToString("X")).value.length > 0 Then
+                        PropVals.Add(Value.Create(Tags.PR_RULE_PROVIDER_DATA, row(Tags.PR_RULE_PROVIDER_DATA.ToString("X")).value))
                     End If
                 End If
                 Dim entry As New RowEntry(flgRowFlags, PropVals.Count)
@@ -525,8 +525,8 @@ Public Class RulesTable
         Friend Sub New(ByVal rows As DataRowCollection)
             For Each dr As DataRow In rows
                 list.Add(New RuleItemClass(dr))
-                If Not dr(CType(Tags.PR_RULE_ID, Tags).ToString("X")) Is DBNull.Value Then
-                    index_ID.Add(dr(CType(Tags.PR_RULE_ID, Tags).ToString("X")).value)
+                If Not dr(Tags.PR_RULE_ID.ToString("X")) Is DBNull.Value Then
+                    index_ID.Add(dr(Tags.PR_RULE_ID.ToString("X")).value)
                 End If
             Next
         End Sub
@@ -654,20 +654,20 @@ Public Class RulesTable
                 Dim PropVals As New List(Of MAPI33.MapiTypes.Value)
                 ' Each of these cells must already hold a Value; an empty DBNull cell fails the
                 ' cast.
-                PropVals.Add(CType(value._row(CType(Tags.PR_RULE_ID, Tags).ToString("X")), MapiTypes.Value))
-                PropVals.Add(CType(value._row(CType(Tags.PR_RULE_ACTIONS, Tags).ToString("X")), MapiTypes.Value))
-                PropVals.Add(CType(value._row(CType(Tags.PR_RULE_CONDITION, Tags).ToString("X")), MapiTypes.Value))
-                PropVals.Add(CType(value._row(CType(Tags.PR_RULE_LEVEL, Tags).ToString("X")), MapiTypes.Value))
-                PropVals.Add(CType(value._row(CType(Tags.PR_RULE_STATE, Tags).ToString("X")), MapiTypes.Value))
-                PropVals.Add(CType(value._row(CType(Tags.PR_RULE_USER_FLAGS, Tags).ToString("X")), MapiTypes.Value))
+                PropVals.Add(CType(value._row(Tags.PR_RULE_ID.ToString("X")), MapiTypes.Value))
+                PropVals.Add(CType(value._row(Tags.PR_RULE_ACTIONS.ToString("X")), MapiTypes.Value))
+                PropVals.Add(CType(value._row(Tags.PR_RULE_CONDITION.ToString("X")), MapiTypes.Value))
+                PropVals.Add(CType(value._row(Tags.PR_RULE_LEVEL.ToString("X")), MapiTypes.Value))
+                PropVals.Add(CType(value._row(Tags.PR_RULE_STATE.ToString("X")), MapiTypes.Value))
+                PropVals.Add(CType(value._row(Tags.PR_RULE_USER_FLAGS.ToString("X")), MapiTypes.Value))
                 If value.UpdateSequenceNumberOnModify Then
-                    PropVals.Add(CType(value._row(CType(Tags.PR_RULE_SEQUENCE, Tags).ToString("X")), MapiTypes.Value))
+                    PropVals.Add(CType(value._row(Tags.PR_RULE_SEQUENCE.ToString("X")), MapiTypes.Value))
                 End If
                 row = New RowEntry(RowEntry.FLAGS.ROW_MODIFY, PropVals.Count)
                 row.PropVals = PropVals.ToArray
             ElseIf value.SaveType = RowEntry.FLAGS.ROW_REMOVE Then
                 row = New RowEntry(value.SaveType, 1)
-                row.PropVals(0) = CType(value._row(CType(Tags.PR_RULE_ID, Tags).ToString("X")), MapiTypes.Value)
+                row.PropVals(0) = CType(value._row(Tags.PR_RULE_ID.ToString("X")), MapiTypes.Value)
             End If
             Return row
         End Operator
@@ -691,121 +691,121 @@ Public Class RulesTable
         ''' </summary>
         Public Property PR_RULE_ID() As Long
             Get
-                Return _row(CType(Tags.PR_RULE_ID, Tags).ToString("X")).value
+                Return _row(Tags.PR_RULE_ID.ToString("X")).value
             End Get
             Set(ByVal value As Long)
-                If _row(CType(Tags.PR_RULE_ID, Tags).ToString("X")) Is DBNull.Value Then
-                    _row(CType(Tags.PR_RULE_ID, Tags).ToString("X")) = MAPI33.MapiTypes.Value.Create(Tags.PR_RULE_ID, value)
+                If _row(Tags.PR_RULE_ID.ToString("X")) Is DBNull.Value Then
+                    _row(Tags.PR_RULE_ID.ToString("X")) = MAPI33.MapiTypes.Value.Create(Tags.PR_RULE_ID, value)
                 Else
-                    _row(CType(Tags.PR_RULE_ID, Tags).ToString("X")).value = value
+                    _row(Tags.PR_RULE_ID.ToString("X")).value = value
                 End If
             End Set
         End Property
         Public Property PR_RULE_SEQUENCE() As Integer
             Get
-                Return _row(CType(Tags.PR_RULE_SEQUENCE, Tags).ToString("X")).value
+                Return _row(Tags.PR_RULE_SEQUENCE.ToString("X")).value
             End Get
             Set(ByVal value As Integer)
-                If _row(CType(Tags.PR_RULE_SEQUENCE, Tags).ToString("X")) Is DBNull.Value Then
-                    _row(CType(Tags.PR_RULE_SEQUENCE, Tags).ToString("X")) = MAPI33.MapiTypes.Value.Create(Tags.PR_RULE_SEQUENCE, value)
+                If _row(Tags.PR_RULE_SEQUENCE.ToString("X")) Is DBNull.Value Then
+                    _row(Tags.PR_RULE_SEQUENCE.ToString("X")) = MAPI33.MapiTypes.Value.Create(Tags.PR_RULE_SEQUENCE, value)
                 Else
-                    _row(CType(Tags.PR_RULE_SEQUENCE, Tags).ToString("X")).value = value
+                    _row(Tags.PR_RULE_SEQUENCE.ToString("X")).value = value
                 End If
             End Set
         End Property
         Public Property PR_RULE_STATE() As Integer
             Get
-                Return _row(CType(Tags.PR_RULE_STATE, Tags).ToString("X")).value
+                Return _row(Tags.PR_RULE_STATE.ToString("X")).value
             End Get
             Set(ByVal value As Integer)
-                If _row(CType(Tags.PR_RULE_STATE, Tags).ToString("X")) Is DBNull.Value Then
-                    _row(CType(Tags.PR_RULE_STATE, Tags).ToString("X")) = MAPI33.MapiTypes.Value.Create(Tags.PR_RULE_STATE, value)
+                If _row(Tags.PR_RULE_STATE.ToString("X")) Is DBNull.Value Then
+                    _row(Tags.PR_RULE_STATE.ToString("X")) = MAPI33.MapiTypes.Value.Create(Tags.PR_RULE_STATE, value)
                 Else
-                    _row(CType(Tags.PR_RULE_STATE, Tags).ToString("X")).value = value
+                    _row(Tags.PR_RULE_STATE.ToString("X")).value = value
                 End If
             End Set
         End Property
         Public Property PR_RULE_USER_FLAGS() As Integer
             Get
-                Return _row(CType(Tags.PR_RULE_USER_FLAGS, Tags).ToString("X")).value
+                Return _row(Tags.PR_RULE_USER_FLAGS.ToString("X")).value
             End Get
             Set(ByVal value As Integer)
-                If _row(CType(Tags.PR_RULE_USER_FLAGS, Tags).ToString("X")) Is DBNull.Value Then
-                    _row(CType(Tags.PR_RULE_USER_FLAGS, Tags).ToString("X")) = MAPI33.MapiTypes.Value.Create(Tags.PR_RULE_USER_FLAGS, value)
+                If _row(Tags.PR_RULE_USER_FLAGS.ToString("X")) Is DBNull.Value Then
+                    _row(Tags.PR_RULE_USER_FLAGS.ToString("X")) = MAPI33.MapiTypes.Value.Create(Tags.PR_RULE_USER_FLAGS, value)
                 Else
-                    _row(CType(Tags.PR_RULE_USER_FLAGS, Tags).ToString("X")).value = value
+                    _row(Tags.PR_RULE_USER_FLAGS.ToString("X")).value = value
                 End If
             End Set
         End Property
         Public Property PR_RULE_CONDITION() As MapiRestrictions.Restriction
             Get
-                Return _row(CType(Tags.PR_RULE_CONDITION, Tags).ToString("X")).value
+                Return _row(Tags.PR_RULE_CONDITION.ToString("X")).value
             End Get
             Set(ByVal value As MapiRestrictions.Restriction)
-                If _row(CType(Tags.PR_RULE_CONDITION, Tags).ToString("X")) Is DBNull.Value Then
-                    _row(CType(Tags.PR_RULE_CONDITION, Tags).ToString("X")) = MAPI33.MapiTypes.Value.Create(Tags.PR_RULE_CONDITION, value)
+                If _row(Tags.PR_RULE_CONDITION.ToString("X")) Is DBNull.Value Then
+                    _row(Tags.PR_RULE_CONDITION.ToString("X")) = MAPI33.MapiTypes.Value.Create(Tags.PR_RULE_CONDITION, value)
                 Else
-                    _row(CType(Tags.PR_RULE_CONDITION, Tags).ToString("X")).value = value
+                    _row(Tags.PR_RULE_CONDITION.ToString("X")).value = value
                 End If
             End Set
         End Property
         Public Property PR_RULE_ACTIONS() As MapiRuleActions.Actions
             Get
-                Return _row(CType(Tags.PR_RULE_ACTIONS, Tags).ToString("X")).value
+                Return _row(Tags.PR_RULE_ACTIONS.ToString("X")).value
             End Get
             Set(ByVal value As MapiRuleActions.Actions)
-                If _row(CType(Tags.PR_RULE_ACTIONS, Tags).ToString("X")) Is DBNull.Value Then
-                    _row(CType(Tags.PR_RULE_ACTIONS, Tags).ToString("X")) = MAPI33.MapiTypes.Value.Create(Tags.PR_RULE_ACTIONS, value)
+                If _row(Tags.PR_RULE_ACTIONS.ToString("X")) Is DBNull.Value Then
+                    _row(Tags.PR_RULE_ACTIONS.ToString("X")) = MAPI33.MapiTypes.Value.Create(Tags.PR_RULE_ACTIONS, value)
                 Else
-                    _row(CType(Tags.PR_RULE_ACTIONS, Tags).ToString("X")).value = value
+                    _row(Tags.PR_RULE_ACTIONS.ToString("X")).value = value
                 End If
             End Set
         End Property
         Public Property PR_RULE_PROVIDER() As String
             Get
-                Return _row(CType(Tags.PR_RULE_PROVIDER, Tags).ToString("X")).value
+                Return _row(Tags.PR_RULE_PROVIDER.ToString("X")).value
             End Get
             Set(ByVal value As String)
-                If _row(CType(Tags.PR_RULE_PROVIDER, Tags).ToString("X")) Is DBNull.Value Then
-                    _row(CType(Tags.PR_RULE_PROVIDER, Tags).ToString("X")) = MAPI33.MapiTypes.Value.Create(Tags.PR_RULE_PROVIDER, value)
+                If _row(Tags.PR_RULE_PROVIDER.ToString("X")) Is DBNull.Value Then
+                    _row(Tags.PR_RULE_PROVIDER.ToString("X")) = MAPI33.MapiTypes.Value.Create(Tags.PR_RULE_PROVIDER, value)
                 Else
-                    _row(CType(Tags.PR_RULE_PROVIDER, Tags).ToString("X")).value = value
+                    _row(Tags.PR_RULE_PROVIDER.ToString("X")).value = value
                 End If
             End Set
         End Property
         Public Property PR_RULE_NAME() As String
             Get
-                Return _row(CType(Tags.PR_RULE_NAME, Tags).ToString("X")).value
+                Return _row(Tags.PR_RULE_NAME.ToString("X")).value
             End Get
             Set(ByVal value As String)
-                If _row(CType(Tags.PR_RULE_NAME, Tags).ToString("X")) Is DBNull.Value Then
-                    _row(CType(Tags.PR_RULE_NAME, Tags).ToString("X")) = MAPI33.MapiTypes.Value.Create(Tags.PR_RULE_NAME, value)
+                If _row(Tags.PR_RULE_NAME.ToString("X")) Is DBNull.Value Then
+                    _row(Tags.PR_RULE_NAME.ToString("X")) = MAPI33.MapiTypes.Value.Create(Tags.PR_RULE_NAME, value)
                 Else
-                    _row(CType(Tags.PR_RULE_NAME, Tags).ToString("X")).value = value
+                    _row(Tags.PR_RULE_NAME.ToString("X")).value = value
                 End If
             End Set
         End Property
         Public Property PR_RULE_LEVEL() As Integer
             Get
-                Return _row(CType(Tags.PR_RULE_LEVEL, Tags).ToString("X")).value
+                Return _row(Tags.PR_RULE_LEVEL.ToString("X")).value
             End Get
             Set(ByVal value As Integer)
-                If _row(CType(Tags.PR_RULE_LEVEL, Tags).ToString("X")) Is DBNull.Value Then
-                    _row(CType(Tags.PR_RULE_LEVEL, Tags).ToString("X")) = MAPI33.MapiTypes.Value.Create(Tags.PR_RULE_LEVEL, value)
+                If _row(Tags.PR_RULE_LEVEL.ToString("X")) Is DBNull.Value Then
+                    _row(Tags.PR_RULE_LEVEL.ToString("X")) = MAPI33.MapiTypes.Value.Create(Tags.PR_RULE_LEVEL, value)
                 Else
-                    _row(CType(Tags.PR_RULE_LEVEL, Tags).ToString("X")).value = value
+                    _row(Tags.PR_RULE_LEVEL.ToString("X")).value = value
                 End If
             End Set
         End Property
         Public Property PR_RULE_PROVIDER_DATA() As Byte()
             Get
-                Return _row(CType(Tags.PR_RULE_PROVIDER_DATA, Tags).ToString("X")).value
+                Return _row(Tags.PR_RULE_PROVIDER_DATA.ToString("X")).value
             End Get
             Set(ByVal value() As Byte)
-                If _row(CType(Tags.PR_RULE_PROVIDER_DATA, Tags).ToString("X")) Is DBNull.Value Then
-                    _row(CType(Tags.PR_RULE_PROVIDER_DATA, Tags).ToString("X")) = MAPI33.MapiTypes.Value.Create(Tags.PR_RULE_PROVIDER_DATA, value)
+                If _row(Tags.PR_RULE_PROVIDER_DATA.ToString("X")) Is DBNull.Value Then
+                    _row(Tags.PR_RULE_PROVIDER_DATA.ToString("X")) = MAPI33.MapiTypes.Value.Create(Tags.PR_RULE_PROVIDER_DATA, value)
                 Else
-                    _row(CType(Tags.PR_RULE_PROVIDER_DATA, Tags).ToString("X")).value = value
+                    _row(Tags.PR_RULE_PROVIDER_DATA.ToString("X")).value = value
                 End If
             End Set
         End Property

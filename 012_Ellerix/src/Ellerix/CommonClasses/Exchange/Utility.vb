@@ -68,7 +68,7 @@ Namespace Ellerix.CommonClasses.Exchange
 
         Private Shared Function Raw(ByVal v As Object) As Object
             If v Is Nothing OrElse TypeOf v Is MapiTypes.MapiError Then Return Nothing
-            If TypeOf v Is MapiTypes.Value Then Return CObj(v).Value
+            If TypeOf v Is MapiTypes.Value Then Return v.Value
             Return v
         End Function
 
