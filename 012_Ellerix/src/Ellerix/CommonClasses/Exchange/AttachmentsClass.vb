@@ -176,7 +176,7 @@ Namespace Ellerix.CommonClasses.Exchange
 				props.Add(MapiTypes.Value.Create(CType(Int32Tags.PR_ATTACH_METHOD, Tags), 1))
 				props.Add(MapiTypes.Value.Create(CType(StringTags.PR_ATTACH_FILENAME_W, Tags), GetFileName(path)))
 				props.Add(MapiTypes.Value.Create(CType(StringTags.PR_ATTACH_LONG_FILENAME_W, Tags), GetFileName(path)))
-				props.Add(MapiTypes.Value.Create(CType(&H37010102L, Tags), File.ReadAllBytes(path)))
+				props.Add(MapiTypes.Value.Create(CType(BinaryTags.PR_ATTACH_DATA_BIN, Tags), File.ReadAllBytes(path)))
 				Utility.ThrowErrorOnFail(attach.SetProps(props.ToArray, Nothing), "Failed to set the attachment's properties.", Nothing)
 				Utility.ThrowErrorOnFail(attach.SaveChanges(0), "Failed to save the attachment.", Nothing)
 			End Using
