@@ -40,7 +40,7 @@ Public Class MessageServiceAdmin2
     End Sub
 
     Public Function CreateMsgServiceEx(ByVal ServiceName As String, ByVal DisplayName As String, ByVal UIParam As IntPtr, ByVal Flags As UInt32) As Guid
-        Dim _admin2 As Int64
+        Dim hResult As Int64
         Dim newGUID As Guid = Guid.Empty
         Dim dataPtr As New IntPtr(0)
 
@@ -49,16 +49,16 @@ Public Class MessageServiceAdmin2
         dataPtr = Marshal.AllocHGlobal(16)
 
 
-        _admin2 = admin2.CreateMsgServiceEx(ServiceName, DisplayName, UIParam, Flags, dataPtr)
+        hResult = admin2.CreateMsgServiceEx(ServiceName, DisplayName, UIParam, Flags, dataPtr)
 
-        If _admin2 = 0 Then
+        If hResult = 0 Then
             newGUID = CType(Marshal.PtrToStructure(dataPtr, GetType(Guid)), Guid)
             Marshal.FreeHGlobal(dataPtr)
             CreateMsgServiceEx = newGUID
         Else
             Marshal.FreeHGlobal(dataPtr)
             ' This throws for a failing HRESULT, so the function returns a value only on success.
-            Marshal.ThrowExceptionForHR(CType(_admin2, Integer))
+            Marshal.ThrowExceptionForHR(CType(hResult, Integer))
         End If
 
     End Function

@@ -205,17 +205,17 @@ Public Class ProfileExchangeGlobalSection : Inherits ProfileSection
     ''' </summary>
     Public Property ModernAuthObjectID As ModernAuthObjID
         Get
-            Dim foo = Me.Prop(ModernAuthOIDPropID)
-            Dim bar As String = foo
+            Dim oidProp = Me.Prop(ModernAuthOIDPropID)
+            Dim oidText As String = oidProp
             ' A missing or empty value gives a default structure whose fields are both Nothing.
             ' Writing that default back stores "_", which then reads as two empty strings rather
             ' than Nothing.
-            If (String.IsNullOrEmpty(bar)) Then
+            If (String.IsNullOrEmpty(oidText)) Then
                 Return New ModernAuthObjID
             Else
-                If bar.Contains("_") Then Return New ModernAuthObjID(bar.Substring(0, bar.IndexOf("_")), bar.Substring(bar.IndexOf("_") + 1))
+                If oidText.Contains("_") Then Return New ModernAuthObjID(oidText.Substring(0, oidText.IndexOf("_")), oidText.Substring(oidText.IndexOf("_") + 1))
                 ' With no separator the whole string is taken as the ID and Type is "".
-                Return New ModernAuthObjID(bar, "")
+                Return New ModernAuthObjID(oidText, "")
             End If
         End Get
         Set(value As ModernAuthObjID)
@@ -232,9 +232,9 @@ Public Class ProfileExchangeGlobalSection : Inherits ProfileSection
     ''' </summary>
     Public Property ExchangeMailboxGuid As Guid
         Get
-            Dim foo = Me.Prop(ExchangeMailboxGuidPropID).Value
-            If TypeOf foo Is Byte() AndAlso DirectCast(foo, Byte()).Length = 16 Then
-                Return New Guid(DirectCast(foo, Byte()))
+            Dim storedValue = Me.Prop(ExchangeMailboxGuidPropID).Value
+            If TypeOf storedValue Is Byte() AndAlso DirectCast(storedValue, Byte()).Length = 16 Then
+                Return New Guid(DirectCast(storedValue, Byte()))
             Else
                 Return Nothing
             End If
