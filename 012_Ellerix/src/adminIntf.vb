@@ -2,7 +2,7 @@ Imports System.Runtime.InteropServices
 
 
 ''' <summary>
-''' This IID must match IID_IMsgServiceAdmin2_STR in guids.vb. A different value makes the typed
+''' This IID must match IID_IMsgServiceAdmin2_STR in GuidStrings.vb. A different value makes the typed
 ''' cast in the constructor fail.
 ''' </summary>
 <ComImport()> _
