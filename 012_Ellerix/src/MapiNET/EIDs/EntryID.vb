@@ -102,11 +102,9 @@ Namespace MapiNET.EIDs
             If bytes.Length < EndOfBaseOffset Then
                 Return plain
             ElseIf plain.ProviderGUID = Guids.UID_EntryIDError Then
-                result = New EntryIDError(plain)
-                Return result
+                Return New EntryIDError(plain)
             ElseIf (bytes(0) And &H80) <> 0 Then
-                result = New ShortTermEntryID(plain)
-                Return result
+                Return New ShortTermEntryID(plain)
             ElseIf plain.ProviderGUID = AddressBookProvider Then
                 result = New AddressBookEntryID()
             ElseIf plain.ProviderGUID = OneOffProvider Then
