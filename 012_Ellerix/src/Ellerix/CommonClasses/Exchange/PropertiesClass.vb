@@ -500,8 +500,8 @@ Namespace Ellerix.CommonClasses.Exchange
             ''' </summary>
             Public ReadOnly Property ValueAsEntryID As ENTRYID
                 Get
-                    Dim tres As Boolean = TypeOf _value Is MapiTypes.MapiBinary
-                    If tres Then
+                    Dim isBinary As Boolean = TypeOf _value Is MapiTypes.MapiBinary
+                    If isBinary Then
                         Return MAPI33.ENTRYID.Create(_value)
                     Else
 

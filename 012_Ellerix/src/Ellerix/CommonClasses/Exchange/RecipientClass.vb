@@ -386,8 +386,8 @@ Namespace Ellerix.CommonClasses.Exchange
                     Dim _to_remove As New ADRENTRY(1)
                     ' The row is addressed by the PR_ROWID read when the snapshot was loaded.
                     _to_remove.PropVals(0) = Value.Create(Tags.PR_ROWID, MyRecipient.Index)
-                    Dim mmm As MAPI33.Error = thatMessage.thisMessage.ModifyRecipients(8, New ADRENTRY() {_to_remove})
-                    Return mmm = MAPI33.Error.Success
+                    Dim hr As MAPI33.Error = thatMessage.thisMessage.ModifyRecipients(8, New ADRENTRY() {_to_remove})
+                    Return hr = MAPI33.Error.Success
                 End If
             Next
         End Function
