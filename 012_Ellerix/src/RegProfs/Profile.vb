@@ -306,9 +306,9 @@ Namespace RegProfs
             Get
                 ' The stored default is compared with the decoded Name, and the setter writes the
                 ' decoded Name.
-                Dim defbut As String = _profiles._defaultProfileKey.GetValue(Profiles.DefaultProfileRegValueName, "")
-                If String.IsNullOrEmpty(defbut) Then Return False
-                Return defbut.Equals(Name, StringComparison.OrdinalIgnoreCase)
+                Dim defaultProfileName As String = _profiles._defaultProfileKey.GetValue(Profiles.DefaultProfileRegValueName, "")
+                If String.IsNullOrEmpty(defaultProfileName) Then Return False
+                Return defaultProfileName.Equals(Name, StringComparison.OrdinalIgnoreCase)
             End Get
             Set(value As Boolean)
                 ' Setting False does nothing, so the default profile is only ever replaced, never

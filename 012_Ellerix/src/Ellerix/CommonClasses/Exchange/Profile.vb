@@ -873,9 +873,9 @@ Partial Public Class Profile
                     Dim setting = Utility.GetTableRows(thisTable, Nothing, New MAPI33.Tags() {MAPI33.Tags.PR_SERVICE_UID, MAPI33.Tags.PR_SERVICE_NAME})
                     ' The table has two columns, so Length is twice the row count. Example: 3
                     ' services give 6 values, so 3 entries.
-                    Dim thisleh As Integer = setting.Length / 2
-                    serviceIDs = Array.CreateInstance(GetType(Guid), thisleh)
-                    serviceNames = New String(thisleh - 1) {}
+                    Dim serviceCount As Integer = setting.Length / 2
+                    serviceIDs = Array.CreateInstance(GetType(Guid), serviceCount)
+                    serviceNames = New String(serviceCount - 1) {}
                     For I = 0 To setting.GetUpperBound(0)
                         serviceIDs(I) = New Guid(Utility.GetBinary(setting(I, 0)))
                         serviceNames(I) = Utility.GetString(setting(I, 1))

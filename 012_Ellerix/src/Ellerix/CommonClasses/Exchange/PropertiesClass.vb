@@ -844,15 +844,15 @@ Namespace Ellerix.CommonClasses.Exchange
                     MAPIFreeBuffer(ibuff)
                     If Not lRes.Success Then Throw New MapiException("Exception with property: " & vb.PropTag.ToString & "[" & vb.PropTag.ToString("X") & "]", lRes.MapiError)
                 Else
-                    Dim sptr12() As MAPI33.SPropProblem
-                    Dim res As MAPI33.Error = thatObject.SetProps(New MAPI33.MapiTypes.Value() {value}, sptr12)
+                    Dim problems() As MAPI33.SPropProblem
+                    Dim res As MAPI33.Error = thatObject.SetProps(New MAPI33.MapiTypes.Value() {value}, problems)
                     Dim trak As Session.MapiCallResultsTracker
                     If Not thatSession Is Nothing Then trak = thatSession.CallResultsTracker
                     Utility.ThrowErrorOnFail(res, "Exception with property: " & value.PropTag.ToString & "[" & value.PropTag.ToString("X") & "]", trak)
                     ' A nonzero Scode on the first problem entry is raised the same way as a
                     ' failed call.
-                    If Not sptr12 Is Nothing AndAlso sptr12(0).Scode Then
-                        Utility.ThrowErrorOnFail(sptr12(0).Scode, "Exception with property: " & value.PropTag.ToString & "[" & value.PropTag.ToString("X") & "]", trak)
+                    If Not problems Is Nothing AndAlso problems(0).Scode Then
+                        Utility.ThrowErrorOnFail(problems(0).Scode, "Exception with property: " & value.PropTag.ToString & "[" & value.PropTag.ToString("X") & "]", trak)
 
                     End If
                 End If

@@ -1692,14 +1692,14 @@ createNewMessage:
                 Dim FirstSplitValue As Integer
                 Do
                     FirstSplitValue = Path.IndexOf(Delimiter)
-                    Dim FakeOutGrinder As Integer = Delimiter.Length
+                    Dim skipLength As Integer = Delimiter.Length
                     ' A delimiter right after a backtick, or a doubled delimiter, belongs to the
                     ' name and is not a split point. Example with '/': "/Top/A`/B/C" gives "Top",
                     ' "A/B", "C", and "A//B/C" gives "A/B", "C".
                     Do Until FirstSplitValue = -1
                         If Path(FirstSplitValue - 1) = "`" Then
                             FirstSplitValue = Path.IndexOf(Delimiter, FirstSplitValue + 1)
-                            FakeOutGrinder = 1
+                            skipLength = 1
                         ElseIf FirstSplitValue + Delimiter.Length + Delimiter.Length <= Path.Length AndAlso Path.Substring(FirstSplitValue + Delimiter.Length, Delimiter.Length) = Delimiter Then
                             FirstSplitValue = Path.IndexOf(Delimiter, FirstSplitValue + Delimiter.Length + Delimiter.Length)
                         Else
@@ -1709,9 +1709,9 @@ createNewMessage:
                     If FirstSplitValue = -1 Then Exit Do
                     'Take these values and trim the left side.
                     colPaths.Add(Path.Substring(0, FirstSplitValue).Replace("`" & Delimiter, Delimiter).Replace(Delimiter & Delimiter, Delimiter))
-                    ' After an escaped delimiter FakeOutGrinder is 1, so the cut skips one
+                    ' After an escaped delimiter skipLength is 1, so the cut skips one
                     ' character past the split point.
-                    Path = Path.Substring(FirstSplitValue + FakeOutGrinder)
+                    Path = Path.Substring(FirstSplitValue + skipLength)
                 Loop
                 ' Whatever is left after the last split point is the final name.
                 If Not String.IsNullOrEmpty(Path) Then colPaths.Add(Path.Replace("`" & Delimiter, Delimiter).Replace(Delimiter & Delimiter, Delimiter))
