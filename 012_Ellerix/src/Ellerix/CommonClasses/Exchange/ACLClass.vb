@@ -166,7 +166,7 @@ Namespace Ellerix.CommonClasses.Exchange
                                     rs = thatSession.CallResultsTracker
                                 End If
                                 ThrowErrorOnFail(CType(IModifyTable, ExchangeModifyTable).ModifyTable(ExchangeModifyTable.FLAGS.ROWLIST_REPLACE, rows.ToArray()), "", rs)
-                            Catch ex As MapiException When ex.ErrorCode = &H8004010FUI
+                            Catch ex As MapiException When ex.ErrorCode = MAPI33.Error.NotFound
                                 ' no rows to delete
                             Catch ex As Exception
                                 Throw
@@ -541,7 +541,7 @@ Drop1:
                                 row.PropVals(1) = New MapiInt32(Tags.PR_MEMBER_RIGHTS, Anonymous)
                                 Try
                                     ThrowErrorOnFail(CType(IModifyTable, ExchangeModifyTable).ModifyTable(0, {row}), "", rs)
-                                Catch ex As MapiException When ex.ErrorCode = &H8004010FUI
+                                Catch ex As MapiException When ex.ErrorCode = MAPI33.Error.NotFound
                                     ' no rows to delete
                                 Catch ex As Exception
                                     Throw
@@ -555,7 +555,7 @@ Add1:
                                 row.PropVals(1) = New MapiInt32(Tags.PR_MEMBER_RIGHTS, Anonymous)
                                 Try
                                     ThrowErrorOnFail(CType(IModifyTable, ExchangeModifyTable).ModifyTable(0, {row}), "", rs)
-                                Catch ex As MapiException When ex.ErrorCode = &H8004010FUI
+                                Catch ex As MapiException When ex.ErrorCode = MAPI33.Error.NotFound
                                     ' no rows to delete
                                 Catch ex As Exception
                                     GoTo Drop1
@@ -570,7 +570,7 @@ Drop2:
                                 row.PropVals(1) = New MapiInt32(Tags.PR_MEMBER_RIGHTS, [Default])
                                 Try
                                     ThrowErrorOnFail(CType(IModifyTable, ExchangeModifyTable).ModifyTable(0, {row}), "", rs)
-                                Catch ex As MapiException When ex.ErrorCode = &H8004010FUI
+                                Catch ex As MapiException When ex.ErrorCode = MAPI33.Error.NotFound
                                     ' no rows to delete
                                 Catch ex As Exception
                                     Throw
@@ -583,7 +583,7 @@ Add2:
                                 row.PropVals(1) = New MapiInt32(Tags.PR_MEMBER_RIGHTS, [Default])
                                 Try
                                     ThrowErrorOnFail(CType(IModifyTable, ExchangeModifyTable).ModifyTable(0, {row}), "", rs)
-                                Catch ex As MapiException When ex.ErrorCode = &H8004010FUI
+                                Catch ex As MapiException When ex.ErrorCode = MAPI33.Error.NotFound
                                     ' no rows to delete
                                 Catch ex As Exception
                                     ' As with Add1, a failed add of the default entry is retried

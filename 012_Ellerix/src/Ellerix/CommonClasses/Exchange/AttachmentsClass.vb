@@ -146,7 +146,7 @@ Namespace Ellerix.CommonClasses.Exchange
                             Return thisAttachment
                         Catch mex As MapiException
                             ' MAPI_E_NOT_FOUND
-                            If Not (_suppressNotFoundErrors AndAlso mex.ErrorCode = &H8004010FUI) Then
+                            If Not (_suppressNotFoundErrors AndAlso mex.ErrorCode = MAPI33.Error.NotFound) Then
                                 Throw
                             ElseIf MoveNext Then
                                 Continue Do

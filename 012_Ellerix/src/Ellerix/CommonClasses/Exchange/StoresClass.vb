@@ -1347,14 +1347,14 @@ createNewFolder:
                     Dim fldrEID As MAPI33.ENTRYID = GetShortTermFolderEntryIDFromGlobalCounter(FolderID)
                     If _lastShortTermDBCounterThatWorked > 0 Then Buffer.BlockCopy(BitConverter.GetBytes(_lastShortTermDBCounterThatWorked), 0, fldrEID.ab, 22, 2)
                     Return New FolderClass(Me, fldrEID, False)
-                Catch ex As MapiException When ex.ErrorCode = &H8004010FUI
+                Catch ex As MapiException When ex.ErrorCode = MAPI33.Error.NotFound
                     Dim fldrEID As MAPI33.ENTRYID = GetShortTermFolderEntryIDFromGlobalCounter(FolderID)
                     For i As UInt16 = 1 To 255
                         Try
                             Buffer.BlockCopy(BitConverter.GetBytes(i), 0, fldrEID.ab, 22, 2)
                             _lastShortTermDBCounterThatWorked = i
                             Return New FolderClass(Me, fldrEID, False)
-                        Catch x As MapiException When x.ErrorCode = &H8004010FUI
+                        Catch x As MapiException When x.ErrorCode = MAPI33.Error.NotFound
                             ' When the last candidate, 255, also fails, the cache is reset to zero
                             ' and the not-found error goes to the caller.
                             If i = Byte.MaxValue Then
