@@ -274,7 +274,7 @@ Namespace Ellerix.CommonClasses.Exchange
             Using table
                 Dim cols As New List(Of MAPI33.Tags)(Columns)
                 If Not cols.Contains(MAPI33.Tags.PR_ENTRYID) Then cols.Add(MAPI33.Tags.PR_ENTRYID)
-                cols.Add(CType(&H30050003UI, MAPI33.Tags))
+                cols.Add(CType(Int32Tags.PR_DEPTH, MAPI33.Tags))
                 Dim rows = Utility.GetTableRows(table, thatStore.Session, cols.ToArray)
                 Dim cancel As Boolean
                 For r = 0 To rows.GetUpperBound(0)

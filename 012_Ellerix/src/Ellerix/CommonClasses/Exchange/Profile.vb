@@ -766,7 +766,7 @@ Partial Public Class Profile
                                                 ' A value with this tag replaces the open flags just
                                                 ' set from UseAdminPrivilege. It must be a
                                                 ' MapiInt32, or the cast throws.
-                                                If prop.PropTag = 1711865859 Then prov(Int32Tags.PR_PROFILE_OPEN_FLAGS, 0) = DirectCast(prop, MAPI33.MapiTypes.MapiInt32).Value
+                                                If prop.PropTag = Int32Tags.PR_PROFILE_OPEN_FLAGS Then prov(Int32Tags.PR_PROFILE_OPEN_FLAGS, 0) = DirectCast(prop, MAPI33.MapiTypes.MapiInt32).Value
                                             Next
                                         End If
                                     ElseIf prov(Int32Tags.PR_RESOURCE_TYPE, 0) = 35 Then

@@ -84,7 +84,7 @@ Partial Public Class Profile
                     hr = CType(ProfAdmin, __MAPI33__INTERNALS__.ProfAdmin).GetProfileTable(0, tbl)
                     If hr = MAPI33.Error.Success Then
                         Using tbl
-                            Return Utility.GetListFromTable(Of String)(tbl, 805371934, Nothing, 200, Nothing)
+                            Return Utility.GetListFromTable(Of String)(tbl, StringTags.PR_DISPLAY_NAME_A, Nothing, 200, Nothing)
                         End Using
                     End If
                 End Using
