@@ -890,9 +890,9 @@ Namespace Ellerix.CommonClasses.Exchange
                 Try
                     Dim res As MAPI33.Error
                     Dim tmp As MAPI33.IUnknown
-                    res = thatObject.OpenProperty(CType(PropID, MAPI33.Tags), MAPI33.IStream.IID, 1, __MAPI33__INTERNALS__.MAPIProp.FLAGS.Modify, tmp)
+                    res = thatObject.OpenProperty(PropID, MAPI33.IStream.IID, 1, __MAPI33__INTERNALS__.MAPIProp.FLAGS.Modify, tmp)
                     If res = 2147746063 Then
-                        res = thatObject.OpenProperty(CType(PropID, MAPI33.Tags), MAPI33.IStream.IID, 1, __MAPI33__INTERNALS__.MAPIProp.FLAGS.Modify Or __MAPI33__INTERNALS__.MAPIProp.FLAGS.Create, tmp)
+                        res = thatObject.OpenProperty(PropID, MAPI33.IStream.IID, 1, __MAPI33__INTERNALS__.MAPIProp.FLAGS.Modify Or __MAPI33__INTERNALS__.MAPIProp.FLAGS.Create, tmp)
                     End If
                     If Not thatSession Is Nothing Then thatSession.CallResultsTracker.AddResult(res)
                     If res = 0 Then

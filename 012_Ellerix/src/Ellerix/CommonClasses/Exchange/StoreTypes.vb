@@ -176,7 +176,7 @@ Namespace Ellerix.CommonClasses.Exchange
 
         Public Sub StringPropertyIs(ByVal Prop As MAPI33.Tags, ByVal CompareType As StringCompareTypes, ByVal Modifiers As StringCompareModifiers, ByVal Value As String)
             Dim fuzzy = CType(CompareType, MAPI33.MapiRestrictions.Content.TYPES) Or CType(Modifiers, MAPI33.MapiRestrictions.Content.TYPES)
-            _restriction = New MAPI33.MapiRestrictions.Content(fuzzy, CType(Prop, MAPI33.Tags), MAPI33.MapiTypes.Value.Create(CType(Prop, MAPI33.Tags), Value))
+            _restriction = New MAPI33.MapiRestrictions.Content(fuzzy, Prop, MAPI33.MapiTypes.Value.Create(Prop, Value))
         End Sub
     End Class
 
