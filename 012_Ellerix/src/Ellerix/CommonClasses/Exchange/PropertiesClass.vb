@@ -891,7 +891,7 @@ Namespace Ellerix.CommonClasses.Exchange
                     Dim res As MAPI33.Error
                     Dim tmp As MAPI33.IUnknown
                     res = thatObject.OpenProperty(PropID, MAPI33.IStream.IID, 1, __MAPI33__INTERNALS__.MAPIProp.FLAGS.Modify, tmp)
-                    If res = 2147746063 Then
+                    If res = MAPI33.Error.NotFound Then
                         res = thatObject.OpenProperty(PropID, MAPI33.IStream.IID, 1, __MAPI33__INTERNALS__.MAPIProp.FLAGS.Modify Or __MAPI33__INTERNALS__.MAPIProp.FLAGS.Create, tmp)
                     End If
                     If Not thatSession Is Nothing Then thatSession.CallResultsTracker.AddResult(res)
