@@ -434,9 +434,7 @@ Microsoft.Exchange.WebServices.Autodiscover.UserSettingName.EwsPartnerUrl}
                 ' An "Office365-URL" value under this HKCU key overrides the default endpoint.
                 ' CreateSubKey creates the key if it is absent, and New Uri throws if the stored
                 ' value is not a valid absolute URI.
-                Dim value As Object = regkey.GetValue("Office365-URL", "https://autodiscover-s.outlook.com/autodiscover/autodiscover.svc")
-
-                _MSAutoDiscover.Url = New Uri(value)
+                _MSAutoDiscover.Url = New Uri(regkey.GetValue("Office365-URL", "https://autodiscover-s.outlook.com/autodiscover/autodiscover.svc"))
             End Using
         End If
 
@@ -455,9 +453,7 @@ Microsoft.Exchange.WebServices.Autodiscover.UserSettingName.EwsPartnerUrl}
         If Mode = Mode.Office365 Then
             Using regkey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Ellerix\AutoDiscoverHelper", Microsoft.Win32.RegistryKeyPermissionCheck.ReadWriteSubTree)
 
-                Dim value As Object = regkey.GetValue("Office365-URL", "https://autodiscover-s.outlook.com/autodiscover/autodiscover.svc")
-
-                _MSAutoDiscover.Url = New Uri(value)
+                _MSAutoDiscover.Url = New Uri(regkey.GetValue("Office365-URL", "https://autodiscover-s.outlook.com/autodiscover/autodiscover.svc"))
             End Using
         End If
 

@@ -93,8 +93,7 @@ Partial Class EllerixADHelperClass
                 ' Callers always get an ADLDSInfo, never Nothing.
                 If HelperClass.ObtainAppSetting("ADLDS_ConnectionInfo", HelperClass.AppSettingType.COMPLEXTYPE, "Control", True, RegistrySaveToLocation) IsNot Nothing Then
                     Try
-                        Dim CI As ADLDSInfo = HelperClass.DESerialize(HelperClass.ObtainAppSetting("ADLDS_ConnectionInfo", HelperClass.AppSettingType.COMPLEXTYPE, "Control", True, RegistrySaveToLocation))
-                        Return CI
+                        Return HelperClass.DESerialize(HelperClass.ObtainAppSetting("ADLDS_ConnectionInfo", HelperClass.AppSettingType.COMPLEXTYPE, "Control", True, RegistrySaveToLocation))
                     Catch ex As Exception
 
                         ' A setting that cannot be deserialized falls back to the same

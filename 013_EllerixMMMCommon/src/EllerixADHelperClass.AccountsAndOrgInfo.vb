@@ -383,7 +383,6 @@ Partial Public Class EllerixADHelperClass
             Dim exchangeSchemaObject As DirectoryEntry = Nothing
             Dim exchangeOrgSchema As DirectoryEntry = Nothing
             Dim guid As Object
-            Dim exchangeSchemaVersion As Integer
             Try
 
                 exchangeDN = EnumAndConstant.ExchangeDistinguishedName
@@ -413,9 +412,7 @@ Partial Public Class EllerixADHelperClass
                 exchangeOrgSchema = GetAdObject("LDAP://" & credentials.DomainControllerName & ":" & credentials.LdapPort.ToString & "/" & exchangeOrgSchemaDN, credentials.Domain, credentials.UserName, credentials.Password, False, False, Nothing)
                 guid = exchangeOrgSchema.Guid
 
-                exchangeSchemaVersion = CInt(exchangeOrgSchema.Properties("rangeUpper").Value)
-
-                Return exchangeSchemaVersion
+                Return CInt(exchangeOrgSchema.Properties("rangeUpper").Value)
 
             Catch exVb As System.Runtime.InteropServices.COMException
                 Return Nothing

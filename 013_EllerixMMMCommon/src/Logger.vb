@@ -186,15 +186,13 @@ Public NotInheritable Class Logger
     ''' </summary>
     Public Shared Function SetupEventLog(ByVal eventLogName As String, ByVal eventSourceName As String) As EventLog
 
-        Dim Elog As EventLog = Nothing
         Dim log As EventLog = Nothing
         Using m As Mutex = Ellerix.MMMCommon.HelperClass.ObtainEventLogMutex
 
             log = CreateNewEventLog(eventSourceName, eventLogName)
 
         End Using
-        Elog = log
-        Return Elog
+        Return log
     End Function
 
 End Class

@@ -78,7 +78,6 @@ Partial Public Class MigWizard
     Public Shared Function SearchObjectFromDirectory(ByVal distinguishedName As String, ByVal oDomainCredentials As DomainObjects.ADEnvironment) As DirectoryEntry
         Try
             Dim DirectoryResult As SearchResult
-            Dim RetrievedEntry As DirectoryEntry
             Dim LdapPath As String = "LDAP://" & oDomainCredentials.DomainController.DomainControllerName & ":" & oDomainCredentials.DomainController.LdapPort
             Dim RootEntry As DirectoryEntry = Ellerix.MMMCommon.EllerixADHelperClass.EllerixADHelper.GetAdObject(LdapPath, oDomainCredentials.DomainController.Domain, oDomainCredentials.DomainController.UserName, oDomainCredentials.DomainController.Password, False, False, Nothing)
             Using DirectorySearcher As New DirectorySearcher()
@@ -91,8 +90,7 @@ Partial Public Class MigWizard
                 DirectorySearcher.Filter = "(&(objectclass=user)(distinguishedName=" + escapedDn + "))"
                 DirectoryResult = DirectorySearcher.FindOne()
                 If Not DirectoryResult Is Nothing Then
-                    RetrievedEntry = DirectoryResult.GetDirectoryEntry()
-                    Return RetrievedEntry
+                    Return DirectoryResult.GetDirectoryEntry()
                 Else
                     Return Nothing
                 End If

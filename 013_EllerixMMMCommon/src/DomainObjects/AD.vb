@@ -736,14 +736,11 @@ Namespace DomainObjects
         ''' </summary>
         Public Function FromSerializedString(ByVal serializedData As String) _
                                     As TargetProperties
-            Dim result As TargetProperties
             Dim asByteArr() As Byte
             asByteArr = HelperClass.ConvertToByteArray(serializedData)
             ' CType throws InvalidCastException when the data holds an object of another type.
-            result = CType(HelperClass.DESerialize(asByteArr), _
+            Return CType(HelperClass.DESerialize(asByteArr), _
                            TargetProperties)
-
-            Return result
         End Function
         Public Property ActiveDirectorySettings() As ActiveDirectoryProperties
             Get

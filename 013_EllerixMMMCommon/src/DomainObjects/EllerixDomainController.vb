@@ -426,9 +426,7 @@ Namespace DomainObjects
                 ' The target here carries no port, unlike SetupClass. Any failure returns Nothing,
                 ' and disposing the returned object is left to the caller.
                 Dim ctx As New System.DirectoryServices.ActiveDirectory.DirectoryContext(DirectoryContextType.DirectoryServer, Me._domainController, Me._Domain & "\" & Me._userName, Me.Password)
-                Dim DC As System.DirectoryServices.ActiveDirectory.DomainController 'Used to get User friendly DC name
-                DC = System.DirectoryServices.ActiveDirectory.DomainController.GetDomainController(ctx)
-                Return DC
+                Return System.DirectoryServices.ActiveDirectory.DomainController.GetDomainController(ctx) 'Used to get User friendly DC name
             Catch ex As Exception
                 Return Nothing
             End Try

@@ -247,8 +247,7 @@ Namespace DomainObjects
         Public Property PrimarySmtp(Optional ByVal RemoveTypeSpecifier As Boolean = False) As String
             Get
                 If (RemoveTypeSpecifier = True) Then
-                    Dim newMailAddress = Regex.Replace(_PrimarySmtp, "^smtp:", "", RegexOptions.IgnoreCase)
-                    Return newMailAddress
+                    Return Regex.Replace(_PrimarySmtp, "^smtp:", "", RegexOptions.IgnoreCase)
                 Else
                     Return _PrimarySmtp
                 End If
