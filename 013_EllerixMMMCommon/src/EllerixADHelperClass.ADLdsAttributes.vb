@@ -213,7 +213,7 @@ Partial Public Class EllerixADHelperClass
             Private Sub MakeBinaryAttribute(ByRef ObjNewAttribute As DirectoryEntry, ByVal strAttributeName As String, _
                     ByVal strSchemaNamingContext As String)
 
-                ObjNewAttribute.Properties("instanceType").Add(4)
+                ObjNewAttribute.Properties("instanceType").Add(DS_INSTANCETYPE_NC_IS_WRITEABLE)
 
                 ObjNewAttribute.Properties("attributeID").Add(String.Format(RootAttributeOID, LastIssuedAttributeID))
                 ObjNewAttribute.Properties("attributeSyntax").Add("2.5.5.10")
@@ -246,7 +246,7 @@ Partial Public Class EllerixADHelperClass
             Private Sub MakeDNBasedAttribute(ByRef ObjNewAttribute As DirectoryEntry, ByVal strAttributeName As String, _
                    ByVal strSchemaNamingContext As String, ByVal isSingleValued As Boolean)
 
-                ObjNewAttribute.Properties("instanceType").Add(4)
+                ObjNewAttribute.Properties("instanceType").Add(DS_INSTANCETYPE_NC_IS_WRITEABLE)
                 ObjNewAttribute.Properties("attributeID").Add(String.Format(RootAttributeOID, LastIssuedAttributeID))
                 ObjNewAttribute.Properties("attributeSyntax").Add("2.5.5.1")
                 ObjNewAttribute.Properties("isSingleValued").Add(isSingleValued)
@@ -284,7 +284,7 @@ Partial Public Class EllerixADHelperClass
 
                 ' Add a class object
 
-                objNewClass.Properties("instanceType").Add(4)
+                objNewClass.Properties("instanceType").Add(DS_INSTANCETYPE_NC_IS_WRITEABLE)
                 objNewClass.Properties("subClassOf").Add("top")
                 ' Classes draw their number from LastIssuedClassID, which is separate from the
                 ' attribute counter.
@@ -354,7 +354,7 @@ Partial Public Class EllerixADHelperClass
             Private Sub MakeStringNumericAttribute(ByRef ObjNewAttribute As DirectoryEntry, ByVal strAttributeName As String, _
               ByVal strSchemaNamingContext As String, ByVal isSingleValued As Boolean)
 
-                ObjNewAttribute.Properties("instanceType").Add(4)
+                ObjNewAttribute.Properties("instanceType").Add(DS_INSTANCETYPE_NC_IS_WRITEABLE)
                 ObjNewAttribute.Properties("attributeID").Add(String.Format(RootAttributeOID, LastIssuedAttributeID))
                 ObjNewAttribute.Properties("attributeSyntax").Add("2.5.5.6")
                 ObjNewAttribute.Properties("isSingleValued").Add(isSingleValued)
@@ -380,7 +380,7 @@ Partial Public Class EllerixADHelperClass
             Private Sub MakeDateTimeAttribute(ByRef ObjNewAttribute As DirectoryEntry, ByVal strAttributeName As String, _
                     ByVal strSchemaNamingContext As String, ByVal isSingleValued As Boolean)
 
-                ObjNewAttribute.Properties("instanceType").Add(4)
+                ObjNewAttribute.Properties("instanceType").Add(DS_INSTANCETYPE_NC_IS_WRITEABLE)
                 ObjNewAttribute.Properties("attributeID").Add(String.Format(RootAttributeOID, LastIssuedAttributeID))
                 ObjNewAttribute.Properties("attributeSyntax").Add("2.5.5.11")
                 ObjNewAttribute.Properties("isSingleValued").Add(isSingleValued)
@@ -407,7 +407,7 @@ Partial Public Class EllerixADHelperClass
             Private Sub MakeStringAttribute(ByRef ObjNewAttribute As DirectoryEntry, ByVal strAttributeName As String, _
                     ByVal strSchemaNamingContext As String, ByVal isSingleValued As Boolean)
 
-                ObjNewAttribute.Properties("instanceType").Add(4)
+                ObjNewAttribute.Properties("instanceType").Add(DS_INSTANCETYPE_NC_IS_WRITEABLE)
                 ObjNewAttribute.Properties("attributeID").Add(String.Format(RootAttributeOID, LastIssuedAttributeID))
                 ObjNewAttribute.Properties("attributeSyntax").Add("2.5.5.12")
                 ObjNewAttribute.Properties("isSingleValued").Add(isSingleValued)
@@ -437,7 +437,7 @@ Partial Public Class EllerixADHelperClass
                     ByVal strSchemaNamingContext As String)
 
 
-                ObjNewAttribute.Properties("instanceType").Add(4)
+                ObjNewAttribute.Properties("instanceType").Add(DS_INSTANCETYPE_NC_IS_WRITEABLE)
                 ObjNewAttribute.Properties("attributeID").Add(String.Format(RootAttributeOID, LastIssuedAttributeID))
                 ' Large-integer attributes here are always single-valued, because this maker
                 ' takes no flag. They hold 64-bit values.

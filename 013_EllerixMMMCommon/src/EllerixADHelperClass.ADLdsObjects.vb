@@ -45,7 +45,7 @@ Partial Public Class EllerixADHelperClass
             ''' adminDisplayName, lDAPDisplayName and name all take the same string.
             ''' </summary>
             Private Sub MakeBooleanAttribute(ByRef ObjNewAttribute As DirectoryEntry, ByVal strAttributeName As String, ByVal strSchemaNamingContext As String)
-                ObjNewAttribute.Properties("instanceType").Add(4)
+                ObjNewAttribute.Properties("instanceType").Add(DS_INSTANCETYPE_NC_IS_WRITEABLE)
                 ' The OID's last arc is the current LastIssuedAttributeID; for example, 7 fills
                 ' {0} with 7. Two attributes made with the same counter value would get the same
                 ' attributeID.
