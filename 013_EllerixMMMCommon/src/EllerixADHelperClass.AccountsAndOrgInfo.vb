@@ -37,7 +37,7 @@ Partial Public Class EllerixADHelperClass
                 ' the directory.
                 UserRes.CommitChanges()
 
-            Catch ex As DirectoryServices.DirectoryServicesCOMException When ex.ErrorCode = -2147019886
+            Catch ex As DirectoryServices.DirectoryServicesCOMException When ex.ErrorCode = EnumAndConstant.ErrorCode.ObjectAlreadyExist
                 If SamAccountName.StartsWith("DRU_") Then
                     Throw New MmmException(String.Format(MmmException.UserAlreadyExistInTargetDryRun, SamAccountName))
                 ElseIf SamAccountName.StartsWith("PHU_") Then
@@ -45,7 +45,7 @@ Partial Public Class EllerixADHelperClass
                 Else
                     Throw New MmmException(String.Format(MmmException.UserAlreadyExistInTarget, SamAccountName))
                 End If
-            Catch ex As DirectoryServices.DirectoryServicesCOMException When ex.ErrorCode = -2147016651
+            Catch ex As DirectoryServices.DirectoryServicesCOMException When ex.ErrorCode = EnumAndConstant.ErrorCode.ServerIsUnwillingToProcessRequest
                 Throw New MmmException(MmmException.ServerUnwillingToProcessRequest)
             Catch ex As Exception
                 Throw New MmmException(ex.Message.ToString, ex)
@@ -63,7 +63,7 @@ Partial Public Class EllerixADHelperClass
                 UserRes.Properties("userAccountControl").Value = ADAccountStatus
                 UserRes.CommitChanges()
 
-            Catch ex As DirectoryServices.DirectoryServicesCOMException When ex.ErrorCode = -2147016651
+            Catch ex As DirectoryServices.DirectoryServicesCOMException When ex.ErrorCode = EnumAndConstant.ErrorCode.ServerIsUnwillingToProcessRequest
                 Throw New MmmException(MmmException.ServerUnwillingToProcessRequest)
             Catch ex As Exception
                 Throw New MmmException(ex.Message.ToString, ex)
@@ -224,7 +224,7 @@ Partial Public Class EllerixADHelperClass
                 End If
 
                 Return True
-            Catch ex As DirectoryServices.DirectoryServicesCOMException When ex.ErrorCode = -2147016651
+            Catch ex As DirectoryServices.DirectoryServicesCOMException When ex.ErrorCode = EnumAndConstant.ErrorCode.ServerIsUnwillingToProcessRequest
                 Throw New MmmException(MmmException.ServerUnwillingToProcessRequest)
             Catch ex As Exception
                 Throw ex
