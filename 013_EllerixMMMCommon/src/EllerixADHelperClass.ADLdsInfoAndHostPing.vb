@@ -410,10 +410,10 @@ Partial Class EllerixADHelperClass
 
                         ' Round trips under 1 ms are shown as "<1ms". Only successful replies
                         ' print an address and, when available, a TTL.
-                        results_s.Append(vbTab & "Host:" & s.Key & " Status: " & System.Enum.GetName(GetType(IPStatus), CType(s.Value.Status, IPStatus)) & " Address: " & s.Value.Address.ToString & " Time: " & IIf(s.Value.RoundtripTime < 1, "<1ms", s.Value.RoundtripTime.ToString & "ms") & If(s.Value.Options IsNot Nothing, " TTL=" & s.Value.Options.Ttl.ToString, "") & vbCrLf)
+                        results_s.Append(vbTab & "Host:" & s.Key & " Status: " & System.Enum.GetName(GetType(IPStatus), s.Value.Status) & " Address: " & s.Value.Address.ToString & " Time: " & IIf(s.Value.RoundtripTime < 1, "<1ms", s.Value.RoundtripTime.ToString & "ms") & If(s.Value.Options IsNot Nothing, " TTL=" & s.Value.Options.Ttl.ToString, "") & vbCrLf)
                     Else
 
-                        Warning.Append(vbTab & "Host:" & s.Key & " Status: " & System.Enum.GetName(GetType(IPStatus), CType(s.Value.Status, IPStatus)) & " Time: " & IIf(s.Value.RoundtripTime < 1, "<1ms", s.Value.RoundtripTime.ToString & "ms") & vbCrLf)
+                        Warning.Append(vbTab & "Host:" & s.Key & " Status: " & System.Enum.GetName(GetType(IPStatus), s.Value.Status) & " Time: " & IIf(s.Value.RoundtripTime < 1, "<1ms", s.Value.RoundtripTime.ToString & "ms") & vbCrLf)
                     End If
                 Next
                 If Warning.Length > 0 Then
