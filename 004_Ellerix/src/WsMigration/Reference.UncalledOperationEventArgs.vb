@@ -4,7 +4,7 @@ Option Explicit On
 Namespace WsMigration
 
     ' The Completed event arguments of the operations that the licence wizard does not call, missing
-    ' beside Reference.2.vb: WSMigration builds each from the outcome of its asynchronous call.
+    ' beside Reference.EventArgsAndHandlers.vb: WSMigration builds each from the outcome of its asynchronous call.
     ' Nothing reads their results, so only that constructor is written.
 
     Public Partial Class SaveConsoleDataCompletedEventArgs
