@@ -79,12 +79,12 @@ Public Class FrmMainUI
                         Dim CA As ConnectionAgreement = New ConnectionAgreement(String.Empty, agreementdir, IO.Path.GetFileName(agreementdir), agreementdir & "\options.dat", agreementdir & "\props.dat", agreementdir & "\logs")
                         Try
                             If IO.File.Exists(agreementdir & "\name.dat") Then
-                                CA.CArEanme = IO.File.ReadAllText(agreementdir & "\name.dat")
+                                CA.CARename = IO.File.ReadAllText(agreementdir & "\name.dat")
                             End If
                         Catch ex As Exception
                             ' An unreadable name.dat leaves the name empty, and the tree then
                             ' shows the folder name instead.
-                            CA.CArEanme = ""
+                            CA.CARename = ""
                         End Try
                         _existingagreements.Add(IO.Path.GetFileName(agreementdir), CA)
                     End If
@@ -188,8 +188,8 @@ Public Class FrmMainUI
                     R.TargetObjectType = System.Enum.GetName(GetType(iBase.ObjectType), AgreementInfo.TargetObjectType)
                     R.Host = My.Computer.Name
                     R.LogsPath = CA.Value.LogsDir
-                    If Not CA.Value.CArEanme = String.Empty Then
-                        R.Name = CA.Value.CArEanme
+                    If Not CA.Value.CARename = String.Empty Then
+                        R.Name = CA.Value.CARename
                     Else
                         R.Name = CA.Value.CAGuid
                     End If
@@ -232,18 +232,18 @@ Public Class FrmMainUI
                     ' an inventory row.
                     Select Case AgreementInfo.AgreementType
                         Case iBase.FilterSearchType.Custom
-                            addNode(CA.Value, CA.Value.CAGuid, CA.Value.CAGuid, AgreementNode_Custom, CA.Value, CA.Value.CArEanme)
+                            addNode(CA.Value, CA.Value.CAGuid, CA.Value.CAGuid, AgreementNode_Custom, CA.Value, CA.Value.CARename)
                         Case iBase.FilterSearchType.MailboxEnabledUser
-                            addNode(CA.Value, CA.Value.CAGuid, CA.Value.CAGuid, AgreementNode_MailboxEnabledUsers, CA.Value, CA.Value.CArEanme)
+                            addNode(CA.Value, CA.Value.CAGuid, CA.Value.CAGuid, AgreementNode_MailboxEnabledUsers, CA.Value, CA.Value.CARename)
                         Case iBase.FilterSearchType.MailEnabledContact
-                            addNode(CA.Value, CA.Value.CAGuid, CA.Value.CAGuid, AgreementNode_MailboxEnabledContact, CA.Value, CA.Value.CArEanme)
+                            addNode(CA.Value, CA.Value.CAGuid, CA.Value.CAGuid, AgreementNode_MailboxEnabledContact, CA.Value, CA.Value.CARename)
                         Case iBase.FilterSearchType.MailEnabledGroup
-                            addNode(CA.Value, CA.Value.CAGuid, CA.Value.CAGuid, AgreementNode_group, CA.Value, CA.Value.CArEanme)
+                            addNode(CA.Value, CA.Value.CAGuid, CA.Value.CAGuid, AgreementNode_group, CA.Value, CA.Value.CARename)
                         Case iBase.FilterSearchType.MailEnabledUser
-                            addNode(CA.Value, CA.Value.CAGuid, CA.Value.CAGuid, AgreementNode_MailEnabledUser, CA.Value, CA.Value.CArEanme)
+                            addNode(CA.Value, CA.Value.CAGuid, CA.Value.CAGuid, AgreementNode_MailEnabledUser, CA.Value, CA.Value.CARename)
                     End Select
                 Else
-                    addNode(CA.Value, CA.Value.CAGuid, CA.Value.CAGuid, AgreementNode_Other, CA.Value, CA.Value.CArEanme)
+                    addNode(CA.Value, CA.Value.CAGuid, CA.Value.CAGuid, AgreementNode_Other, CA.Value, CA.Value.CARename)
                 End If
             Next
         End If
@@ -334,7 +334,7 @@ Public Class FrmMainUI
         Private _OptionsFilePath As String
         Private _PropsPath As String
         Private _LogsDir As String
-        Private _CArEanme As String = String.Empty
+        Private _CARename As String = String.Empty
         Private _LinkedTreeNode As TreeNode = Nothing
         Private _AgreementType As iBase.FilterSearchType
         Private _HasGroupResultData As Boolean = False
@@ -436,12 +436,12 @@ Public Class FrmMainUI
             End Set
         End Property
 
-        Public Property CArEanme As String
+        Public Property CARename As String
             Get
-                Return _CArEanme
+                Return _CARename
             End Get
             Set(value As String)
-                _CArEanme = value
+                _CARename = value
             End Set
         End Property
 

@@ -96,8 +96,8 @@ Public Class FrmStaleAccounts
             .InitialDirectory = My.Computer.FileSystem.SpecialDirectories.MyDocuments
             ' Late-bound on Object. An empty name falls back to the GUID, e.g. name "Sales" in
             ' stale mode gives "Sales_Stale_Objects_Report.tab".
-            If _ConnectionAgreement.CArEanme <> "" Then
-                .FileName = _ConnectionAgreement.CArEanme
+            If _ConnectionAgreement.CARename <> "" Then
+                .FileName = _ConnectionAgreement.CARename
             Else
                 .FileName = _ConnectionAgreement.CAguid
             End If
