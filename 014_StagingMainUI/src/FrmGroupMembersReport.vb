@@ -133,13 +133,13 @@ Public Class FrmGroupMembersReport
         Dim VisibleColumns As List(Of Object) = New List(Of Object)
 
         'Adding the Headers
-        For Each lvwColumn In Me.KryptonDataGridView1.Columns
+        For Each gridColumn In Me.KryptonDataGridView1.Columns
             ' Hidden columns are left out of the export: Id, GroupGUIDBL, and Member Status when
             ' only failed members are shown. The loop follows the collection order, so columns the
             ' user drags to a new place are still exported in their first order.
-            If lvwColumn.visible Then
-                headerText = headerText & lvwColumn.HeaderText.ToString & ControlChars.Tab
-                VisibleColumns.Add(lvwColumn)
+            If gridColumn.visible Then
+                headerText = headerText & gridColumn.HeaderText.ToString & ControlChars.Tab
+                VisibleColumns.Add(gridColumn)
             End If
         Next
 

@@ -9,7 +9,7 @@ Public Class FrmGroupStatusReport
     Public Property DS As DS_JobResults = Nothing
 
 
-    Private Sub FrmIncompleteMembersReport_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub FrmGroupStatusReport_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' ShowAllGroupStates is read only here and at export, so set it before the form is shown.
         ' Changing it afterwards does not refilter the grid.
         If _ShowAllGroupStates = False Then

@@ -254,9 +254,9 @@ Public Class FrmMainUI
         ' the catch clears the selection instead.
         If _LastSelectedCAKey <> String.Empty Then
             Try
-                Dim TopNode As ConnectionAgreement = _existingagreements.Item(_LastSelectedCAKey)
-                TreeView.SelectedNode = TopNode.LinkedTreeNode
-                AView.ShowAgreement(TopNode.OptionsFilePath, TopNode.CAGuid)
+                Dim lastSelectedCA As ConnectionAgreement = _existingagreements.Item(_LastSelectedCAKey)
+                TreeView.SelectedNode = lastSelectedCA.LinkedTreeNode
+                AView.ShowAgreement(lastSelectedCA.OptionsFilePath, lastSelectedCA.CAGuid)
             Catch ex As Exception
                 TreeView.SelectedNode = Nothing
                 AView.Reset()

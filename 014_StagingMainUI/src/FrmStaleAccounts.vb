@@ -183,12 +183,12 @@ Public Class FrmStaleAccounts
                             ' collection. User reordering changes only the display order, not this
                             ' index. The link attribute is CustomLinkAttribute for Custom,
                             ' otherwise the enum member's name.
-                            Using userMoveFrom As DirectoryServices.DirectoryEntry = Staging.Logic.FindMatchBasedOnGUID(GC, row.Cells(0).Value.ToString, IIf(op.LinkAttribute = Staging.iBase.LinkAttrib.Custom, op.CustomLinkAttribute, [Enum].GetName(GetType(Staging.iBase.LinkAttrib), op.LinkAttribute)), op.TargetCreds)
+                            Using targetObject As DirectoryServices.DirectoryEntry = Staging.Logic.FindMatchBasedOnGUID(GC, row.Cells(0).Value.ToString, IIf(op.LinkAttribute = Staging.iBase.LinkAttrib.Custom, op.CustomLinkAttribute, [Enum].GetName(GetType(Staging.iBase.LinkAttrib), op.LinkAttribute)), op.TargetCreds)
 
-                                If Not userMoveFrom Is Nothing Then
+                                If Not targetObject Is Nothing Then
                                     'we have found the account in the target, let's delete it
-                                    Using parent As DirectoryServices.DirectoryEntry = userMoveFrom.Parent
-                                        parent.Children.Remove(userMoveFrom)
+                                    Using parent As DirectoryServices.DirectoryEntry = targetObject.Parent
+                                        parent.Children.Remove(targetObject)
                                         parent.CommitChanges()
                                     End Using
 
