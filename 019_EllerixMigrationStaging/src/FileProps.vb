@@ -90,46 +90,46 @@ Public Class FileProps
                         Dim g As String = rdr.ReadString
 
                         If g = GetType(String).FullName Then
-                            _Data.Add(Name, CType(rdr.ReadString, String))
+                            _Data.Add(Name, rdr.ReadString)
                         ElseIf g = GetType(Integer).FullName Then
-                            _Data.Add(Name, CType(rdr.ReadInt32, Integer))
+                            _Data.Add(Name, rdr.ReadInt32)
                         ElseIf g = GetType(Long).FullName Then
-                            _Data.Add(Name, CType(rdr.ReadInt64, Long))
+                            _Data.Add(Name, rdr.ReadInt64)
                         ElseIf g = GetType(Byte).FullName Then
-                            _Data.Add(Name, CType(rdr.ReadByte, Byte))
+                            _Data.Add(Name, rdr.ReadByte)
 
                         ElseIf g = GetType(Date).FullName Then
-                            _Data.Add(Name, CType(New DateTime(rdr.ReadInt64), DateTime))
+                            _Data.Add(Name, New DateTime(rdr.ReadInt64))
 
                         ElseIf g = GetType(System.Guid).FullName Then 'So, at this point, it probably just makes sense to write the types that appear to be more common first for minimum comparison overhead
-                            _Data.Add(Name, New Guid(CType(rdr.ReadBytes(16), Byte())))
+                            _Data.Add(Name, New Guid(rdr.ReadBytes(16)))
 
 
                         ElseIf g = GetType(UInt32).FullName Then
-                            _Data.Add(Name, CType(rdr.ReadUInt32, UInt32))
+                            _Data.Add(Name, rdr.ReadUInt32)
                         ElseIf g = GetType(UInt64).FullName Then
-                            _Data.Add(Name, CType(rdr.ReadUInt64, UInt64))
+                            _Data.Add(Name, rdr.ReadUInt64)
                         ElseIf g = GetType(SByte).FullName Then
-                            _Data.Add(Name, CType(rdr.ReadSByte, SByte))
+                            _Data.Add(Name, rdr.ReadSByte)
                         ElseIf g = GetType(Int16).FullName Then
-                            _Data.Add(Name, CType(rdr.ReadInt16, Int16))
+                            _Data.Add(Name, rdr.ReadInt16)
                         ElseIf g = GetType(UInt16).FullName Then
-                            _Data.Add(Name, CType(rdr.ReadUInt16, UInt16))
+                            _Data.Add(Name, rdr.ReadUInt16)
 
                         ElseIf g = GetType(Single).FullName Then
-                            _Data.Add(Name, CType(rdr.ReadSingle, Single))
+                            _Data.Add(Name, rdr.ReadSingle)
                         ElseIf g = GetType(Double).FullName Then
-                            _Data.Add(Name, CType(rdr.ReadDouble, Double))
+                            _Data.Add(Name, rdr.ReadDouble)
 
                         ElseIf g = GetType(Decimal).FullName Then
-                            _Data.Add(Name, CType(rdr.ReadDecimal, Decimal))
+                            _Data.Add(Name, rdr.ReadDecimal)
 
                         ElseIf g = GetType(Boolean).FullName Then
-                            _Data.Add(Name, CType(rdr.ReadBoolean, Boolean))
+                            _Data.Add(Name, rdr.ReadBoolean)
 
                         ElseIf g = GetType(Byte()).FullName Then
                             Dim l As Integer = rdr.ReadInt32
-                            _Data.Add(Name, CType(rdr.ReadBytes(l), Byte()))
+                            _Data.Add(Name, rdr.ReadBytes(l))
                         ElseIf g = GetType(Char).FullName Then
                             _Data.Add(Name, rdr.ReadChar)
                         ElseIf g = GetType(Char()).FullName Then
@@ -137,7 +137,7 @@ Public Class FileProps
 
                         ElseIf g = GetType(Exception).FullName Then
                             ' A value that failed to save is read back as its message string.
-                            _Data.Add(Name, CType(rdr.ReadString, String))
+                            _Data.Add(Name, rdr.ReadString)
 
                         End If
                     Loop

@@ -371,7 +371,7 @@ Partial Public Class Logic
             sgs = New ArrayList
             Dim StorageGroup As New EXStorageGroup
             StorageGroup.StorageGroupDN = ExServer.DistinguishedName
-            StorageGroup.StorageGroupCircularLoggingEnabled = CBool(False)
+            StorageGroup.StorageGroupCircularLoggingEnabled = False
             StorageGroup.StorageGroupName = "All Databases on " & ExServer.ServerName
             StorageGroup.StorageGroupInstalled = Date.Now
             sgs.Add(StorageGroup)

@@ -552,7 +552,7 @@ Partial Public Class Logic
 
             If ssresults IsNot Nothing AndAlso ssresults.Length = 1 Then
 
-                UserRow = CType(ssresults(0), DS_SynchObjectDataBase.Ts_SynchDatabaseRow)
+                UserRow = ssresults(0)
 
             End If
 
