@@ -248,12 +248,10 @@ Imports System.IO
 
     End Sub
     Public Function GetDCContext() As System.DirectoryServices.ActiveDirectory.DomainController
-        Dim DcObject As System.DirectoryServices.ActiveDirectory.DomainController
         Dim DcContext As DirectoryContext
         Try
             DcContext = New DirectoryContext(DirectoryContextType.DirectoryServer, _domainController, _Domain + "\" + _userName, Password)
-            DcObject = System.DirectoryServices.ActiveDirectory.DomainController.GetDomainController(DcContext)
-            Return DcObject
+            Return System.DirectoryServices.ActiveDirectory.DomainController.GetDomainController(DcContext)
         Catch ex As Exception
             Return Nothing
         End Try

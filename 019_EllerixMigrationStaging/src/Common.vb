@@ -33,8 +33,7 @@ Public Class Common
     Public Const GroupMemberResultFileName = "GroupMemberResults.Data.xml"
     Public Shared ReadOnly Property ApplicationDisplayVersion As String
         Get
-            Dim strVersionNumber As String = Diagnostics.Process.GetCurrentProcess.MainModule.FileVersionInfo.FileMajorPart & "." & Diagnostics.Process.GetCurrentProcess.MainModule.FileVersionInfo.FileMinorPart()
-            Return strVersionNumber
+            Return Diagnostics.Process.GetCurrentProcess.MainModule.FileVersionInfo.FileMajorPart & "." & Diagnostics.Process.GetCurrentProcess.MainModule.FileVersionInfo.FileMinorPart()
         End Get
     End Property
 

@@ -298,8 +298,7 @@ Partial Public Class Logic
       onError = "Mail Alias is more than 64 characters"
       Return Nothing
     End If
-    Dim ND = Regex.Replace(inputStr, Pattern, defaultChar, RegexOptions.IgnoreCase Or RegexOptions.Singleline)
-    Return ND
+    Return Regex.Replace(inputStr, Pattern, defaultChar, RegexOptions.IgnoreCase Or RegexOptions.Singleline)
   End Function
 
 
