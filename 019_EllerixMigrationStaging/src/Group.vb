@@ -225,16 +225,16 @@ Public Class Group
         'target perimeters check attributes with length and or limitations to the target object
         Dim proposedSamAcount As String = Logic.DoGetPrePostSamAccountName(Options, _BaseDirObject, True)
         If proposedSamAcount <> String.Empty Then
-            If proposedSamAcount.Length > 256 Then
-                Logic.LogEvent("The proposed SamAccountName " & proposedSamAcount & " exceeds the maximum total size of " & (256).ToString, Options.LogInfo, False, True, ConsoleColor.Green)
-                Return New iBase.Status(iBase.ErrStatus.Failed, "The proposed SamAccountName " & proposedSamAcount & " exceeds the maximum total size of " & (256).ToString, "")
+            If proposedSamAcount.Length > Common.MaxGroupSamAccountName Then
+                Logic.LogEvent("The proposed SamAccountName " & proposedSamAcount & " exceeds the maximum total size of " & Common.MaxGroupSamAccountName.ToString, Options.LogInfo, False, True, ConsoleColor.Green)
+                Return New iBase.Status(iBase.ErrStatus.Failed, "The proposed SamAccountName " & proposedSamAcount & " exceeds the maximum total size of " & Common.MaxGroupSamAccountName.ToString, "")
             End If
         End If
         Dim proposedCN_RDN As String = Logic.DoGetPerPostRDN(Options, _BaseDirObject, True)
         If proposedCN_RDN <> String.Empty Then
-            If proposedCN_RDN.Length > 64 Then
-                Logic.LogEvent("The proposed CN (RDN) '" & proposedCN_RDN & "' exceeds the maximum total size of " & (64).ToString, Options.LogInfo, False, True, ConsoleColor.Green)
-                Return New iBase.Status(iBase.ErrStatus.Failed, "The proposed CN (RDN) '" & proposedCN_RDN & "' exceeds the maximum total size of " & (64).ToString, "")
+            If proposedCN_RDN.Length > Common.MaxRDN Then
+                Logic.LogEvent("The proposed CN (RDN) '" & proposedCN_RDN & "' exceeds the maximum total size of " & Common.MaxRDN.ToString, Options.LogInfo, False, True, ConsoleColor.Green)
+                Return New iBase.Status(iBase.ErrStatus.Failed, "The proposed CN (RDN) '" & proposedCN_RDN & "' exceeds the maximum total size of " & Common.MaxRDN.ToString, "")
             End If
         End If
         If Me._BaseDirObject.Properties.Contains(My.Resources.Strings.MailNickName) Then
@@ -412,17 +412,17 @@ Public Class Group
                     ' This check fails the object before any search or creation when the proposed
                     ' name cannot be used. For example, 257 characters fails and 256 passes. An
                     ' empty proposal skips the check.
-                    If proposedSamAcount.Length > 256 Then
-                        Logic.LogEvent("The proposed SamAccountName " & proposedSamAcount & " exceeds the maximum total size of " & (256).ToString, Options.LogInfo, False, True, ConsoleColor.Green)
-                        Return New iBase.Status(iBase.ErrStatus.Failed, "The proposed SamAccountName " & proposedSamAcount & " exceeds the maximum total size of " & (256).ToString, "")
+                    If proposedSamAcount.Length > Common.MaxGroupSamAccountName Then
+                        Logic.LogEvent("The proposed SamAccountName " & proposedSamAcount & " exceeds the maximum total size of " & Common.MaxGroupSamAccountName.ToString, Options.LogInfo, False, True, ConsoleColor.Green)
+                        Return New iBase.Status(iBase.ErrStatus.Failed, "The proposed SamAccountName " & proposedSamAcount & " exceeds the maximum total size of " & Common.MaxGroupSamAccountName.ToString, "")
                     End If
                 End If
                 Dim proposedCN_RDN As String = Logic.DoGetPerPostRDN(Options, _BaseDirObject, True)
                 If proposedCN_RDN <> String.Empty Then
                     ' The RDN limit works the same way: 65 characters fails and 64 passes.
-                    If proposedCN_RDN.Length > 64 Then
-                        Logic.LogEvent("The proposed CN (RDN) '" & proposedCN_RDN & "' exceeds the maximum total size of " & (64).ToString, Options.LogInfo, False, True, ConsoleColor.Green)
-                        Return New iBase.Status(iBase.ErrStatus.Failed, "The proposed CN (RDN) '" & proposedCN_RDN & "' exceeds the maximum total size of " & (64).ToString, "")
+                    If proposedCN_RDN.Length > Common.MaxRDN Then
+                        Logic.LogEvent("The proposed CN (RDN) '" & proposedCN_RDN & "' exceeds the maximum total size of " & Common.MaxRDN.ToString, Options.LogInfo, False, True, ConsoleColor.Green)
+                        Return New iBase.Status(iBase.ErrStatus.Failed, "The proposed CN (RDN) '" & proposedCN_RDN & "' exceeds the maximum total size of " & Common.MaxRDN.ToString, "")
                     End If
                 End If
                 ' The duplicate checks run in order: alias, then SamAccountName, then proxy

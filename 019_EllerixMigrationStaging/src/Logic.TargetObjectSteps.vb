@@ -172,7 +172,7 @@ Partial Public Class Logic
                 ' A GUID string is 36 characters, and this keeps the first 20: eight hex digits, a
                 ' hyphen, four, a hyphen, four, a hyphen and one more digit. The value is random,
                 ' so each run produces a different account name.
-                Dim SamAccountName As String = Guid.NewGuid.ToString.Substring(0, 20) 'samaccounts have a max length
+                Dim SamAccountName As String = Guid.NewGuid.ToString.Substring(0, Common.MaxSamAccountName) 'samaccounts have a max length
                 TargetDirObject = DoBuildSynchTarget(TargetDC, targetContainer, RDN, SamAccountName, TargetObjectTypeToCreate, _basedirobject.Guid.ToString, IIf(options.LinkAttribute = iBase.LinkAttrib.Custom, options.CustomLinkAttribute, System.Enum.GetName(GetType(iBase.LinkAttrib), options.LinkAttribute)), UseLinkAttribute, options, _basedirobject)
             End If
 

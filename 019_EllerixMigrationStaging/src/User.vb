@@ -261,8 +261,8 @@ Public Class User
         If Not PreProposedTargetSam = String.Empty Then
             ' sAMAccountName is limited to 20 characters in Active Directory. An over-long
             ' proposed name fails before any search runs.
-            If PreProposedTargetSam.Length > 20 Then
-                PreMaxSize = 20
+            If PreProposedTargetSam.Length > Common.MaxSamAccountName Then
+                PreMaxSize = Common.MaxSamAccountName
                 PreErrMsg = "The proposed SamAccountName '" & PreProposedTargetSam & "' exceeds the maximum total size of " & PreMaxSize.ToString
                 LogEvent(PreErrMsg, _Options.LogInfo, , True)
                 Return New iBase.Status(iBase.ErrStatus.Failed, PreErrMsg, "")
@@ -273,10 +273,10 @@ Public Class User
         If Not PostProposedTargetRDN = String.Empty Then
             ' cn has an upper range of 64 characters in the Active Directory schema, so a longer
             ' proposed RDN could not be created.
-            If PostProposedTargetRDN.Length > 64 Then
+            If PostProposedTargetRDN.Length > Common.MaxRDN Then
                 Dim PostErrMsg As String
                 Dim PostMaxSize As Integer
-                PostMaxSize = 64
+                PostMaxSize = Common.MaxRDN
                 PostErrMsg = "The proposed CN (RDN) '" & PostProposedTargetRDN & "' exceeds the maximum total size of " & PostMaxSize.ToString
                 LogEvent(PostErrMsg, _Options.LogInfo, , True)
                 Return New iBase.Status(iBase.ErrStatus.Failed, PostErrMsg, "")
@@ -688,8 +688,8 @@ DeleteSkip:
             Dim PreProposedTargetSam As String = DoGetPrePostSamAccountName(_Options, _BaseDirObject, False)
 
             If Not PreProposedTargetSam = String.Empty Then
-                If PreProposedTargetSam.Length > 20 Then
-                    tmperrint = 20
+                If PreProposedTargetSam.Length > Common.MaxSamAccountName Then
+                    tmperrint = Common.MaxSamAccountName
                     tmperrstring = "The proposed SamAccountName '" & PreProposedTargetSam & "' exceeds the maximum total size of " & tmperrint.ToString
                     LogEvent(tmperrstring, _Options.LogInfo, , True)
                     Return New iBase.Status(iBase.ErrStatus.Failed, tmperrstring, "")
@@ -698,8 +698,8 @@ DeleteSkip:
 
             Dim PostProposedTargetRDN As String = DoGetPerPostRDN(_Options, _BaseDirObject, False)
             If Not PostProposedTargetRDN = String.Empty Then
-                If PostProposedTargetRDN.Length > 64 Then
-                    tmperrint = 64
+                If PostProposedTargetRDN.Length > Common.MaxRDN Then
+                    tmperrint = Common.MaxRDN
                     tmperrstring = "The proposed CN (RDN) '" & PostProposedTargetRDN & "' exceeds the maximum total size of " & tmperrint.ToString
                     LogEvent(tmperrstring, _Options.LogInfo, , True)
                     Return New iBase.Status(iBase.ErrStatus.Failed, tmperrstring, "")
