@@ -823,8 +823,8 @@ End Class
         Dim _SerializationStream As FileStream = Nothing
         Try
             _SerializationStream = New FileStream(FileName, FileMode.Create)
-            Dim _the_daily_schedule As New BinaryFormatter
-            _the_daily_schedule.Serialize(_SerializationStream, Me)
+            Dim formatter As New BinaryFormatter
+            formatter.Serialize(_SerializationStream, Me)
         Catch ex As Exception
             Throw ex
         Finally
@@ -837,10 +837,10 @@ End Class
         Dim _SerializationStream As FileStream = Nothing
         Try
             _SerializationStream = New FileStream(file, FileMode.Open, FileAccess.Read, FileShare.Read)
-            Dim _the_daily_schedule As New BinaryFormatter
-            _the_daily_schedule.Binder = New PropsCollectionBinder
+            Dim formatter As New BinaryFormatter
+            formatter.Binder = New PropsCollectionBinder
             Dim DESerializedCollection As PropsCollection
-            DESerializedCollection = CType(_the_daily_schedule.Deserialize(_SerializationStream), PropsCollection)
+            DESerializedCollection = CType(formatter.Deserialize(_SerializationStream), PropsCollection)
             Me.Clear()
             Me.AddRange(DESerializedCollection.ToArray)
         Catch ex As Exception

@@ -376,7 +376,7 @@ Public Class Group
         Dim IsPlain As Boolean = False
         Dim targetMailNickName As String = String.Empty
         Dim TargetSamAccountName As String = String.Empty
-        Dim targetECsource As Object = Nothing
+        Dim powerShellReturnObject As Object = Nothing
         Dim sourceGuid As String = String.Empty
         'test for existance of a target object on all levels of attribute checks
         'MailNickName, SamAccountName, TargetAddress (proxies), Or, if the use linkAttr then check for that.
@@ -627,7 +627,7 @@ EndChecks:
                     ' Ex2000and2003Mgmt, and every other value goes through DoTargetEnableObject.
                     If Me._TargetExchangeOrg.ExchangeVersionString(False) <> "2000" AndAlso Me._TargetExchangeOrg.ExchangeVersionString(False) <> "2003" Then
                         Dim isEnableValid As Boolean
-                        Dim status4 As iBase.Status = Logic.DoTargetEnableObject(targetECsource, _
+                        Dim status4 As iBase.Status = Logic.DoTargetEnableObject(powerShellReturnObject, _
                                       targetMailNickName, _
                                       String.Empty, _
                                       Nothing, _
@@ -662,7 +662,7 @@ EndChecks:
                 'Prepare the GroupInfo object for reporting purposes.
                 BuildGroupInfoObjectForUseInReporting()
 
-                Logic.DoAddx500FromTargetToSource(IsPlain, targetECsource, Me._Options, Me._TargetDirObject, Me._BaseDirObject, Me._UseLinkAttribute, Me._LinkAttribute)
+                Logic.DoAddx500FromTargetToSource(IsPlain, powerShellReturnObject, Me._Options, Me._TargetDirObject, Me._BaseDirObject, Me._UseLinkAttribute, Me._LinkAttribute)
                 If Not Me._TargetDirObject Is Nothing AndAlso Not Me._BaseDirObject Is Nothing Then
                     Dim isPropertyStatValid As Boolean
                     'Wire call for change data to the target
@@ -700,7 +700,7 @@ EndChecks:
                     LDAP.Common.SetProp(Me._TargetDirObject, "msExchPoliciesExcluded", currentList.ToArray, True)
                 End If
 
-                Logic.DoEmailAddressMig(targetECsource, Me._BaseDirObject, Me._TargetDirObject, Me._Options)
+                Logic.DoEmailAddressMig(powerShellReturnObject, Me._BaseDirObject, Me._TargetDirObject, Me._Options)
                 ' The size limit is copied only when the source has delivContLength and the option
                 ' is on. A failure is logged and the run continues.
                 If Me._Options.GroupOptions.PreserveGroupLimits = True AndAlso Me._BaseDirObject.Properties.Contains("delivContLength") Then

@@ -1892,16 +1892,16 @@ Public Class LDAP
                                 ' otherMailbox entries have the form "type$address", and
                                 ' entries without "$" are skipped.
                                 If proxyAddress.Contains("$") Then
-                                    Dim pFirst As String() = proxyAddress.Split("$".ToCharArray, StringSplitOptions.RemoveEmptyEntries)
-                                    Dim pMod As String = String.Empty
-                                    For i = 0 To pFirst.Length - 1
-                                        If i = 1 Then pMod = pMod & ":"
+                                    Dim segments As String() = proxyAddress.Split("$".ToCharArray, StringSplitOptions.RemoveEmptyEntries)
+                                    Dim convertedAddress As String = String.Empty
+                                    For i = 0 To segments.Length - 1
+                                        If i = 1 Then convertedAddress = convertedAddress & ":"
                                         ' Only the first "$" becomes ":", so "X500$/o=Org$x"
                                         ' gives "X500:/o=Org$x". Empty segments are dropped by
                                         ' the split, so "A$$B" gives "A:B".
-                                        If i > 1 Then pMod = pMod & "$" & pFirst(i) Else pMod = pMod & pFirst(i)
+                                        If i > 1 Then convertedAddress = convertedAddress & "$" & segments(i) Else convertedAddress = convertedAddress & segments(i)
                                     Next
-                                    ProxyAddresses.Add(pMod)
+                                    ProxyAddresses.Add(convertedAddress)
                                 End If
                             Next
                         End If

@@ -820,10 +820,10 @@ jump:
                     proxies.Add(Prox)
                 Next
             Else
-                Dim XargetString As String = LDAP.Common.GetStringProp(DirEntry, "otherMailbox", vbCr)
-                If XargetString <> "" Then
-                    Dim centenets() As String = XargetString.Split(vbCr.ToCharArray, StringSplitOptions.RemoveEmptyEntries)
-                    For Each item As String In centenets
+                Dim otherMailboxValues As String = LDAP.Common.GetStringProp(DirEntry, "otherMailbox", vbCr)
+                If otherMailboxValues <> "" Then
+                    Dim otherMailboxEntries() As String = otherMailboxValues.Split(vbCr.ToCharArray, StringSplitOptions.RemoveEmptyEntries)
+                    For Each item As String In otherMailboxEntries
 
 
                         ' Entries of the form type$address become type:address. Only the first "$"
@@ -832,23 +832,23 @@ jump:
                         If item.Contains("$") Then
 
 
-                            Dim origjion() As String = item.ToString.Split(New String() {"$"}, StringSplitOptions.RemoveEmptyEntries)
-                            Dim step2 As String = String.Empty
+                            Dim parts() As String = item.ToString.Split(New String() {"$"}, StringSplitOptions.RemoveEmptyEntries)
+                            Dim proxyAddress As String = String.Empty
 
-                            For i As Integer = 0 To origjion.Length - 1
+                            For i As Integer = 0 To parts.Length - 1
                                 If i = 1 Then
 
-                                    step2 = step2 & ":"
+                                    proxyAddress = proxyAddress & ":"
 
                                 End If
                                 If i > 1 Then
-                                    step2 = step2 & "$" & origjion(i)
+                                    proxyAddress = proxyAddress & "$" & parts(i)
                                 Else
-                                    step2 = step2 & origjion(i)
+                                    proxyAddress = proxyAddress & parts(i)
                                 End If
 
                             Next
-                            proxies.Add(step2)
+                            proxies.Add(proxyAddress)
 
                         End If
 

@@ -34,19 +34,19 @@ Partial Public Class Logic
                 Dim adPath As String = "LDAP://" & domainController & ":" & ldapPort.ToString() & "/" & exchconfig
 
                 ' Set domain search
-                Dim myDeCO As DirectoryEntry = Nothing
+                Dim searchRoot As DirectoryEntry = Nothing
                 Try
 
                     ' Get current user logon guid and retrieve user
                     If domain = String.Empty And userName = String.Empty Then
-                        myDeCO = LDAP.Common.GetAdObject(adPath, "", "", "", False, False, Nothing)
+                        searchRoot = LDAP.Common.GetAdObject(adPath, "", "", "", False, False, Nothing)
                     Else
-                        myDeCO = LDAP.Common.GetAdObject(adPath, domain, userName, password, False, False, Nothing)
+                        searchRoot = LDAP.Common.GetAdObject(adPath, domain, userName, password, False, False, Nothing)
                     End If
 
                     ' Reading Guid makes the entry bind, so a bad path or bad credentials fail
                     ' here rather than in the search. The value itself is not used.
-                    Dim userGuid = myDeCO.Guid.ToString()
+                    Dim userGuid = searchRoot.Guid.ToString()
 
                 Catch ex As Exception
 
@@ -59,7 +59,7 @@ Partial Public Class Logic
 
                     Dim exVersionCode As Integer = GetExchangeVersion(pDC)
                     Dim objVer As Integer = 0
-                    Dim dirSearch As New DirectorySearcher(myDeCO)
+                    Dim dirSearch As New DirectorySearcher(searchRoot)
                     Dim sr As SearchResult = Nothing
 
                     dirSearch.PropertiesToLoad.Add(My.Resources.Strings.DistinguishedName)
@@ -143,10 +143,10 @@ Partial Public Class Logic
                             exOrgInfo.ExchangeFunctionalMode = System.Enum.GetName(GetType(iBase.ExchangeOperatingMode), exFuncLevel)
                         End If
 
-                        myDeCO.Close()
+                        searchRoot.Close()
                     End If
 
-                    dirSearch = New DirectorySearcher(myDeCO)
+                    dirSearch = New DirectorySearcher(searchRoot)
                     Dim sResults As SearchResultCollection = Nothing
                     dirSearch.PropertiesToLoad.Add(My.Resources.Strings.DistinguishedName)
                     dirSearch.PropertiesToLoad.Add(My.Resources.Strings.LegacyExchangeDN)
@@ -290,18 +290,18 @@ Partial Public Class Logic
         Dim adPath As String = "LDAP://" & domainController & ":" & ldapPort.ToString() & "/" & exStorageGroup.StorageGroupDN
 
         ' Set domain search
-        Dim myDeCO As DirectoryEntry = Nothing
+        Dim searchRoot As DirectoryEntry = Nothing
 
         Try
 
             ' Get current user logon guid and retrieve user
             If domain = String.Empty And userName = String.Empty Then
-                myDeCO = LDAP.Common.GetAdObject(adPath, "", "", "", False, False, Nothing)
+                searchRoot = LDAP.Common.GetAdObject(adPath, "", "", "", False, False, Nothing)
             Else
-                myDeCO = LDAP.Common.GetAdObject(adPath, domain, userName, password, False, False, Nothing)
+                searchRoot = LDAP.Common.GetAdObject(adPath, domain, userName, password, False, False, Nothing)
             End If
 
-            Dim userGuid = myDeCO.Guid.ToString()
+            Dim userGuid = searchRoot.Guid.ToString()
 
         Catch ex As Exception
 
@@ -314,16 +314,16 @@ Partial Public Class Logic
             Dim dirSearch As DirectorySearcher = Nothing
 
             If Not IsExchange2010 Then
-                dirSearch = New DirectorySearcher(myDeCO)
+                dirSearch = New DirectorySearcher(searchRoot)
             Else
                 ' Climbs two levels above the given DN, then keeps only databases whose owning
                 ' server matches, since these databases are not stored under a storage group.
-                Dim p As DirectoryEntry = myDeCO.Parent
-                myDeCO.Dispose()
-                myDeCO = p.Parent
+                Dim p As DirectoryEntry = searchRoot.Parent
+                searchRoot.Dispose()
+                searchRoot = p.Parent
                 p.Dispose()
 
-                dirSearch = New DirectorySearcher(myDeCO)
+                dirSearch = New DirectorySearcher(searchRoot)
             End If
 
             Dim sResults As SearchResultCollection = Nothing
@@ -369,7 +369,7 @@ Partial Public Class Logic
                 Next
                 sResults.Dispose()
 
-                myDeCO.Close()
+                searchRoot.Close()
 
             End If
 
@@ -394,18 +394,18 @@ Partial Public Class Logic
         Dim adPath As String = "LDAP://" & domainController & ":" & ldapPort.ToString() & "/" & exStorageGroup.StorageGroupDN
 
         ' Set domain search
-        Dim myDeCO As DirectoryEntry = Nothing
+        Dim searchRoot As DirectoryEntry = Nothing
 
         Try
 
             ' Get current user logon guid and retrieve user
             If domain = String.Empty And userName = String.Empty Then
-                myDeCO = LDAP.Common.GetAdObject(adPath, "", "", "", False, False, Nothing)
+                searchRoot = LDAP.Common.GetAdObject(adPath, "", "", "", False, False, Nothing)
             Else
-                myDeCO = LDAP.Common.GetAdObject(adPath, domain, userName, password, False, False, Nothing)
+                searchRoot = LDAP.Common.GetAdObject(adPath, domain, userName, password, False, False, Nothing)
             End If
 
-            Dim userGuid = myDeCO.Guid.ToString()
+            Dim userGuid = searchRoot.Guid.ToString()
 
         Catch ex As Exception
 
@@ -416,15 +416,15 @@ Partial Public Class Logic
             Dim dirSearch As DirectorySearcher = Nothing
 
             If Not IsExchange2010OrHigher Then
-                dirSearch = LDAP.Common.CreateDirectorySearcher(True, myDeCO, SearchScope.Subtree, "(objectClass=msExchPrivateMDB)", New String() {})
+                dirSearch = LDAP.Common.CreateDirectorySearcher(True, searchRoot, SearchScope.Subtree, "(objectClass=msExchPrivateMDB)", New String() {})
             Else
                 ' The parent is taken before each entry is disposed, so the chain walks up two
                 ' levels without leaving the intermediate entries open.
-                Dim p As DirectoryEntry = myDeCO.Parent
-                myDeCO.Dispose()
-                myDeCO = p.Parent
+                Dim p As DirectoryEntry = searchRoot.Parent
+                searchRoot.Dispose()
+                searchRoot = p.Parent
                 p.Dispose()
-                dirSearch = LDAP.Common.CreateDirectorySearcher(True, myDeCO, SearchScope.Subtree, "(objectClass=msExchPrivateMDB)", New String() {})
+                dirSearch = LDAP.Common.CreateDirectorySearcher(True, searchRoot, SearchScope.Subtree, "(objectClass=msExchPrivateMDB)", New String() {})
             End If
 
             With dirSearch
@@ -469,7 +469,7 @@ Partial Public Class Logic
                             End If
                         Next
 
-                        myDeCO.Close()
+                        searchRoot.Close()
                     End If
                 End Using
 
@@ -522,7 +522,7 @@ Partial Public Class Logic
 
         Else
             ' Set adsi host 
-            Dim myDeCO As DirectoryEntry = Nothing
+            Dim searchRoot As DirectoryEntry = Nothing
             Dim adPath As String = "LDAP://" & domainController & ":" & ldapPort.ToString() & "/" & exServerInfo.DistinguishedName
 
             ' Set domain search
@@ -530,12 +530,12 @@ Partial Public Class Logic
 
                 ' Get current user logon guid and retrieve user
                 If domain = String.Empty And userName = String.Empty Then
-                    myDeCO = LDAP.Common.GetAdObject(adPath, "", "", "", False, False, Nothing)
+                    searchRoot = LDAP.Common.GetAdObject(adPath, "", "", "", False, False, Nothing)
                 Else
-                    myDeCO = LDAP.Common.GetAdObject(adPath, domain, userName, password, False, False, Nothing)
+                    searchRoot = LDAP.Common.GetAdObject(adPath, domain, userName, password, False, False, Nothing)
                 End If
 
-                Dim userGuid = myDeCO.Guid.ToString()
+                Dim userGuid = searchRoot.Guid.ToString()
 
             Catch ex As Exception
 
@@ -544,7 +544,7 @@ Partial Public Class Logic
             End Try
 
             Try
-                Dim dirSearch As New DirectorySearcher(myDeCO)
+                Dim dirSearch As New DirectorySearcher(searchRoot)
 
                 Dim sResults As SearchResultCollection = Nothing
                 With dirSearch
@@ -593,7 +593,7 @@ Partial Public Class Logic
                     Next
                     sResults.Dispose()
 
-                    myDeCO.Close()
+                    searchRoot.Close()
 
                 End If
 

@@ -625,7 +625,7 @@ Public Class User
         Dim CreateTargetObject As Boolean = False
         Dim LinkTargetObject As Boolean = False
 
-        Dim OpenDirObject As Object = Nothing
+        Dim powerShellReturnObject As Object = Nothing
 
         Dim MailNickName As String = String.Empty
         Dim ExternalMailAddress As String = String.Empty
@@ -938,7 +938,7 @@ TargetNotMatchingSkipRest:
                     If ShouldReturn Then Return tmpStatus
 
                     LogEvent("Starting call to enable object in target forest..", _Options.LogInfo)
-                    tmpStatus = DoTargetEnableObject(OpenDirObject,
+                    tmpStatus = DoTargetEnableObject(powerShellReturnObject,
                                               MailNickName,
                                               ExternalMailAddress,
                                               TargetDB,
@@ -988,7 +988,7 @@ TargetNotMatchingSkipRest:
             End If
         End If
 
-        DoAddx500FromTargetToSource(StartCoExistence, OpenDirObject, _Options, _TargetDirObject, _BaseDirObject, _UseLinkAttribute, _LinkAttribute)
+        DoAddx500FromTargetToSource(StartCoExistence, powerShellReturnObject, _Options, _TargetDirObject, _BaseDirObject, _UseLinkAttribute, _LinkAttribute)
 
 
         If Not _TargetDirObject Is Nothing AndAlso Not _BaseDirObject Is Nothing Then
@@ -1029,7 +1029,7 @@ TargetNotMatchingSkipRest:
 
         ' Addresses are migrated before the manager is set and before the data table records the
         ' pairing.
-        DoEmailAddressMig(OpenDirObject, _BaseDirObject, _TargetDirObject, _Options)
+        DoEmailAddressMig(powerShellReturnObject, _BaseDirObject, _TargetDirObject, _Options)
 
         DoManager()
 
