@@ -2635,7 +2635,7 @@ Module Module1
     ''' match. Server, domain and user must not be Nothing; the password may be. The properties
     ''' loaded always come from CaOptions.SourceFilter, whichever credentials are passed.
     ''' </summary>
-    Private Function RunQuery_QueryBasedGroup(ByRef Creds As NetCredential, ByVal RootDN As String, ByVal SearchScope As SearchScope, ByVal Filerstring As String) As SearchResultCollection
+    Private Function RunQuery_QueryBasedGroup(ByRef Creds As NetCredential, ByVal RootDN As String, ByVal SearchScope As SearchScope, ByVal FilterString As String) As SearchResultCollection
 
         If Creds.ServerName Is Nothing Then
             Throw New ArgumentNullException(My.Resources.Strings.AValueDomainControllerIsRequired)
@@ -2660,7 +2660,7 @@ Module Module1
 
 
         Dim Searchresults As SearchResultCollection = _
-            (LDAP.Common.CreateDirectorySearcher(True, RootDirectory, SearchScope, Filerstring, CaOptions.SourceFilter.PropertiesToLoad.ToArray)).FindAll
+            (LDAP.Common.CreateDirectorySearcher(True, RootDirectory, SearchScope, FilterString, CaOptions.SourceFilter.PropertiesToLoad.ToArray)).FindAll
 
         Return Searchresults
 
