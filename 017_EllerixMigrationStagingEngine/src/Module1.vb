@@ -620,19 +620,19 @@ Module Module1
 
             Dim Subject As String = "Completed Connection Agreement Notification from host " & My.Computer.Name
 
-            ' The agreement folder name fills SourceToTargetReplicationDirection. name.dat, when
+            ' The agreement folder name fills AgreementFolderName. name.dat, when
             ' present, supplies the other label.
-            Dim SourceToTargetReplicationDirection As String = Path.GetFileName(CA_Location)
-            Dim TargetToSourceReplicationDirection As String
+            Dim AgreementFolderName As String = Path.GetFileName(CA_Location)
+            Dim AgreementName As String
             ' When name.dat is absent the value stays Nothing, and String.Format renders its
             ' placeholder as empty text. Only a read error falls back to the folder name.
             Try
                 If File.Exists(CA_Location & "\name.dat") Then
-                    TargetToSourceReplicationDirection = File.ReadAllText(CA_Location & "\name.dat")
+                    AgreementName = File.ReadAllText(CA_Location & "\name.dat")
 
                 End If
             Catch ex As Exception
-                TargetToSourceReplicationDirection = SourceToTargetReplicationDirection
+                AgreementName = AgreementFolderName
             End Try
 
 
@@ -646,8 +646,8 @@ Module Module1
 
             ' This order fixes which value fills placeholders {0} to {8} in the HTML template. Any
             ' added or moved entry must match the template.
-            Dim ReplaceTextList() As String = {SourceToTargetReplicationDirection, _
-                           TargetToSourceReplicationDirection, _
+            Dim ReplaceTextList() As String = {AgreementFolderName, _
+                           AgreementName, _
                            CaOptions.AgreementDescription, _
                            ObjectFilter, _
                            TargetObjectType, _
