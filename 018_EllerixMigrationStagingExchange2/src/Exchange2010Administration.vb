@@ -996,7 +996,7 @@ exit_:
         ' Returns the cmdlet output collection when a policy is created. Returns the result of
         ' GetThrottlingPolicy when a policy of that name already exists. Otherwise returns
         ' Nothing.
-        Dim MoveRequest As Object = Nothing
+        Dim Result As Object = Nothing
         Errors = String.Empty
 
         ' An empty name is reported with the DN error text.
@@ -1026,14 +1026,14 @@ exit_:
         End Try
 
 
-        Dim ReturnMRObject As Collection(Of PSObject) = Nothing
+        Dim CommandOutput As Collection(Of PSObject) = Nothing
 
         Try
-            ReturnMRObject = shell.Invoke
+            CommandOutput = shell.Invoke
 
-            If ReturnMRObject.Count <> 0 AndAlso Not ReturnMRObject Is Nothing Then
-                If ReturnMRObject.Item(0).TypeNames.Contains("Deserialized.Microsoft.Exchange.Data.Directory.SystemConfiguration.ThrottlingPolicy") Then
-                    MoveRequest = ReturnMRObject
+            If CommandOutput.Count <> 0 AndAlso Not CommandOutput Is Nothing Then
+                If CommandOutput.Item(0).TypeNames.Contains("Deserialized.Microsoft.Exchange.Data.Directory.SystemConfiguration.ThrottlingPolicy") Then
+                    Result = CommandOutput
                     GoTo exit_
                 End If
 
@@ -1043,7 +1043,7 @@ exit_:
                 Identity = GetThrottlingPolicy(DisplayName, strError)
                 If Not Identity Is Nothing Then
                     Errors = String.Empty
-                    MoveRequest = Identity
+                    Result = Identity
                     GoTo exit_
                 Else
                     Errors = strError
@@ -1054,7 +1054,7 @@ exit_:
                         GoTo Dosomething
                     Else
                         Errors = shell.Streams.Error(0).ToString
-                        MoveRequest = Nothing
+                        Result = Nothing
                         GoTo exit_
                     End If
                 Else
@@ -1065,7 +1065,7 @@ exit_:
 ' Reached when the output has an unexpected type or when nothing came back. The result is Nothing,
 ' and Errors may still be empty, so callers must check both.
 Dosomething:
-            MoveRequest = Nothing
+            Result = Nothing
             GoTo exit_
         Catch rex As Management.Automation.RemoteException
             Errors = rex.Message.ToString()
@@ -1077,7 +1077,7 @@ Dosomething:
             shell.Dispose()
         End Try
 exit_:
-        Return MoveRequest
+        Return Result
 
     End Function
 
@@ -1091,7 +1091,7 @@ exit_:
     Public Function SetupOnly_CreateMailbox(ByVal DisplayName As String, ByVal MailboxAlias As String, ByVal password As String, ByRef Errors As String) As Object
         ' Creates a test mailbox. The success, already-exists and fall-through rules match
         ' SetupOnly_CreateThrottlingPolicy.
-        Dim MoveRequest As Object = Nothing
+        Dim Result As Object = Nothing
         Errors = String.Empty
 
         If DisplayName = String.Empty Then
@@ -1133,14 +1133,14 @@ exit_:
         End Try
 
 
-        Dim ReturnMRObject As Collection(Of PSObject) = Nothing
+        Dim CommandOutput As Collection(Of PSObject) = Nothing
 
         Try
-            ReturnMRObject = shell.Invoke
+            CommandOutput = shell.Invoke
 
-            If ReturnMRObject.Count <> 0 AndAlso Not ReturnMRObject Is Nothing Then
-                If ReturnMRObject.Item(0).TypeNames.Contains(_TypeExchangeMailbox) Then
-                    MoveRequest = ReturnMRObject
+            If CommandOutput.Count <> 0 AndAlso Not CommandOutput Is Nothing Then
+                If CommandOutput.Item(0).TypeNames.Contains(_TypeExchangeMailbox) Then
+                    Result = CommandOutput
                     GoTo exit_
                 End If
 
@@ -1153,7 +1153,7 @@ exit_:
                 If Not Identity Is Nothing AndAlso Identity.count <> 0 Then
                     If Identity(0).Members("IsMailboxEnabled").Value = True Then
                         Errors = String.Empty
-                        MoveRequest = Identity
+                        Result = Identity
                         GoTo exit_
                     Else
                         GoTo Dosomething
@@ -1167,7 +1167,7 @@ exit_:
                         GoTo Dosomething
                     Else
                         Errors = shell.Streams.Error(0).ToString
-                        MoveRequest = Nothing
+                        Result = Nothing
                         GoTo exit_
                     End If
                 Else
@@ -1176,7 +1176,7 @@ exit_:
 
             End If
 Dosomething:
-            MoveRequest = Nothing
+            Result = Nothing
             GoTo exit_
         Catch rex As Management.Automation.RemoteException
             Errors = rex.Message.ToString()
@@ -1188,7 +1188,7 @@ Dosomething:
             shell.Dispose()
         End Try
 exit_:
-        Return MoveRequest
+        Return Result
 
     End Function
     ''' <summary>
@@ -1208,7 +1208,7 @@ exit_:
         ' Returns the Enable-Mailbox output collection on success. Returns the existing mailbox
         ' when the user already has one on the requested database. Otherwise returns Nothing, with
         ' Errors filled only when an error record or exception was seen.
-        Dim MoveRequest As Object = Nothing
+        Dim Result As Object = Nothing
         Errors = String.Empty
 
         If UserDN = String.Empty Then
@@ -1262,14 +1262,14 @@ exit_:
         End Try
 
 
-        Dim ReturnMRObject As Collection(Of PSObject) = Nothing
+        Dim CommandOutput As Collection(Of PSObject) = Nothing
 
         Try
-            ReturnMRObject = shell.Invoke()
+            CommandOutput = shell.Invoke()
 
-            If ReturnMRObject.Count <> 0 AndAlso Not ReturnMRObject Is Nothing Then
-                If ReturnMRObject.Item(0).TypeNames.Contains(_TypeExchangeMailbox) Then
-                    MoveRequest = ReturnMRObject
+            If CommandOutput.Count <> 0 AndAlso Not CommandOutput Is Nothing Then
+                If CommandOutput.Item(0).TypeNames.Contains(_TypeExchangeMailbox) Then
+                    Result = CommandOutput
                     GoTo exit_
                 End If
 
@@ -1289,10 +1289,10 @@ exit_:
                         ' Errors empty.
                         If Identity.Members("Database").Value.ToString.StartsWith(DataBase, StringComparison.CurrentCultureIgnoreCase) Then
                             Errors = String.Empty
-                            MoveRequest = Identity
+                            Result = Identity
                             GoTo exit_
                         Else
-                            MoveRequest = Nothing
+                            Result = Nothing
                             GoTo exit_
                         End If
 
@@ -1308,7 +1308,7 @@ exit_:
                         GoTo Dosomething
                     Else
                         Errors = shell.Streams.Error(0).ToString
-                        MoveRequest = Nothing
+                        Result = Nothing
                         GoTo exit_
                     End If
                 Else
@@ -1317,7 +1317,7 @@ exit_:
 
             End If
 Dosomething:
-            MoveRequest = Nothing
+            Result = Nothing
             GoTo exit_
         Catch rex As Management.Automation.RemoteException
             Errors = rex.Message.ToString()
@@ -1329,7 +1329,7 @@ Dosomething:
             shell.Dispose()
         End Try
 exit_:
-        Return MoveRequest
+        Return Result
     End Function
 
     ''' <summary>
@@ -1360,16 +1360,16 @@ exit_:
         End Try
 
 
-        Dim ReturnMRObject As Collection(Of PSObject) = Nothing
+        Dim CommandOutput As Collection(Of PSObject) = Nothing
 
         Try
-            ReturnMRObject = shell.Invoke
+            CommandOutput = shell.Invoke
 
 
-            If ReturnMRObject.Count <> 0 AndAlso Not ReturnMRObject Is Nothing Then
-                If ReturnMRObject.Item(0).TypeNames.Contains("Deserialized.Microsoft.Exchange.Data.Directory.Management.ExchangeServer") Then
+            If CommandOutput.Count <> 0 AndAlso Not CommandOutput Is Nothing Then
+                If CommandOutput.Item(0).TypeNames.Contains("Deserialized.Microsoft.Exchange.Data.Directory.Management.ExchangeServer") Then
                     ' If reading any server's properties fails, the whole result becomes Nothing.
-                    sReturn = ReturnServerValuesFromPSObject(ReturnMRObject)
+                    sReturn = ReturnServerValuesFromPSObject(CommandOutput)
                     GoTo exit_
                 End If
             Else
@@ -1400,7 +1400,7 @@ exit_:
         ' Returns the Get-ThrottlingPolicy output collection, or Nothing. Here forest scope is
         ' applied before Identity is validated, so the scope may change even when the call then
         ' fails.
-        Dim MoveRequest As Object = Nothing
+        Dim Result As Object = Nothing
         Errors = String.Empty
 
         If Common.ObtainAppSetting("UseAdServerSettingsEntireForest", Common.AppSettingType.LOGICALTYPE, "Control", False, "") = True Then
@@ -1429,14 +1429,14 @@ exit_:
         End Try
 
 
-        Dim ReturnMRObject As Collection(Of PSObject) = Nothing
+        Dim CommandOutput As Collection(Of PSObject) = Nothing
 
         Try
-            ReturnMRObject = shell.Invoke
+            CommandOutput = shell.Invoke
 
-            If ReturnMRObject.Count <> 0 AndAlso Not ReturnMRObject Is Nothing Then
-                If ReturnMRObject.Item(0).TypeNames.Contains("Deserialized.Microsoft.Exchange.Data.Directory.SystemConfiguration.ThrottlingPolicy") Then
-                    MoveRequest = ReturnMRObject
+            If CommandOutput.Count <> 0 AndAlso Not CommandOutput Is Nothing Then
+                If CommandOutput.Item(0).TypeNames.Contains("Deserialized.Microsoft.Exchange.Data.Directory.SystemConfiguration.ThrottlingPolicy") Then
+                    Result = CommandOutput
                     GoTo exit_
                 End If
             Else
@@ -1445,11 +1445,11 @@ exit_:
                         GoTo Dosomething
                     Else
                         Errors = shell.Streams.Error(0).ToString
-                        MoveRequest = Nothing
+                        Result = Nothing
                         GoTo exit_
                     End If
                 Else
-                    MoveRequest = Nothing
+                    Result = Nothing
                 End If
             End If
 ' No match and no error records leaves the result Nothing with Errors empty.
@@ -1461,7 +1461,7 @@ Dosomething:
             shell.Dispose()
         End Try
 exit_:
-        Return MoveRequest
+        Return Result
 
     End Function
     ''' <summary>
@@ -1473,7 +1473,7 @@ exit_:
     Public Function GetMailbox(ByVal Identity As String, ByRef Errors As String) As Object
         ' Returns the Get-Mailbox output collection typed as Object. Callers index into it to
         ' reach the mailbox PSObject.
-        Dim MoveRequest As Object = Nothing
+        Dim Result As Object = Nothing
         Errors = String.Empty
 
         If Identity = String.Empty Then
@@ -1500,14 +1500,14 @@ exit_:
         End Try
 
 
-        Dim ReturnMRObject As Collection(Of PSObject) = Nothing
+        Dim CommandOutput As Collection(Of PSObject) = Nothing
 
         Try
-            ReturnMRObject = shell.Invoke
+            CommandOutput = shell.Invoke
 
-            If ReturnMRObject.Count <> 0 AndAlso Not ReturnMRObject Is Nothing Then
-                If ReturnMRObject.Item(0).TypeNames.Contains(_TypeExchangeMailbox) Then
-                    MoveRequest = ReturnMRObject
+            If CommandOutput.Count <> 0 AndAlso Not CommandOutput Is Nothing Then
+                If CommandOutput.Item(0).TypeNames.Contains(_TypeExchangeMailbox) Then
+                    Result = CommandOutput
                     GoTo exit_
                 End If
             Else
@@ -1516,11 +1516,11 @@ exit_:
                         GoTo Dosomething
                     Else
                         Errors = shell.Streams.Error(0).ToString
-                        MoveRequest = Nothing
+                        Result = Nothing
                         GoTo exit_
                     End If
                 Else
-                    MoveRequest = Nothing
+                    Result = Nothing
                 End If
             End If
 ' Reached when the first object is not a mailbox or when no records were returned. The result
@@ -1533,7 +1533,7 @@ Dosomething:
             shell.Dispose()
         End Try
 exit_:
-        Return MoveRequest
+        Return Result
 
     End Function
 
@@ -1548,7 +1548,7 @@ exit_:
     Public Function EnableMailContact(ByVal Identity As String, ByVal ExternalMailAddress As String, ByVal MailNickName As String, ByRef Errors As String) As Object
         ' Mail-enables an existing AD contact and returns the MailContact output collection, or
         ' Nothing.
-        Dim MoveRequest As Object = Nothing
+        Dim Result As Object = Nothing
         Errors = String.Empty
 
         If Identity = String.Empty Then
@@ -1578,14 +1578,14 @@ exit_:
         End Try
 
 
-        Dim ReturnMRObject As Collection(Of PSObject) = Nothing
+        Dim CommandOutput As Collection(Of PSObject) = Nothing
 
         Try
-            ReturnMRObject = shell.Invoke
+            CommandOutput = shell.Invoke
 
-            If ReturnMRObject.Count <> 0 AndAlso Not ReturnMRObject Is Nothing Then
-                If ReturnMRObject.Item(0).TypeNames.Contains("Deserialized.Microsoft.Exchange.Data.Directory.Management.MailContact") Then
-                    MoveRequest = ReturnMRObject
+            If CommandOutput.Count <> 0 AndAlso Not CommandOutput Is Nothing Then
+                If CommandOutput.Item(0).TypeNames.Contains("Deserialized.Microsoft.Exchange.Data.Directory.Management.MailContact") Then
+                    Result = CommandOutput
                     GoTo exit_
                 End If
             Else
@@ -1594,11 +1594,11 @@ exit_:
                         GoTo Dosomething
                     Else
                         Errors = shell.Streams.Error(0).ToString
-                        MoveRequest = Nothing
+                        Result = Nothing
                         GoTo exit_
                     End If
                 Else
-                    MoveRequest = Nothing
+                    Result = Nothing
                 End If
             End If
 Dosomething:
@@ -1609,7 +1609,7 @@ Dosomething:
             shell.Dispose()
         End Try
 exit_:
-        Return MoveRequest
+        Return Result
     End Function
 
     ''' <summary>
@@ -1624,7 +1624,7 @@ exit_:
     Public Function NewMailContact(ByVal Name As String, ByVal ExternalMailAddress As String, ByVal MailNickName As String, ByRef Errors As String) As Object
         ' Creates a new contact object, unlike EnableMailContact, which works on an existing one.
         ' The return rules are the same.
-        Dim MoveRequest As Object = Nothing
+        Dim Result As Object = Nothing
         Errors = String.Empty
 
         If Name = String.Empty Then
@@ -1654,14 +1654,14 @@ exit_:
         End Try
 
 
-        Dim ReturnMRObject As Collection(Of PSObject) = Nothing
+        Dim CommandOutput As Collection(Of PSObject) = Nothing
 
         Try
-            ReturnMRObject = shell.Invoke
+            CommandOutput = shell.Invoke
 
-            If ReturnMRObject.Count <> 0 AndAlso Not ReturnMRObject Is Nothing Then
-                If ReturnMRObject.Item(0).TypeNames.Contains("Deserialized.Microsoft.Exchange.Data.Directory.Management.MailContact") Then
-                    MoveRequest = ReturnMRObject
+            If CommandOutput.Count <> 0 AndAlso Not CommandOutput Is Nothing Then
+                If CommandOutput.Item(0).TypeNames.Contains("Deserialized.Microsoft.Exchange.Data.Directory.Management.MailContact") Then
+                    Result = CommandOutput
                     GoTo exit_
                 End If
             Else
@@ -1670,11 +1670,11 @@ exit_:
                         GoTo Dosomething
                     Else
                         Errors = shell.Streams.Error(0).ToString
-                        MoveRequest = Nothing
+                        Result = Nothing
                         GoTo exit_
                     End If
                 Else
-                    MoveRequest = Nothing
+                    Result = Nothing
                 End If
             End If
 Dosomething:
@@ -1685,7 +1685,7 @@ Dosomething:
             shell.Dispose()
         End Try
 exit_:
-        Return MoveRequest
+        Return Result
     End Function
 
     ''' <summary>
@@ -1701,7 +1701,7 @@ exit_:
     Public Function EnableMailUser(ByVal Identity As String, ByVal ExternalMailAddress As String, ByVal MailNickName As String, ByRef Errors As String, Optional ByVal DCFQDN As String = "") As Object
         ' Mail-enables an existing AD user with an external address and returns the MailUser
         ' output collection, or Nothing.
-        Dim MoveRequest As Object = Nothing
+        Dim Result As Object = Nothing
         Errors = String.Empty
 
         If Identity = String.Empty Then
@@ -1738,14 +1738,14 @@ exit_:
         End Try
 
 
-        Dim ReturnMRObject As Collection(Of PSObject) = Nothing
+        Dim CommandOutput As Collection(Of PSObject) = Nothing
 
         Try
-            ReturnMRObject = shell.Invoke
+            CommandOutput = shell.Invoke
 
-            If ReturnMRObject.Count <> 0 AndAlso Not ReturnMRObject Is Nothing Then
-                If ReturnMRObject.Item(0).TypeNames.Contains("Deserialized.Microsoft.Exchange.Data.Directory.Management.MailUser") Then
-                    MoveRequest = ReturnMRObject
+            If CommandOutput.Count <> 0 AndAlso Not CommandOutput Is Nothing Then
+                If CommandOutput.Item(0).TypeNames.Contains("Deserialized.Microsoft.Exchange.Data.Directory.Management.MailUser") Then
+                    Result = CommandOutput
                     GoTo exit_
                 End If
             Else
@@ -1754,11 +1754,11 @@ exit_:
                         GoTo Dosomething
                     Else
                         Errors = shell.Streams.Error(0).ToString
-                        MoveRequest = Nothing
+                        Result = Nothing
                         GoTo exit_
                     End If
                 Else
-                    MoveRequest = Nothing
+                    Result = Nothing
                 End If
             End If
 Dosomething:
@@ -1769,7 +1769,7 @@ Dosomething:
             shell.Dispose()
         End Try
 exit_:
-        Return MoveRequest
+        Return Result
     End Function
 
     ''' <summary>
@@ -1781,7 +1781,7 @@ exit_:
     ''' <returns></returns>
     Public Function EnableGroup(ByVal Identity As String, ByVal MailNickName As String, ByRef Errors As String) As Object
         ' Mail-enables an existing group. Exchange 2010 accepts only universal groups here.
-        Dim MoveRequest As Object = Nothing
+        Dim Result As Object = Nothing
         Errors = String.Empty
 
         If Identity = String.Empty Then
@@ -1810,14 +1810,14 @@ exit_:
         End Try
 
 
-        Dim ReturnMRObject As Collection(Of PSObject) = Nothing
+        Dim CommandOutput As Collection(Of PSObject) = Nothing
 
         Try
-            ReturnMRObject = shell.Invoke
+            CommandOutput = shell.Invoke
 
-            If ReturnMRObject.Count <> 0 AndAlso Not ReturnMRObject Is Nothing Then
-                If ReturnMRObject.Item(0).TypeNames.Contains("Deserialized.Microsoft.Exchange.Data.Directory.Management.DistributionGroup") Then
-                    MoveRequest = ReturnMRObject
+            If CommandOutput.Count <> 0 AndAlso Not CommandOutput Is Nothing Then
+                If CommandOutput.Item(0).TypeNames.Contains("Deserialized.Microsoft.Exchange.Data.Directory.Management.DistributionGroup") Then
+                    Result = CommandOutput
                     GoTo exit_
                 End If
             Else
@@ -1826,11 +1826,11 @@ exit_:
                         GoTo Dosomething
                     Else
                         Errors = shell.Streams.Error(0).ToString
-                        MoveRequest = Nothing
+                        Result = Nothing
                         GoTo exit_
                     End If
                 Else
-                    MoveRequest = Nothing
+                    Result = Nothing
                 End If
             End If
 Dosomething:
@@ -1841,7 +1841,7 @@ Dosomething:
             shell.Dispose()
         End Try
 exit_:
-        Return MoveRequest
+        Return Result
 
     End Function
 
@@ -1882,14 +1882,14 @@ exit_:
         End Try
 
 
-        Dim ReturnMRObject As Collection(Of PSObject) = Nothing
+        Dim CommandOutput As Collection(Of PSObject) = Nothing
         Try
             ' Invoke failures are not caught here, so remote failures reach the caller as exceptions.
-            ReturnMRObject = shell.Invoke
+            CommandOutput = shell.Invoke
 
-            If ReturnMRObject.Count <> 0 AndAlso Not ReturnMRObject Is Nothing Then
+            If CommandOutput.Count <> 0 AndAlso Not CommandOutput Is Nothing Then
                 ' Only the first address list returned is updated.
-                Dim PSO As PSObject = ReturnMRObject.Item(0)
+                Dim PSO As PSObject = CommandOutput.Item(0)
                 If PSO.TypeNames.Contains(_TypeGAL) Then
                     ' The same PowerShell instance is reused. Clearing the commands first keeps the
                     ' second invoke from rerunning Get-GlobalAddressList.
