@@ -55,8 +55,8 @@ Public Class SolutionSettings
         ' Each stored value has the form key≥value. For example, "Server≥dc1" gives the key
         ' "Server" and the value "dc1".
         If Container.Properties.Contains(StorageProperty) Then
-            Dim Exists As Object = LDAP.Common.GetProp(Container, StorageProperty, True)
-            For Each c As String In Exists
+            Dim StoredValues As Object = LDAP.Common.GetProp(Container, StorageProperty, True)
+            For Each c As String In StoredValues
                 If c.Contains(propDelim) Then
                     Dim d() As String = c.Split(CChar(propDelim))
                     ' A value with no delimiter, or with more than one, is skipped. A key or value
