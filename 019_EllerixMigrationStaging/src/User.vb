@@ -637,8 +637,8 @@ Public Class User
 
         LogEvent(My.Resources.Strings.StartingProcessForSourceObject & LDAP.Common.GetStringProp(_BaseDirObject, My.Resources.Strings.DistinguishedName, vbCr), _Options.LogInfo)
         Dim tmpStatus As iBase.Status
-        Dim tmperrstring As String
-        Dim tmperrint As Integer
+        Dim ErrMsg As String
+        Dim MaxSize As Integer
 
         ' For Office 365 based targets no GUID or link lookup is made, so the object always goes
         ' through the duplicate checks.
@@ -689,20 +689,20 @@ DeleteSkip:
 
             If Not PreProposedTargetSam = String.Empty Then
                 If PreProposedTargetSam.Length > Common.MaxSamAccountName Then
-                    tmperrint = Common.MaxSamAccountName
-                    tmperrstring = "The proposed SamAccountName '" & PreProposedTargetSam & "' exceeds the maximum total size of " & tmperrint.ToString
-                    LogEvent(tmperrstring, _Options.LogInfo, , True)
-                    Return New iBase.Status(iBase.ErrStatus.Failed, tmperrstring, "")
+                    MaxSize = Common.MaxSamAccountName
+                    ErrMsg = "The proposed SamAccountName '" & PreProposedTargetSam & "' exceeds the maximum total size of " & MaxSize.ToString
+                    LogEvent(ErrMsg, _Options.LogInfo, , True)
+                    Return New iBase.Status(iBase.ErrStatus.Failed, ErrMsg, "")
                 End If
             End If
 
             Dim PostProposedTargetRDN As String = DoGetPerPostRDN(_Options, _BaseDirObject, False)
             If Not PostProposedTargetRDN = String.Empty Then
                 If PostProposedTargetRDN.Length > Common.MaxRDN Then
-                    tmperrint = Common.MaxRDN
-                    tmperrstring = "The proposed CN (RDN) '" & PostProposedTargetRDN & "' exceeds the maximum total size of " & tmperrint.ToString
-                    LogEvent(tmperrstring, _Options.LogInfo, , True)
-                    Return New iBase.Status(iBase.ErrStatus.Failed, tmperrstring, "")
+                    MaxSize = Common.MaxRDN
+                    ErrMsg = "The proposed CN (RDN) '" & PostProposedTargetRDN & "' exceeds the maximum total size of " & MaxSize.ToString
+                    LogEvent(ErrMsg, _Options.LogInfo, , True)
+                    Return New iBase.Status(iBase.ErrStatus.Failed, ErrMsg, "")
                 End If
             End If
 
