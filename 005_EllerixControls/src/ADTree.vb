@@ -683,7 +683,7 @@ Public Class ADTree
     Public ReadOnly Property SelectedEntry As DirectoryEntry
         Get
             ' Each read builds a new DirectoryEntry carrying the root's credentials.
-            Return CloneDirEntry(CType(_dse, DirectoryEntry), _dserootpath & "/" & DNFromNode(SelectedNode))
+            Return CloneDirEntry(_dse, _dserootpath & "/" & DNFromNode(SelectedNode))
         End Get
     End Property
 
