@@ -643,9 +643,8 @@ Partial Public Class frmAccountPicker
                             ' For this directory type the key is a Guid built from the hash code
                             ' of the distinguished name plus zeros. A row matches only if its Tag
                             ' was built the same way.
-                            Dim i As New Guid(child.Properties("distinguishedname")(0).GetHashCode(), 0, 0, New Byte(7) {})
                             'compare distinguishedname
-                            If values.ContainsKey(i) Then
+                            If values.ContainsKey(New Guid(child.Properties("distinguishedname")(0).GetHashCode(), 0, 0, New Byte(7) {})) Then
                                 'Collect this item
                                 results.Add(child.Path)
                             End If
