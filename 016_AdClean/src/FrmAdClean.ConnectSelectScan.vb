@@ -88,8 +88,7 @@ Partial Public Class FrmAdClean
                         ' objectGUID comes back as its raw bytes, and Guid(Byte()) needs exactly
                         ' 16 of them. The resulting Guid is the key in _SelectedItems and the Tag
                         ' of every list row.
-                        Dim ObjGuidBytes() As Byte = CType(SelectedDataRow("Object ID"), Byte())
-                        Dim IGguid As New System.Guid(ObjGuidBytes)
+                        Dim IGguid As New System.Guid(CType(SelectedDataRow("Object ID"), Byte()))
                         ' Picking a contact that is already selected adds nothing, so repeated
                         ' browses never duplicate a row.
                         If Not _SelectedItems.ContainsKey(IGguid) Then _SelectedItems.Add(IGguid, New ContactSelection(SelectedDataRow))
