@@ -318,8 +318,7 @@ Public Class AdBrowser
       ' An empty result adds nothing and leaves the branch without children.
       If oChildren.Count = 0 Then
       Else
-        Dim arru() As Infragistics.Win.UltraWinTree.UltraTreeNode = CType(oChildren.ToArray(GetType(UltraTreeNode)), UltraTreeNode())
-        node.Nodes.AddRange(arru)
+        node.Nodes.AddRange(CType(oChildren.ToArray(GetType(UltraTreeNode)), UltraTreeNode()))
       End If
     Catch ex As Exception
 

@@ -279,12 +279,11 @@ Partial Public Class FrmWiz
     Private Function GetFileNameFromOpenFileDialog() As String
         Dim SelectedFileName As String = String.Empty
         Using oScriptFileBrowseDialog As New OpenFileDialog
-        Dim sdf As String = STR_ScriptDialogFilter
         Const STR_TITLE As String = "Select a script file to use"
         With oScriptFileBrowseDialog
             .AddExtension = True
             .DefaultExt = "vbs"
-            .Filter = sdf
+            .Filter = STR_ScriptDialogFilter
             .Title = STR_TITLE
             ' FilterIndex is 1-based and selects the 11th description/pattern pair of
             ' STR_ScriptDialogFilter as the initial filter.
