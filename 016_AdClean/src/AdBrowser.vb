@@ -157,7 +157,7 @@ Public Class AdBrowser
 
         ' Extended (multi) selection is enabled only for OnlyMailEnabledUsers with the flag set.
         ' Every other case keeps the single selection set in the designer.
-        If AllowedObjects = 2 And allowMultiSelection Then
+        If AllowedObjects = AllowedObjectTypes.OnlyMailEnabledUsers And allowMultiSelection Then
             treeview2.Override.SelectionType = Infragistics.Win.UltraWinTree.SelectType.Extended
         Else
             treeview2.Override.SelectionType = _designSelectionType
@@ -190,7 +190,7 @@ Public Class AdBrowser
             AddTreeNodes(RootNode, alAllowedObjectClasses, Authpackage, False, alExceptions, AllowedObjects)
             treeview2.Nodes(0).Expanded = True
 
-            If AllowedObjects = 2 And allowMultiSelection Then
+            If AllowedObjects = AllowedObjectTypes.OnlyMailEnabledUsers And allowMultiSelection Then
                 treeview2.Override.SelectionType = Infragistics.Win.UltraWinTree.SelectType.Extended
             Else
                 treeview2.Override.SelectionType = _designSelectionType
