@@ -597,7 +597,7 @@ Public Class AdBrowser
     End Sub
 
     Private Sub LoadImages()
-        Dim ccud As System.Drawing.Bitmap = My.Resources.contact
+        Dim contact As System.Drawing.Bitmap = My.Resources.contact
         Dim cont As System.Drawing.Bitmap = My.Resources.cont
         Dim comp As System.Drawing.Bitmap = My.Resources.computer
         Dim group As System.Drawing.Bitmap = My.Resources.group
@@ -609,7 +609,7 @@ Public Class AdBrowser
         With Images
             .Add("COMPUTER", comp)
             .Add("CONT", cont)
-            .Add("CONTACT", ccud)
+            .Add("CONTACT", contact)
             .Add("GROUP", group)
             .Add("USER", user)
             .Add("OU", ou)

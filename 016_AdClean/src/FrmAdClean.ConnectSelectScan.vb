@@ -32,7 +32,7 @@ Partial Public Class FrmAdClean
     End Sub
 
 
-    Private Function DoGetExchange2010PowerShell(ByVal TempDc As NetCredential, ByVal Exinfo As EXOrgInfo) As Object
+    Private Function DoGetExchange2010PowerShell(ByVal Creds As NetCredential, ByVal Exinfo As EXOrgInfo) As Object
         ' A non-empty PowerShellHostOverride setting wins over the discovered Exchange servers. A
         ' failure to create the administration object then throws instead of falling back to
         ' discovery.
@@ -40,13 +40,13 @@ Partial Public Class FrmAdClean
             Try
                 Dim _TypesInThisAssembly As Reflection.Assembly = Reflection.Assembly.LoadFrom(My.Application.Info.DirectoryPath & "\Ellerix.Staging.Ex2010PowerShell.dll")
                 'First attempt to load an overridden server name.
-                Dim _Ass As Object = _TypesInThisAssembly.CreateInstance("Ellerix.Migration.Staging.Exchange2010.Exchange2010Administration", True, Reflection.BindingFlags.Public Or Reflection.BindingFlags.CreateInstance Or Reflection.BindingFlags.Instance, Nothing, New Object() {String.Format("http://{0}/PowerShell/?serializationLevel=Full", Ellerix.Migration.Staging.Common.ObtainAppSetting("PowerShellHostOverride", Ellerix.Migration.Staging.Common.AppSettingType.STRINGTYPE, "Control", False, "")), TempDc}, Nothing, Nothing)
+                Dim _Administration As Object = _TypesInThisAssembly.CreateInstance("Ellerix.Migration.Staging.Exchange2010.Exchange2010Administration", True, Reflection.BindingFlags.Public Or Reflection.BindingFlags.CreateInstance Or Reflection.BindingFlags.Instance, Nothing, New Object() {String.Format("http://{0}/PowerShell/?serializationLevel=Full", Ellerix.Migration.Staging.Common.ObtainAppSetting("PowerShellHostOverride", Ellerix.Migration.Staging.Common.AppSettingType.STRINGTYPE, "Control", False, "")), Creds}, Nothing, Nothing)
                 ' Assembly.CreateInstance returns Nothing when the type cannot be found, which is
                 ' treated here as an unusable host.
-                If _Ass Is Nothing Then
+                If _Administration Is Nothing Then
                     Throw New NotSupportedException("The 'PowerShellHostOverride' host name " & Ellerix.Migration.Staging.Common.ObtainAppSetting("PowerShellHostOverride", Ellerix.Migration.Staging.Common.AppSettingType.STRINGTYPE, "Control", False, "") & " is not a valid Exchange PowersShell host.")
                 Else
-                    Return _Ass
+                    Return _Administration
                 End If
             Catch EX As Exception
                 Throw EX
@@ -59,8 +59,8 @@ Partial Public Class FrmAdClean
                 Try
                     If _ExSrv.ServerIs2010 OrElse _ExSrv.ServerIs2013 OrElse _ExSrv.ServerIs2016 OrElse _ExSrv.ServerIs2019 Then
                         Dim _TypesInThisAssembly As Reflection.Assembly = Reflection.Assembly.LoadFrom(My.Application.Info.DirectoryPath & "\Ellerix.Staging.Ex2010PowerShell.dll")
-                        Dim _Ass As Object = _TypesInThisAssembly.CreateInstance("Ellerix.Migration.Staging.Exchange2010.Exchange2010Administration", True, Reflection.BindingFlags.Public Or Reflection.BindingFlags.CreateInstance Or Reflection.BindingFlags.Instance, Nothing, New Object() {String.Format("http://{0}/PowerShell/?serializationLevel=Full", _ExSrv.ServerName), TempDc}, Nothing, Nothing)
-                        If _Ass IsNot Nothing Then Return _Ass
+                        Dim _Administration As Object = _TypesInThisAssembly.CreateInstance("Ellerix.Migration.Staging.Exchange2010.Exchange2010Administration", True, Reflection.BindingFlags.Public Or Reflection.BindingFlags.CreateInstance Or Reflection.BindingFlags.Instance, Nothing, New Object() {String.Format("http://{0}/PowerShell/?serializationLevel=Full", _ExSrv.ServerName), Creds}, Nothing, Nothing)
+                        If _Administration IsNot Nothing Then Return _Administration
                     End If
                 Catch EX As Exception
                     Throw EX
@@ -88,10 +88,10 @@ Partial Public Class FrmAdClean
                         ' objectGUID comes back as its raw bytes, and Guid(Byte()) needs exactly
                         ' 16 of them. The resulting Guid is the key in _SelectedItems and the Tag
                         ' of every list row.
-                        Dim IGguid As New System.Guid(CType(SelectedDataRow("Object ID"), Byte()))
+                        Dim ContactGuid As New System.Guid(CType(SelectedDataRow("Object ID"), Byte()))
                         ' Picking a contact that is already selected adds nothing, so repeated
                         ' browses never duplicate a row.
-                        If Not _SelectedItems.ContainsKey(IGguid) Then _SelectedItems.Add(IGguid, New ContactSelection(SelectedDataRow))
+                        If Not _SelectedItems.ContainsKey(ContactGuid) Then _SelectedItems.Add(ContactGuid, New ContactSelection(SelectedDataRow))
                     End If
                 Next
             Catch ex As Exception
@@ -112,14 +112,14 @@ Partial Public Class FrmAdClean
         Dim _Array As New List(Of ListViewItem)
 
 
-        For Each _3Item As KeyValuePair(Of Guid, ContactSelection) In _SelectedItems
-            Dim ThisItem As New ListViewItem(CStr(_3Item.Value.BrowseDataRow("Object Name")))
+        For Each Selection As KeyValuePair(Of Guid, ContactSelection) In _SelectedItems
+            Dim ThisItem As New ListViewItem(CStr(Selection.Value.BrowseDataRow("Object Name")))
             ' A status other than these three gets no status or notes columns.
-            Select Case _3Item.Value.Status
+            Select Case Selection.Value.Status
                 Case ObjectStatus.HasIssues
                     ThisItem.ImageIndex = 2
                     ThisItem.SubItems.Add("Has Issues")
-                    ThisItem.SubItems.Add(_3Item.Value.LastScanNotes)
+                    ThisItem.SubItems.Add(Selection.Value.LastScanNotes)
                 Case ObjectStatus.Pending
                     ThisItem.ImageIndex = 0
                     ThisItem.SubItems.Add("Pending")
@@ -131,8 +131,8 @@ Partial Public Class FrmAdClean
             End Select
             ' The scan stores this row on the selection so progress reports can update the
             ' matching list entry directly.
-            _3Item.Value.ScanListViewItem = ThisItem
-            ThisItem.Tag = _3Item.Key
+            Selection.Value.ScanListViewItem = ThisItem
+            ThisItem.Tag = Selection.Key
             _Array.Add(ThisItem)
         Next
         ListView2.Items.AddRange(_Array.ToArray())
@@ -149,24 +149,24 @@ Partial Public Class FrmAdClean
         Dim _Array As New List(Of ListViewItem)
 
         If _SelectedItems.Count <> 0 Then
-            For Each _3Item As KeyValuePair(Of Guid, ContactSelection) In _SelectedItems
-                Dim ThisItem As New ListViewItem(CStr(_3Item.Value.BrowseDataRow("Object Name")), 0)
+            For Each Selection As KeyValuePair(Of Guid, ContactSelection) In _SelectedItems
+                Dim ThisItem As New ListViewItem(CStr(Selection.Value.BrowseDataRow("Object Name")), 0)
                 ' A contact without a targetAddress shows "<None>" for both namespace and address,
                 ' so every row keeps the same number of columns.
-                If IsDBNull(_3Item.Value.BrowseDataRow("targetaddress")) Then
+                If IsDBNull(Selection.Value.BrowseDataRow("targetaddress")) Then
                     ThisItem.SubItems.Add("<None>")
                     ThisItem.SubItems.Add("<None>")
                 Else
-                    Dim ThsiAdd As String = CStr(_3Item.Value.BrowseDataRow("targetaddress"))
-                    If ThsiAdd.Contains("@") Then
-                        ThisItem.SubItems.Add(ThsiAdd.Split("@")(1))
+                    Dim ThisAddress As String = CStr(Selection.Value.BrowseDataRow("targetaddress"))
+                    If ThisAddress.Contains("@") Then
+                        ThisItem.SubItems.Add(ThisAddress.Split("@")(1))
                     Else
                         ThisItem.SubItems.Add("N/A")
                     End If
-                    ThisItem.SubItems.Add(ThsiAdd)
+                    ThisItem.SubItems.Add(ThisAddress)
                 End If
-                ThisItem.SubItems.Add(_3Item.Value.BrowseDataRow("Distinguished Name"))
-                ThisItem.Tag = _3Item.Key
+                ThisItem.SubItems.Add(Selection.Value.BrowseDataRow("Distinguished Name"))
+                ThisItem.Tag = Selection.Key
                 _Array.Add(ThisItem)
             Next
             ListView1.Items.AddRange(_Array.ToArray())
@@ -202,9 +202,9 @@ Partial Public Class FrmAdClean
     End Sub
     Private Sub cmdRemoveSelected_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdRemoveSelected.Click
         If ListView1.SelectedItems.Count <> 0 Then
-            For Each _3Item As ListViewItem In ListView1.SelectedItems
+            For Each SelectedRow As ListViewItem In ListView1.SelectedItems
                 ' The Tag is the Guid key, so removal works directly on the selection dictionary.
-                If _SelectedItems.ContainsKey(_3Item.Tag) Then _SelectedItems.Remove(_3Item.Tag)
+                If _SelectedItems.ContainsKey(SelectedRow.Tag) Then _SelectedItems.Remove(SelectedRow.Tag)
             Next
             RefrestSelectionListView()
 
@@ -277,19 +277,19 @@ Partial Public Class FrmAdClean
             Exit Sub
         End Try
         Try
-            For Each _3Item As KeyValuePair(Of Guid, ContactSelection) In _SelectedItems
+            For Each Selection As KeyValuePair(Of Guid, ContactSelection) In _SelectedItems
                 Dim SrcContactObject As DirectoryEntry = Nothing
                 'NOT READY/SELECTED FOR MIGRATION
-                If _3Item.Value.Status = ObjectStatus.HasIssues Or _3Item.Value.Status = ObjectStatus.Pending Then
+                If Selection.Value.Status = ObjectStatus.HasIssues Or Selection.Value.Status = ObjectStatus.Pending Then
                     'RELOAD THE SOURCE USER OBJECT
                     Dim Exc As Exception = Nothing
-                    SrcContactObject = GetAdObject("LDAP://" & _TargetOrg.Creds.ServerName & ":" & _TargetOrg.Creds.LdapPort.ToString & "/" & _3Item.Value.BrowseDataRow("Distinguished Name"), _TargetOrg.Creds.Domain, _TargetOrg.Creds.Username, _TargetOrg.Creds.Password, False, False, Exc)
+                    SrcContactObject = GetAdObject("LDAP://" & _TargetOrg.Creds.ServerName & ":" & _TargetOrg.Creds.LdapPort.ToString & "/" & Selection.Value.BrowseDataRow("Distinguished Name"), _TargetOrg.Creds.Domain, _TargetOrg.Creds.Username, _TargetOrg.Creds.Password, False, False, Exc)
                     If SrcContactObject Is Nothing Then
-                        Dim tmpMessage As String = "The contact object " & CStr(_3Item.Value.BrowseDataRow("Distinguished Name")) & " could not be loaded."
+                        Dim tmpMessage As String = "The contact object " & CStr(Selection.Value.BrowseDataRow("Distinguished Name")) & " could not be loaded."
                         If Exc IsNot Nothing Then tmpMessage &= " Error:" & Exc.ToString
-                        BGW.ReportProgress(543, New BGWReportError(_3Item.Value.ScanListViewItem, tmpMessage))
-                        _3Item.Value.Status = ObjectStatus.HasIssues
-                        _3Item.Value.LastScanNotes = tmpMessage
+                        BGW.ReportProgress(543, New BGWReportError(Selection.Value.ScanListViewItem, tmpMessage))
+                        Selection.Value.Status = ObjectStatus.HasIssues
+                        Selection.Value.LastScanNotes = tmpMessage
                         GoTo NextItem
                     End If
                     Dim DupeIssue As String = String.Empty
@@ -303,16 +303,16 @@ Partial Public Class FrmAdClean
                         ' rescanned further.
                         If GetStringProp(SrcContactObject, "mailNickname", vbCr).StartsWith("MIG$") Then
                             Dim tmpMessage2 As String = "The contact object " & GetStringProp(SrcContactObject, "distinguishedName", vbCr) & " has already been migrated and cannot be migrated again."
-                            BGW.ReportProgress(543, New BGWReportError(_3Item.Value.ScanListViewItem, tmpMessage2))
-                            _3Item.Value.Status = ObjectStatus.HasIssues
-                            _3Item.Value.LastScanNotes = tmpMessage2
+                            BGW.ReportProgress(543, New BGWReportError(Selection.Value.ScanListViewItem, tmpMessage2))
+                            Selection.Value.Status = ObjectStatus.HasIssues
+                            Selection.Value.LastScanNotes = tmpMessage2
                             GoTo NextItem
                         End If
                     Else
                         Dim tmpMessage As String = "The contact object " & GetStringProp(SrcContactObject, "distinguishedName", vbCr) & " does not have a MailNickName (Alias)."
-                        BGW.ReportProgress(543, New BGWReportError(_3Item.Value.ScanListViewItem, tmpMessage))
-                        _3Item.Value.Status = ObjectStatus.HasIssues
-                        _3Item.Value.LastScanNotes = tmpMessage
+                        BGW.ReportProgress(543, New BGWReportError(Selection.Value.ScanListViewItem, tmpMessage))
+                        Selection.Value.Status = ObjectStatus.HasIssues
+                        Selection.Value.LastScanNotes = tmpMessage
                         GoTo NextItem
                     End If
 
@@ -320,32 +320,32 @@ Partial Public Class FrmAdClean
                         ' An alias of 20 characters passes; 21 or more is flagged.
                         If GetStringProp(SrcContactObject, "mailNickname", vbCr).Length > 20 Then
                             Dim tmpMessage As String = "The contact object " & GetStringProp(SrcContactObject, "distinguishedName", vbCr) & " has a MailNickName (Alias) that exceeds 20 characters in length."
-                            BGW.ReportProgress(543, New BGWReportError(_3Item.Value.ScanListViewItem, tmpMessage))
-                            _3Item.Value.Status = ObjectStatus.HasIssues
-                            _3Item.Value.LastScanNotes = tmpMessage
+                            BGW.ReportProgress(543, New BGWReportError(Selection.Value.ScanListViewItem, tmpMessage))
+                            Selection.Value.Status = ObjectStatus.HasIssues
+                            Selection.Value.LastScanNotes = tmpMessage
                             GoTo NextItem
                         End If
                     Else
                         Dim tmpMessage As String = "The contact object " & GetStringProp(SrcContactObject, "distinguishedName", vbCr) & " does not have a MailNickName (Alias)."
-                        BGW.ReportProgress(543, New BGWReportError(_3Item.Value.ScanListViewItem, tmpMessage))
-                        _3Item.Value.Status = ObjectStatus.HasIssues
-                        _3Item.Value.LastScanNotes = tmpMessage
+                        BGW.ReportProgress(543, New BGWReportError(Selection.Value.ScanListViewItem, tmpMessage))
+                        Selection.Value.Status = ObjectStatus.HasIssues
+                        Selection.Value.LastScanNotes = tmpMessage
                         GoTo NextItem
                     End If
 
                     Try
                         If Logic.DoCheckForDupeMailNickname(SrcContactObject, SrcContactObject.Guid.ToString, targetGc, DupeIssue, True) Then
                             Dim TmpMessage As String = "Duplicate object found matching MailNickName (Alias) for " & GetStringProp(SrcContactObject, "distinguishedName", vbCr) & ". Duplicate object: " & DupeIssue
-                            BGW.ReportProgress(543, New BGWReportError(_3Item.Value.ScanListViewItem, TmpMessage))
-                            _3Item.Value.Status = ObjectStatus.HasIssues
-                            _3Item.Value.LastScanNotes = TmpMessage
+                            BGW.ReportProgress(543, New BGWReportError(Selection.Value.ScanListViewItem, TmpMessage))
+                            Selection.Value.Status = ObjectStatus.HasIssues
+                            Selection.Value.LastScanNotes = TmpMessage
                             GoTo NextItem
                         End If
                     Catch ex As Exception
                         Dim TmpMessage As String = "Error searching target for duplicate MailNickName (Alias) for source user " & GetStringProp(SrcContactObject, "distinguishedName", vbCr) & ". Error:" & ex.ToString
-                        BGW.ReportProgress(543, New BGWReportError(_3Item.Value.ScanListViewItem, TmpMessage))
-                        _3Item.Value.Status = ObjectStatus.HasIssues
-                        _3Item.Value.LastScanNotes = TmpMessage
+                        BGW.ReportProgress(543, New BGWReportError(Selection.Value.ScanListViewItem, TmpMessage))
+                        Selection.Value.Status = ObjectStatus.HasIssues
+                        Selection.Value.LastScanNotes = TmpMessage
                         GoTo NextItem
                     End Try
                     'ALSO CHECK FOR SAMACCOUNTNAME
@@ -354,16 +354,16 @@ Partial Public Class FrmAdClean
                             Try
                                 If Logic.DoCheckForDupeSamAccountName(SrcContactObject, targetGc, Nothing, DupeIssue, True) Then
                                     Dim TmpMessage As String = "Duplicate object found matching MailNickName (Alias) to sAMAccountName for " & GetStringProp(SrcContactObject, "distinguishedName", vbCr) & ". Duplicate object: " & DupeIssue
-                                    BGW.ReportProgress(543, New BGWReportError(_3Item.Value.ScanListViewItem, TmpMessage))
-                                    _3Item.Value.Status = ObjectStatus.HasIssues
-                                    _3Item.Value.LastScanNotes = TmpMessage
+                                    BGW.ReportProgress(543, New BGWReportError(Selection.Value.ScanListViewItem, TmpMessage))
+                                    Selection.Value.Status = ObjectStatus.HasIssues
+                                    Selection.Value.LastScanNotes = TmpMessage
                                     GoTo NextItem
                                 End If
                             Catch ex As Exception
                                 Dim TmpMessage As String = "Error searching target for duplicate SamAccountName for source user " & GetStringProp(SrcContactObject, "distinguishedName", vbCr) & ". Error:" & ex.ToString
-                                BGW.ReportProgress(543, New BGWReportError(_3Item.Value.ScanListViewItem, TmpMessage))
-                                _3Item.Value.Status = ObjectStatus.HasIssues
-                                _3Item.Value.LastScanNotes = TmpMessage
+                                BGW.ReportProgress(543, New BGWReportError(Selection.Value.ScanListViewItem, TmpMessage))
+                                Selection.Value.Status = ObjectStatus.HasIssues
+                                Selection.Value.LastScanNotes = TmpMessage
                                 GoTo NextItem
                             End Try
                         End If
@@ -378,16 +378,16 @@ Partial Public Class FrmAdClean
                             If _legExchDN <> String.Empty Then _legExchDN = "x500:" & _legExchDN
                             If Logic.DoCheckForDupeProxyAddresses(SrcContactObject, targetGc, DupeIssue, True, _legExchDN) Then
                                 Dim tmpMessage As String = "Duplicate object found matching one or more ProxyAddresses and/or legacyExchangeDN for contact " & GetStringProp(SrcContactObject, "distinguishedName", vbCr) & ". Duplicate object: " & DupeIssue
-                                BGW.ReportProgress(543, New BGWReportError(_3Item.Value.ScanListViewItem, tmpMessage))
-                                _3Item.Value.Status = ObjectStatus.HasIssues
-                                _3Item.Value.LastScanNotes = tmpMessage
+                                BGW.ReportProgress(543, New BGWReportError(Selection.Value.ScanListViewItem, tmpMessage))
+                                Selection.Value.Status = ObjectStatus.HasIssues
+                                Selection.Value.LastScanNotes = tmpMessage
                                 GoTo NextItem
                             End If
                         Catch ex As Exception
                             Dim TmpMessage As String = "Error searching target for duplicate ProxyAddresses for contact user " & GetStringProp(SrcContactObject, "distinguishedName", vbCr) & ". Error:" & ex.ToString
-                            BGW.ReportProgress(543, New BGWReportError(_3Item.Value.ScanListViewItem, TmpMessage))
-                            _3Item.Value.Status = ObjectStatus.HasIssues
-                            _3Item.Value.LastScanNotes = TmpMessage
+                            BGW.ReportProgress(543, New BGWReportError(Selection.Value.ScanListViewItem, TmpMessage))
+                            Selection.Value.Status = ObjectStatus.HasIssues
+                            Selection.Value.LastScanNotes = TmpMessage
                             GoTo NextItem
                         End Try
                     End If
@@ -401,19 +401,19 @@ Partial Public Class FrmAdClean
                         For Each _Dnent As String In CType(CheckAltRecepientBL, Array)
                             If _Dnent <> String.Empty Then tmpMessage &= " " & _Dnent & " "
                         Next
-                        BGW.ReportProgress(543, New BGWReportError(_3Item.Value.ScanListViewItem, tmpMessage))
-                        _3Item.Value.Status = ObjectStatus.HasIssues
-                        _3Item.Value.LastScanNotes = tmpMessage
+                        BGW.ReportProgress(543, New BGWReportError(Selection.Value.ScanListViewItem, tmpMessage))
+                        Selection.Value.Status = ObjectStatus.HasIssues
+                        Selection.Value.LastScanNotes = tmpMessage
                         GoTo NextItem
 
                     End If
 
-                    BGW.ReportProgress(22, _3Item.Value.ScanListViewItem) 'OK
+                    BGW.ReportProgress(22, Selection.Value.ScanListViewItem) 'OK
                     ' Ready is set only after every check has passed.
-                    _3Item.Value.Status = ObjectStatus.Ready
+                    Selection.Value.Status = ObjectStatus.Ready
                 Else
                     'IF ALREADY SCANNED, SKIP
-                    BGW.ReportProgress(22, _3Item.Value.ScanListViewItem)
+                    BGW.ReportProgress(22, Selection.Value.ScanListViewItem)
                 End If
 NextItem:
                 If SrcContactObject IsNot Nothing Then
@@ -449,8 +449,8 @@ NextItem:
     ''' </summary>
     Private Function DoScanCounts() As ScanStats
         Dim _Count As New ScanStats
-        For Each _3Item As KeyValuePair(Of Guid, ContactSelection) In _SelectedItems
-            Select Case _3Item.Value.Status
+        For Each Selection As KeyValuePair(Of Guid, ContactSelection) In _SelectedItems
+            Select Case Selection.Value.Status
                 Case ObjectStatus.HasIssues : _Count.HaveIssue += 1
                 Case ObjectStatus.Pending : _Count.Pending += 1
                 Case ObjectStatus.Ready : _Count.Ready += 1

@@ -118,13 +118,13 @@ Partial Public Class FrmAdClean
         Dim Completed As Integer = 0, Failed As Integer = 0
         ReportStatus(bgw, "Converting " & _SelectedItems.Count & " contacts to mail-enabled users in " & txttargetLDAPPAth.Text)
 
-        For Each _3Item As KeyValuePair(Of Guid, ContactSelection) In _SelectedItems
+        For Each Selection As KeyValuePair(Of Guid, ContactSelection) In _SelectedItems
             If bgw.CancellationPending Then
                 ReportStatus(bgw, "The conversion was cancelled.")
                 e.Cancel = True
                 Exit For
             End If
-            Dim ContactDN As String = CStr(_3Item.Value.BrowseDataRow("Distinguished Name"))
+            Dim ContactDN As String = CStr(Selection.Value.BrowseDataRow("Distinguished Name"))
             bgw.ReportProgress(1, ContactDN)
             Dim Contact As DirectoryEntry = Nothing
             Dim NewUser As DirectoryEntry = Nothing

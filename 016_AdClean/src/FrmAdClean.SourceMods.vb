@@ -104,12 +104,12 @@ Partial Public Class FrmAdClean
 
         If Not Ellerix.Migration.Staging.LDAP.Common.GetStringProp(Sde, "proxyAddresses", vbCr) = "" Then
             ' The old values are captured before any change, so rollback can restore them.
-            Dim mtrollbackprop As New RollBackProp
-            With mtrollbackprop
+            Dim RollBackPropProxyAddresses As New RollBackProp
+            With RollBackPropProxyAddresses
                 .PropName = "proxyAddresses"
                 .Value = Ellerix.Migration.Staging.LDAP.Common.GetProp(Sde, "proxyAddresses", False)
             End With
-            TRet.Add(mtrollbackprop)
+            TRet.Add(RollBackPropProxyAddresses)
 
 
             'proxyAddress modified
