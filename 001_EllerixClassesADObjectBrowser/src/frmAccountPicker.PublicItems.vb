@@ -510,7 +510,7 @@ Partial Public Class frmAccountPicker
             End Get
             Set(ByVal value As Net.NetworkCredential)
                 'Test credentials
-                Dim creds As DirectoryEntry = CloneDirEntry(parent._dse, "")
+                Dim newRoot As DirectoryEntry = CloneDirEntry(parent._dse, "")
 
                 If parent.AdTree.DirectoryIs55 Then
                     'Get correct username
@@ -522,20 +522,20 @@ Partial Public Class frmAccountPicker
                     ElseIf value.UserName.Contains("\") Then
                         value.UserName = "cn=" & value.UserName.Split("\"c)(1) & ",dc=" & value.UserName.Split("\"c)(0) & ",cn=admin"
                     End If
-                    creds.AuthenticationType = AuthenticationTypes.ServerBind
+                    newRoot.AuthenticationType = AuthenticationTypes.ServerBind
                 Else
-                    creds.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.ServerBind
+                    newRoot.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.ServerBind
                 End If
 
-                creds.Username = value.UserName
-                creds.Password = value.Password
+                newRoot.Username = value.UserName
+                newRoot.Password = value.Password
 
                 'Save the credential information, update the text, and update the treeview
                 parent._creds = value
                 parent.lblConnectedAs.Tag = value.UserName & vbCr & value.Password
                 parent.chkGroupsAsContainers.Checked = False
                 parent.chkSubcontainers.Checked = False
-                SetRoot(creds, "")
+                SetRoot(newRoot, "")
 
                 parent.LoadContents(False, "", "", TriState.UseDefault)
             End Set
@@ -850,7 +850,7 @@ Partial Public Class frmAccountPicker
 
     End Sub
 
-    Private Sub AdTree1_LostFocus(sender As Object, e As EventArgs) Handles AdTree.LostFocus
+    Private Sub AdTree_LostFocus(sender As Object, e As EventArgs) Handles AdTree.LostFocus
     End Sub
 
 End Class

@@ -141,8 +141,8 @@ Partial Public Class frmAccountPicker : Inherits ComponentFactory.Krypton.Toolki
 		Try
 			System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
-			Dim additionsParanThing As String = _types.FilterString(_PublicItems.AdditionalFilter)
-			Dim insertAdditions = Not additionsParanThing.StartsWith("(")
+			Dim typeAndAdditionalFilter As String = _types.FilterString(_PublicItems.AdditionalFilter)
+			Dim insertAdditions = Not typeAndAdditionalFilter.StartsWith("(")
 
 			If Not String.IsNullOrEmpty(txtFilter.Text) Then
 				Dim insertedFilterNeedsParen = Not txtFilter.Text.StartsWith("(")
@@ -155,7 +155,7 @@ Partial Public Class frmAccountPicker : Inherits ComponentFactory.Krypton.Toolki
 				If String.IsNullOrEmpty(AdditonalFilter) Then
 					' With no text and no extra filter, the type filter is used exactly as
 					' returned.
-					_dss.Filter = additionsParanThing
+					_dss.Filter = typeAndAdditionalFilter
 				Else
 					Dim insertAdditionalFilterNeedsParen = Not AdditonalFilter.StartsWith("(")
 					_dss.Filter = "(&" & IIf(insertAdditions, "(", "") & _types.FilterString("") & IIf(insertAdditions, ")", "") & IIf(insertAdditionalFilterNeedsParen, "(", "") & AdditonalFilter & IIf(insertAdditionalFilterNeedsParen, ")", "") & ")"

@@ -299,19 +299,19 @@ Partial Public Class frmAccountPicker : Inherits ComponentFactory.Krypton.Toolki
         AdTree.Focus()
     End Sub
 
-    Private Sub AdTree1_LostFocus() Handles AdTree.LostFocus
+    Private Sub AdTree_LostFocus() Handles AdTree.LostFocus
         AdTree.Hide()
         lblCurLocation.Text = AdTree.SelectedNode.Text
         lblCurLocation.Focus()
     End Sub
 
-    Private Sub AdTree1_SelectionChanged(ByVal sender As System.Object, ByVal e As SelectionChangedArgs) Handles AdTree.SelectionChanged
+    Private Sub AdTree_SelectionChanged(ByVal sender As System.Object, ByVal e As SelectionChangedArgs) Handles AdTree.SelectionChanged
         AdTree.Hide()
         lblCurLocation.Text = e.SelectedNode.Text
         lblCurLocation.Focus()
     End Sub
 
-    Private Sub KryptonButton8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnShowTypes.Click
+    Private Sub btnShowTypes_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnShowTypes.Click
         If _types.ShowDialog(Me) = System.Windows.Forms.DialogResult.Cancel Then Exit Sub
         lblTypes.Text = _types.ToString
         LoadContents(False, "", "", TriState.UseDefault)
