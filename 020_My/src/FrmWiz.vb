@@ -591,10 +591,9 @@ Partial Public Class FrmWiz
 
                 Case 15
 
-                    ' Index 15 is compared against the raw value 222 rather than a named
-                    ' LinkAttrib member. The Tag mapping below has no case 15, so picking it
-                    ' leaves Tag at its previous value.
-                    If _Options.LinkAttribute <> 222 Then AllowedToChange = True
+                    ' Index 15 is the custom link attribute. The Tag mapping below has no case
+                    ' 15, so picking it leaves Tag at its previous value.
+                    If _Options.LinkAttribute <> Migration.Staging.iBase.LinkAttrib.Custom Then AllowedToChange = True
 
 
             End Select
