@@ -719,13 +719,13 @@ Partial Public Class FZ
         Dim savedPosition1 As Long = bw.BaseStream.Position
         Dim size As Integer
 
-        Dim sidx As Integer = GetStrIndex(CStr(e), sref)
+        Dim sidx As Integer = GetStrIndex(e, sref)
         If sidx = -1 Then
             sref.Add(e)
         End If
 
         Dim refIndex As Integer
-        refIndex = GetRefIndex(CStr(e), oref)
+        refIndex = GetRefIndex(e, oref)
         If refIndex = -1 Then
             oref.Add(e)
         End If
@@ -808,7 +808,7 @@ Partial Public Class FZ
             size = CInt(bw.BaseStream.Position - savedPosition1)
         Else
 
-            Dim s As String = CType(e, System.Uri).ToString
+            Dim s As String = e.ToString
             bw.Write(CUShort(GetMarker(Markers.ElementIsURI)))
             bw.Write(s)
             bw.Write(CUShort(GetMarker(Markers.ElementObjectEnd)))
@@ -837,7 +837,7 @@ Partial Public Class FZ
 
             bw.Write(CUShort(GetMarker(Markers.ElementIsByteArray)))
             bw.Write(e.Length)
-            bw.Write(CType(e, Byte()))
+            bw.Write(e)
             bw.Write(CUShort(GetMarker(Markers.ElementObjectEnd)))
             size = CInt(bw.BaseStream.Position - savedPosition1)
         End If
@@ -886,7 +886,7 @@ Partial Public Class FZ
                         bw.Write(CUShort(GetMarker(Markers.ElementArrayEnd)))
                     Else
                         bw.Write(CUShort(GetMarker(Markers.ElementIsArray)))
-                        FreezeArray(CType(e, Array), oref, sref, bw, IgnoreUnsupportedTypes)
+                        FreezeArray(e, oref, sref, bw, IgnoreUnsupportedTypes)
                     End If
                 Else
                     bw.Write(CUShort(GetMarker(Markers.ElementIsEmpty)))

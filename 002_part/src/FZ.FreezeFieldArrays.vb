@@ -601,7 +601,7 @@ Partial Public Class FZ
         bw.Write(f.Name)
         bw.Write(fobj.Length)
         For Each t As Double In fobj
-            bw.Write(CDbl(t))
+            bw.Write(t)
         Next
         bw.Write(GetMarker(Markers.FieldEnd))
         Return bw.BaseStream.Position - CurrentPos
@@ -630,7 +630,7 @@ Partial Public Class FZ
         bw.Write(f.Name)
         bw.Write(fobj.Length)
         For Each t As Single In fobj
-            bw.Write(CSng(t))
+            bw.Write(t)
         Next
         bw.Write(GetMarker(Markers.FieldEnd))
         Return bw.BaseStream.Position - CurrentPos

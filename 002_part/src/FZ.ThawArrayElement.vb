@@ -220,7 +220,7 @@ Partial Public Class FZ
                     For i As Integer = 0 To arr.Length - 1
                         s = data.ReadString
                         If s <> "" Then
-                            arr(i) = CType(Type.GetType(CType(s, String)), Type)
+                            arr(i) = Type.GetType(s)
                         End If
                     Next
                     oref.Add(arr)

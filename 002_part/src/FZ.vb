@@ -600,7 +600,7 @@ WriteObject:
             If val Is Nothing Then
                 ' A null element becomes an empty name string, so the number of strings always
                 ' equals the count written above.
-                bw.Write(CStr(""))
+                bw.Write("")
                 Continue For
             End If
 
@@ -783,7 +783,7 @@ WriteObject:
         bw.Write(obj.Length)
         ' Array elements.
         For Each val As Double In obj
-            bw.Write(CDbl(val))
+            bw.Write(val)
         Next
         ' End of object marker.
         bw.Write(GetMarker(Markers.ObjectEnd))
@@ -825,7 +825,7 @@ WriteObject:
         bw.Write(obj.Length)
         ' Array elements.
         For Each val As Single In obj
-            bw.Write(CSng(val))
+            bw.Write(val)
         Next
         ' End of object marker.
         bw.Write(GetMarker(Markers.ObjectEnd))
@@ -868,7 +868,7 @@ WriteObject:
         bw.Write(obj.Length)
         ' Array elements.
         For Each val As UInt64 In obj
-            bw.Write(CULng(val))
+            bw.Write(val)
         Next
         ' End of object marker.
         bw.Write(GetMarker(Markers.ObjectEnd))
