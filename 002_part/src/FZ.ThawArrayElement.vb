@@ -20,14 +20,14 @@ Partial Public Class FZ
             Select Case marker
                 Case Markers.ElementIsEmpty
                     data.BaseStream.Position -= 2
-                    data.BaseStream.Write(BitConverter.GetBytes(CUShort(5)), 0, 2)
+                    data.BaseStream.Write(BitConverter.GetBytes(CUShort(Markers.ElementEnd)), 0, 2)
                     data.BaseStream.Position -= 2
                     Return Nothing
                 Case Markers.ElementIsArray
                     GetMarker(data)
                     Dim typeString As String = ""
                     marker = GetMarker(data)
-                    If marker = 98 Then
+                    If marker = Markers.ObjectTypeName Then
                         typeString = data.ReadString
                         sref.Add(typeString)
                     ElseIf marker = Markers.ObjectTypeNameRef Then
