@@ -134,8 +134,7 @@ Partial Public Class FZ
     ''' Each marker is read as two bytes.
     ''' </summary>
     Private Shared Function GetMarker(ByVal Data As BinaryReader) As Markers
-        Dim data2 As UInt16 = CUShort(Data.ReadInt16())
-        Return CType(data2, FZ.Markers)
+        Return CType(CUShort(Data.ReadInt16()), FZ.Markers)
     End Function
 
 #End Region
