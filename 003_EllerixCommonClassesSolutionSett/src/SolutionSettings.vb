@@ -2056,8 +2056,7 @@ Public Class SolutionSettings
 				' This only binds to an existing entry of that name through the (name, parent)
 				' constructor; it does not create one. Callers call Create when Exists is False.
 				' Any constructor failure, such as a missing parent, returns Nothing.
-				Dim ret = DirectCast([Activator].CreateInstance(GetType(T), Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic, Nothing, {name, Me}, Nothing), T)
-				Return ret
+				Return DirectCast([Activator].CreateInstance(GetType(T), Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic, Nothing, {name, Me}, Nothing), T)
 			Catch ex As Exception
 				Return Nothing
 			End Try
