@@ -1408,8 +1408,7 @@ Public Class Utilities
         ' period. Example: "a b." gives "aaba" with the default "a".
         Const invalidsMatch As String = "(?:(?:[^A-Za-z_0-9!#$%&'*+.\-/=?^_`{|}~¡-ÿ])+?)|^\.|\.$"
 
-        Dim clnMailAlias As String = Regex.Replace(inputStr, invalidsMatch, defaultChar, RegexOptions.IgnoreCase Or RegexOptions.Singleline)
-        Return clnMailAlias
+        Return Regex.Replace(inputStr, invalidsMatch, defaultChar, RegexOptions.IgnoreCase Or RegexOptions.Singleline)
     End Function
 
     Public Shared Function DirPropsToString(DE As DirectoryEntry) As String
