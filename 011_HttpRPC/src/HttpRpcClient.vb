@@ -763,8 +763,7 @@ Label1:
 
 
     Public Function TestConnection() As Boolean
-        Dim res As Boolean = [Do]("ConnectionTest")
-        Return res
+        Return [Do]("ConnectionTest")
     End Function
 
     Public ReadOnly Property IsConnected As Boolean
