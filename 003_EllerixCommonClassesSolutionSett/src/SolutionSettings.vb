@@ -93,7 +93,7 @@ Public Class SolutionSettings
 			Array.Reverse(vals)
 			For Each val As IISAuthenticationMode In vals
 				If (flags And val) = val Then
-					Return CType(val, IISAuthenticationMode)
+					Return val
 				End If
 			Next
 		End If
