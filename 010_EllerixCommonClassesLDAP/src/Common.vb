@@ -866,7 +866,7 @@ Public Class Common
         ' through to the empty or Nothing result.
         If TypeOf RetVal Is Array AndAlso CType(RetVal, Array).Length > 0 AndAlso TypeOf RetVal(0) Is Byte Then
 
-            Dim MaxIndex As Integer = CType(CType(RetVal, Array).Length - 1, Integer)
+            Dim MaxIndex As Integer = CType(RetVal, Array).Length - 1
             Dim NewValue As Byte() = CType(Array.CreateInstance(GetType(Byte), MaxIndex + 1), Byte())
 
             For i As Integer = 0 To MaxIndex Step 1
@@ -1609,12 +1609,12 @@ Public Class Common
 
         ' namingContexts was joined with Cr by GetStringProp's default and split on Cr above, so
         ' the two delimiters must match.
-        Dim retRoots() As DirectoryEntry = CType(Array.CreateInstance(GetType(DirectoryEntry), CInt(roots.GetUpperBound(0)) + 1), Global.System.DirectoryServices.DirectoryEntry())
+        Dim retRoots() As DirectoryEntry = CType(Array.CreateInstance(GetType(DirectoryEntry), roots.GetUpperBound(0) + 1), Global.System.DirectoryServices.DirectoryEntry())
 
         For e As Int32 = 0 To roots.GetUpperBound(0) Step 1
 
             ' Each root is cloned from dse and inherits its credentials and flags.
-            retRoots(CInt(e)) = Common.CloneDirEntry(dse, roots(e))
+            retRoots(e) = Common.CloneDirEntry(dse, roots(e))
 
         Next
 
@@ -1633,10 +1633,10 @@ Public Class Common
 
         dse.AuthenticationType = dse.AuthenticationType Or DirectoryServices.AuthenticationTypes.ServerBind
         Dim roots As String() = GetStringProp(dse, "namingContexts").Split(ControlChars.Cr.ToString().ToCharArray(), StringSplitOptions.RemoveEmptyEntries)
-        Dim retRoots() As DirectoryEntry = CType(Array.CreateInstance(GetType(DirectoryEntry), CInt(roots.GetUpperBound(0)) + 1), DirectoryEntry())
+        Dim retRoots() As DirectoryEntry = CType(Array.CreateInstance(GetType(DirectoryEntry), roots.GetUpperBound(0) + 1), DirectoryEntry())
 
         For e As Int32 = 0 To roots.GetUpperBound(0) Step 1
-            retRoots(CInt(e)) = Common.CloneDirEntry(dse, roots(e))
+            retRoots(e) = Common.CloneDirEntry(dse, roots(e))
 
         Next
         Return retRoots
