@@ -51,16 +51,16 @@ Public Class ActiveDirectory
             If SortSameSiteAtTopOfList Then
                 ' This finds the caller's site from dsServiceName. For "CN=NTDS
                 ' Settings,CN=DC1,CN=Servers,CN=SiteA,CN=Sites,CN=Configuration,DC=x,DC=y" the
-                ' pieces dequeued up to "Sites" leave metroname = "SiteA". SameSuffix then becomes
+                ' pieces dequeued up to "Sites" leave siteName = "SiteA". SameSuffix then becomes
                 ' "cn=SiteA,cn=Sites,cn=Configuration,DC=x,DC=y".
                 Dim dsiSplit As New Queue(Of String)(Microsoft.VisualBasic.Split(dsServiceName, ",cn=", , CompareMethod.Text))
-                Dim metroname As String = ""
+                Dim siteName As String = ""
                 ' The name must contain a "cn=Sites" component. Otherwise the queue runs empty and
                 ' Peek throws InvalidOperationException.
                 Do Until dsiSplit.Peek.Equals("sites", StringComparison.OrdinalIgnoreCase)
-                    metroname = dsiSplit.Dequeue
+                    siteName = dsiSplit.Dequeue
                 Loop
-                SameSuffix = "cn=" & metroname & ",cn=" & String.Join(",cn=", dsiSplit.ToArray)
+                SameSuffix = "cn=" & siteName & ",cn=" & String.Join(",cn=", dsiSplit.ToArray)
             End If
 
         End Using
@@ -165,7 +165,7 @@ Public Class ActiveDirectory
     ''' list is empty.
     ''' </summary>
     Public Shared Function GetFirstGCInDomain(ByVal Entry As DirectoryEntry, ByVal SortSameSiteGCsToTop As Boolean, Optional ByRef FailedGCs As String = Nothing) As DirectoryEntry
-        Dim boneGuy As DirectoryEntry = Nothing
+        Dim firstGC As DirectoryEntry = Nothing
         Dim sb As New System.Text.StringBuilder
         Try
             For Each dnsGC As DirectoryEntry In GetGCsInDomain(SortSameSiteGCsToTop, Entry)
@@ -173,7 +173,7 @@ Public Class ActiveDirectory
                     ' RefreshCache forces a real bind, which is what tests whether the server is
                     ' reachable.
                     dnsGC.RefreshCache()
-                    boneGuy = dnsGC
+                    firstGC = dnsGC
                     Exit For
                 Catch ex As Exception
                     ' Failure text is collected only when the caller passes a non-Nothing string.
@@ -190,7 +190,7 @@ Public Class ActiveDirectory
             ' Always assigned, so a caller that passed a string gets "" when nothing failed.
             FailedGCs = sb.ToString
         End Try
-        Return boneGuy
+        Return firstGC
     End Function
     Public Shared Function GetFirstGCInDomain(ByVal DomainControlerName As String, ByVal cred As NetworkCredential, ByVal SortSameSiteGCsToTop As Boolean, Optional ByVal port As Integer = 389, Optional ByVal authtype As AuthenticationTypes = AuthenticationTypes.Secure Or AuthenticationTypes.ServerBind, Optional ByRef FailedGCs As String = Nothing) As DirectoryEntry
         Dim dseRoot As DirectoryEntry
@@ -290,11 +290,11 @@ Public Class ActiveDirectory
             End If
             If SortSameSiteToTopOfList Then
                 Dim dsiSplit As New Queue(Of String)(Microsoft.VisualBasic.Split(dsServiceName, ",cn=", , CompareMethod.Text))
-                Dim metroname As String = ""
+                Dim siteName As String = ""
                 Do Until dsiSplit.Peek.Equals("sites", StringComparison.OrdinalIgnoreCase)
-                    metroname = dsiSplit.Dequeue
+                    siteName = dsiSplit.Dequeue
                 Loop
-                SameSuffix = "cn=" & metroname & ",cn=" & String.Join(",cn=", dsiSplit.ToArray)
+                SameSuffix = "cn=" & siteName & ",cn=" & String.Join(",cn=", dsiSplit.ToArray)
             End If
         End Using
 
@@ -366,13 +366,13 @@ Public Class ActiveDirectory
     ''' Same probing as GetFirstGCInDomain, but over the whole forest in GetAllGCs order.
     ''' </summary>
     Public Shared Function GetFirstGCInForest(ByVal Entry As DirectoryEntry, Optional ByRef FailedGCs As String = Nothing) As DirectoryEntry
-        Dim boneGuy As DirectoryEntry = Nothing
+        Dim firstGC As DirectoryEntry = Nothing
         Dim sb As New System.Text.StringBuilder
         Try
             For Each dnsGC As DirectoryEntry In GetAllGCs(Entry)
                 Try
                     dnsGC.RefreshCache()
-                    boneGuy = dnsGC
+                    firstGC = dnsGC
                     Exit For
                 Catch ex As Exception
                     If FailedGCs IsNot Nothing Then sb.AppendLine("Failed to connect to the GC: " & dnsGC.Path & ex.Message.ToString)
@@ -385,7 +385,7 @@ Public Class ActiveDirectory
         Finally
             FailedGCs = sb.ToString
         End Try
-        Return boneGuy
+        Return firstGC
     End Function
     Public Shared Function GetFirstGCInForest(ByVal DomainControlerName As String, ByVal cred As NetworkCredential, Optional ByVal port As Integer = 389, Optional ByVal authtype As AuthenticationTypes = AuthenticationTypes.Secure Or AuthenticationTypes.ServerBind, Optional ByRef FailedGCs As String = Nothing) As DirectoryEntry
         Dim dseRoot As DirectoryEntry

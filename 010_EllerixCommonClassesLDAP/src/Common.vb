@@ -1945,15 +1945,15 @@ Public Class Common
 
         Dim DN As String = ExtractDN(inputStr, server, port, connType)
 
-        Dim serverize As String = ""
+        Dim serverPrefix As String = ""
         If connType <> "" Then
-            serverize = connType & "://"
+            serverPrefix = connType & "://"
             If server <> "" Then
-                serverize &= server
+                serverPrefix &= server
                 If port <> "" Then
-                    serverize &= ":" & port
+                    serverPrefix &= ":" & port
                 End If
-                serverize &= "/"
+                serverPrefix &= "/"
             End If
         End If
 
@@ -1962,16 +1962,16 @@ Public Class Common
             'Process the RDN one by one
             'splitted into smaller pieces
             Dim dnRegex As New Regex(pattern, RegexOptions.IgnoreCase Or RegexOptions.Compiled Or RegexOptions.Singleline)
-            Dim mathes As MatchCollection = dnRegex.Matches(DN)
+            Dim matches As MatchCollection = dnRegex.Matches(DN)
 
 
             'Rebuild the DN again
             Dim str As New StringBuilder("")
 
             Dim translatedToken As String
-            If mathes.Count > 0 Then
+            If matches.Count > 0 Then
 
-                For Each rdn As Match In mathes
+                For Each rdn As Match In matches
                     translatedToken = Common.TranslateToken(rdn.Value)
                     If String.IsNullOrEmpty(translatedToken) Then
                         Throw New ArgumentException(String.Format("TranslateDNPath: invalid RDN {0}", rdn.Value))
@@ -1990,7 +1990,7 @@ Public Class Common
 
             End If
 
-            Return serverize & str.ToString
+            Return serverPrefix & str.ToString
 
         Catch ex As Exception
             Throw
