@@ -678,10 +678,10 @@ Public Class SolutionSettings
 			Return ret
 		End Function
 
-		Public Shared Function ObtainAppSetting(ByVal settingName As String, ByVal settingType As AppSettingType, Optional ByVal settingContainer As String = "Control", Optional ByVal UseHKML As Boolean = False, Optional ByVal RegistryLocation As String = "") As Object
+		Public Shared Function ObtainAppSetting(ByVal settingName As String, ByVal settingType As AppSettingType, Optional ByVal settingContainer As String = "Control", Optional ByVal UseHKLM As Boolean = False, Optional ByVal RegistryLocation As String = "") As Object
 			Dim ret As Object = Nothing
 			Try
-				Using settingsKey = GetAppSettingContainerFromRegistry(settingContainer, UseHKML, RegistryLocation)
+				Using settingsKey = GetAppSettingContainerFromRegistry(settingContainer, UseHKLM, RegistryLocation)
 					' Lookup order is the registry value, then the registered default, then the
 					' type default from ReturnDefault.
 					ret = settingsKey.GetValue(settingName, GetDefault(settingName))
