@@ -84,11 +84,11 @@ Partial Public Class FZ
     ''' Handles the serialization of an object.
     ''' <param name="obj">The object being serialized.</param>
     ''' <param name="Compress">Whether the output is compressed.</param>
-    ''' <param name="AcceptedAssembiles">The assemblies whose types may be serialized, or Nothing to accept all.</param>
+    ''' <param name="AcceptedAssemblies">The assemblies whose types may be serialized, or Nothing to accept all.</param>
     ''' <returns>A memory stream holding the serialized data.</returns>
     Public Shared Function Freeze(ByVal obj As Object,
                                   Optional ByVal Compress As Boolean = True,
-                                  Optional ByVal AcceptedAssembiles As HashSet(Of String) = Nothing) As MemoryStream
+                                  Optional ByVal AcceptedAssemblies As HashSet(Of String) = Nothing) As MemoryStream
         ' Prepare the reference objects.
         Dim orefs As New objRefs()
         Dim srefs As New strRefs()
@@ -98,7 +98,7 @@ Partial Public Class FZ
         ' own. Nothing, the default, accepts every assembly. Names are simple assembly names,
         ' compared with the comparer of the set passed in, not the case-insensitive one of the
         ' initializer.
-        _acceptedAssemblies = AcceptedAssembiles
+        _acceptedAssemblies = AcceptedAssemblies
         ' Freeze this object.
         FreezeObject(obj, orefs, srefs, writer, False)
         ' Mark the end of the stream.
