@@ -845,8 +845,7 @@ Public Class SolutionSettings
 			Get
 				Dim ret As New List(Of String)
 				'// Get the children names first
-				Dim ds = _ss.EllerixContainer._thisEntry.Children
-				For Each childDe As DirectoryEntry In ds
+				For Each childDe As DirectoryEntry In _ss.EllerixContainer._thisEntry.Children
 					' Substring(3) drops the "CN=" from the relative name.
 					Dim newName = childDe.Name.Substring(3)
 					If Not _products.ContainsKey(newName) Then
@@ -1482,8 +1481,7 @@ Public Class SolutionSettings
 			Get
 				Dim ret As New List(Of String)
 				'// Get the children names first
-				Dim ds = _prod._thisEntry.Children
-				For Each childDe As DirectoryEntry In ds
+				For Each childDe As DirectoryEntry In _prod._thisEntry.Children
 					Dim newName = childDe.Name.Substring(3)
 					If Not _workstations.ContainsKey(newName) Then
 						_workstations.Item(newName) = WorkstationContainer.FromDirEntry(childDe)
@@ -1534,8 +1532,7 @@ Public Class SolutionSettings
 			Else
 				' Stored as ";"-joined text with a trailing ";", so {"Paris","Oslo"} gives
 				' "Paris;Oslo;". An empty set clears the setting.
-				Dim val = String.Join(";", sites.ToArray) & ";"
-				Settings("UseCASArrayForSites") = val
+				Settings("UseCASArrayForSites") = String.Join(";", sites.ToArray) & ";"
 			End If
 		End Sub
 
@@ -1558,8 +1555,7 @@ Public Class SolutionSettings
 			If sites.Count = 0 Then
 				Settings("UseCertificateNameForSites") = Nothing
 			Else
-				Dim val = String.Join(";", sites.ToArray) & ";"
-				Settings("UseCertificateNameForSites") = val
+				Settings("UseCertificateNameForSites") = String.Join(";", sites.ToArray) & ";"
 			End If
 
 		End Sub
@@ -1618,8 +1614,7 @@ Public Class SolutionSettings
 			Get
 				Dim ret As New List(Of String)
 				'// Get the children names first
-				Dim ds = _prod._thisEntry.Children
-				For Each childDe As DirectoryEntry In ds
+				For Each childDe As DirectoryEntry In _prod._thisEntry.Children
 					Dim newName = childDe.Name.Substring(3)
 					If Not _Configs.ContainsKey(newName) Then
 						_Configs.Item(newName) = ConfigContainer.FromDirEntry(childDe)
