@@ -31,7 +31,7 @@ Partial Public Class PowershellProxyInstance
         If retConnectToProxy.Code <> Net.HttpStatusCode.Accepted Then
             Throw New Net.WebException(
                 "Unable to connect to the Powershell Proxy.  Returned status code is: [" _
-                & CType(retConnectToProxy.Code, Net.HttpStatusCode).ToString("d") & "]" _
+                & retConnectToProxy.Code.ToString("d") & "]" _
                 & retConnectToProxy.Code.ToString() & ".")
         End If
     End Sub
@@ -283,7 +283,7 @@ Partial Public Class PowershellProxyInstance
             End If
             ' The status appears as number and name, for example "[500] InternalServerError",
             ' followed by the script text.
-            Throw New Powershell.ProxyException("Failed to call script: [" & CType(ret.Code, Net.HttpStatusCode).ToString("d") & "] " & ret.Code.ToString & vbNewLine & "Script was: " & script)
+            Throw New Powershell.ProxyException("Failed to call script: [" & ret.Code.ToString("d") & "] " & ret.Code.ToString & vbNewLine & "Script was: " & script)
         End If
     End Sub
 
@@ -303,9 +303,9 @@ Partial Public Class PowershellProxyInstance
                 End If
                 ' Reached when the value type is Exception but the value itself is not an
                 ' exception instance. The value's text is appended.
-                Throw New Powershell.ProxyException("Failed to call cmdlet '" & cmdlet.Name & "': [" & CType(ret.Code, Net.HttpStatusCode).ToString("d") & "] " & ret.Code.ToString & ".  " & ret.Value.ToString)
+                Throw New Powershell.ProxyException("Failed to call cmdlet '" & cmdlet.Name & "': [" & ret.Code.ToString("d") & "] " & ret.Code.ToString & ".  " & ret.Value.ToString)
             End If
-            Throw New Powershell.ProxyException("Failed to call cmdlet '" & cmdlet.Name & "': [" & CType(ret.Code, Net.HttpStatusCode).ToString("d") & "] " & ret.Code.ToString)
+            Throw New Powershell.ProxyException("Failed to call cmdlet '" & cmdlet.Name & "': [" & ret.Code.ToString("d") & "] " & ret.Code.ToString)
         End If
     End Sub
 
@@ -482,7 +482,7 @@ Partial Public Class PowershellProxyInstance
                 Else
                     ' Reached for a non-OK status whose value is not an exception. The script text
                     ' is included to identify the failing call.
-                    Throw New Powershell.ProxyException("Failed to call script: [" & CType(ReturnValue.Code, Net.HttpStatusCode).ToString("d") & "] " & ReturnValue.Code.ToString & vbNewLine & "Script was: " & scriptText & "")
+                    Throw New Powershell.ProxyException("Failed to call script: [" & ReturnValue.Code.ToString("d") & "] " & ReturnValue.Code.ToString & vbNewLine & "Script was: " & scriptText & "")
                 End If
             End If
         End If
