@@ -55,9 +55,7 @@ Public Class MSOLAccountSKU
     ''' </summary>
     Public Shared Widening Operator CType(ByVal obj As TypelessObject) As MSOLAccountSKU
         If TypeOf (obj) Is ComplexType Then
-            Dim result As MSOLAccountSKU
-            result = CType(obj, ComplexType)
-            Return result
+            Return CType(obj, ComplexType)
         Else
             Throw New NotSupportedException("Cannot convert type '" & obj.GetType().Name & "' to MSOLAccountSKU")
         End If

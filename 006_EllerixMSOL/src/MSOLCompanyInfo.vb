@@ -58,9 +58,7 @@ Public Class MSOLCompanyInfo
 
     Public Shared Widening Operator CType(ByVal obj As TypelessObject) As MSOLCompanyInfo
         If TypeOf (obj) Is ComplexType Then
-            Dim result As MSOLCompanyInfo
-            result = CType(obj, ComplexType)
-            Return result
+            Return CType(obj, ComplexType)
         Else
             Throw New NotSupportedException("Cannot convert type '" & obj.GetType().Name & "' to MSOLCompanyInfo")
         End If

@@ -51,9 +51,7 @@ Public Class MSOLDomain
 
     Public Shared Widening Operator CType(ByVal obj As TypelessObject) As MSOLDomain
         If TypeOf (obj) Is ComplexType Then
-            Dim nMSOLDomain As MSOLDomain
-            nMSOLDomain = CType(obj, ComplexType)
-            Return nMSOLDomain
+            Return CType(obj, ComplexType)
         Else
             Throw New NotSupportedException("Cannot convert type '" & obj.GetType().Name & "' to MSOLDomain")
         End If

@@ -25,9 +25,7 @@ Public Class MSOLServicePlan
     ''' </summary>
     Public Shared Widening Operator CType(ByVal obj As TypelessObject) As MSOLServicePlan
         If TypeOf (obj) Is ComplexType Then
-            Dim result As MSOLServicePlan
-            result = CType(obj, ComplexType)
-            Return result
+            Return CType(obj, ComplexType)
         Else
             Throw New NotSupportedException("Cannot convert type '" & obj.GetType().Name & "' to MSOLServicePlan")
         End If

@@ -22,9 +22,7 @@ Public Class MSOLServiceStatus
     ''' </summary>
     Public Shared Widening Operator CType(ByVal obj As TypelessObject) As MSOLServiceStatus
         If TypeOf (obj) Is ComplexType Then
-            Dim result As MSOLServiceStatus
-            result = CType(obj, ComplexType)
-            Return result
+            Return CType(obj, ComplexType)
         Else
             Throw New NotSupportedException("Cannot convert type '" & obj.GetType().Name & "' to MSOLServiceStatus")
         End If

@@ -26,9 +26,7 @@ Public Class MSOLSubscription
     ''' </summary>
     Public Shared Widening Operator CType(ByVal obj As TypelessObject) As MSOLSubscription
         If TypeOf (obj) Is ComplexType Then
-            Dim result As MSOLSubscription
-            result = CType(obj, ComplexType)
-            Return result
+            Return CType(obj, ComplexType)
         Else
             Throw New NotSupportedException("Cannot convert type '" & obj.GetType().Name & "' to MSOLSubscription")
         End If

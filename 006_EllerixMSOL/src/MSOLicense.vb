@@ -14,9 +14,7 @@ Public Class MSOLicense
     ''' </summary>
     Public Shared Widening Operator CType(ByVal obj As TypelessObject) As MSOLicense
         If TypeOf (obj) Is ComplexType Then
-            Dim result As MSOLicense
-            result = CType(obj, ComplexType)
-            Return result
+            Return CType(obj, ComplexType)
         Else
             Throw New NotSupportedException("Cannot convert type '" & obj.GetType().Name & "' to MSOLicense")
         End If

@@ -36,15 +36,13 @@ Public Class Office365OrgInfo
     Public WhenCreatedUTC As DateTime
 
     ''' <summary>
-    ''' Only a ComplexType converts, and the assignment goes through the ComplexType operator below.
+    ''' Only a ComplexType converts, and the return goes through the ComplexType operator below.
     ''' Other types throw NotSupportedException; a Nothing argument fails on GetType() with
     ''' NullReferenceException instead.
     ''' </summary>
     Public Shared Widening Operator CType(ByVal obj As TypelessObject) As Office365OrgInfo
         If TypeOf (obj) Is ComplexType Then
-            Dim nOrgInfo As Office365OrgInfo
-            nOrgInfo = CType(obj, ComplexType)
-            Return nOrgInfo
+            Return CType(obj, ComplexType)
         Else
             Throw New NotSupportedException("Cannot convert type '" & obj.GetType().Name & "' to Office365OrgInfo")
         End If
