@@ -73,13 +73,13 @@ Partial Public Class PowershellProxyInstance
             ' same GUID always yields the same string.
             sReturnPwd = sSeedPwd & Encoding.Default.GetString((From [char] As Byte In ExchangeOrgGUID.ToByteArray() Select CByte(If([char] < 33, [char] + 33, If([char] > 127, [char] \ 2, [char])))).ToArray, 0, 8).Replace(vbNullChar, "!").Replace(Chr(&H7F), "?").Replace("'", "&").Replace("""", "#").Replace("`", "T")
 
-            ' Reads the current user's hive despite the variable name. A missing key or value
-            ' leaves the default derivation unchanged.
-            Using hklmKEY As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\Ellerix\Mailbox Migration Manager 6.6\Control")
-                If hklmKEY IsNot Nothing Then
+            ' Reads the current user's hive. A missing key or value leaves the default derivation
+            ' unchanged.
+            Using hkcuKey As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\Ellerix\Mailbox Migration Manager 6.6\Control")
+                If hkcuKey IsNot Nothing Then
                     ' An absent value reads as False, so the alternate translation is opt-in per
                     ' user.
-                    If CBool(hklmKEY.GetValue("UseAlternateO365CalculatedPassword", False)) Then
+                    If CBool(hkcuKey.GetValue("UseAlternateO365CalculatedPassword", False)) Then
                         Dim sbCalc As New StringBuilder(sReturnPwd)
 
                         'alphanumeric translation - the 'bad' stuff
