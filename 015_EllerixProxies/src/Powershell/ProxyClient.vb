@@ -549,8 +549,7 @@ Namespace Powershell
 
 			Dim lock As Object
 
-			Dim methodCallLocks = _methodCallLockers
-			SyncLock methodCallLocks
+			SyncLock _methodCallLockers
 				' Each call gets its own monitor object keyed by MethodID, so a reply wakes only
 				' the call it answers.
 				_methodCallLockers(m.MethodID) = New Object
@@ -591,16 +590,14 @@ Namespace Powershell
 				' is read.
 				If _exiting Then Return New [Return](Nothing, HttpStatusCode.ServiceUnavailable, Guid.Empty, Guid.Empty, Nothing)
 
-				Dim methodCallLocks2 = _methodCallLockers
-				SyncLock methodCallLocks2
+				SyncLock _methodCallLockers
 					_methodCallLockers(m.MethodID) = Nothing
 					_methodCallLockers.Remove(m.MethodID)
 				End SyncLock
 
 				' The reply is read and removed under the same lock the reply handler writes it
 				' under. The Finally removes it even as it is returned.
-				Dim methodCallReturns = _methodCallReturns
-				SyncLock methodCallReturns
+				SyncLock _methodCallReturns
 					Try
 						Return _methodCallReturns(m.MethodID)
 					Finally
@@ -622,10 +619,8 @@ Namespace Powershell
 
 					' A reply whose OriginalMethodID has no pending call throws here and is
 					' dropped by the Catch below.
-					Dim methodCallLocks = _methodCallLockers(ret.OriginalMethodID)
-					SyncLock methodCallLocks
-						Dim retCallReturns = _methodCallReturns
-						SyncLock retCallReturns
+					SyncLock _methodCallLockers(ret.OriginalMethodID)
+						SyncLock _methodCallReturns
 							' The reply is stored before Pulse so the woken caller finds it in
 							' _methodCallReturns. Pulse must run while holding that object's lock,
 							' which is why it sits inside the SyncLock.
@@ -655,8 +650,7 @@ Namespace Powershell
 			' Pulse wakes one waiter per object. Each pending call has its own object, so every
 			' call still inside DoMethodCall is released.
 			For Each lock As Object In _methodCallLockers.Values()
-				Dim methodCallLockers = lock
-				SyncLock methodCallLockers
+				SyncLock lock
 					Threading.Monitor.Pulse(lock)
 				End SyncLock
 			Next
