@@ -396,16 +396,14 @@ Namespace Powershell
 							Dim allGood As Boolean = True
 							Dim x As Integer = 0
 							For Each i In CType(v, IEnumerable)
-								Dim current = i
-								If Not f.Value.FieldType.GetElementType.IsAssignableFrom(current.GetType) Then allGood = False
+								If Not f.Value.FieldType.GetElementType.IsAssignableFrom(i.GetType) Then allGood = False
 								x += 1
 							Next
 							If allGood Then
 								Dim arr As Array = Array.CreateInstance(f.Value.FieldType.GetElementType, x)
 								Dim j As Integer = 0
 								For Each i In CType(v, IEnumerable)
-									Dim current = i
-									arr(j) = current
+									arr(j) = i
 									j += 1
 								Next
 								f.Value.SetValue(t1, arr)
@@ -428,22 +426,19 @@ Namespace Powershell
 									ElseIf types.Length Then
 										If vt.HasElementType AndAlso types(0).IsAssignableFrom(vt.GetElementType) Then
 											For Each i In CType(v, IEnumerable)
-												Dim current = i
-												i_arr.Add(current)
+												i_arr.Add(i)
 											Next
 										ElseIf types.Length AndAlso GetType(IList).IsAssignableFrom(vt) Then
 											Dim allGood As Boolean = True
 											For Each i In CType(v, IEnumerable)
-												Dim current = i
-												If Not types(0).IsAssignableFrom(current.GetType) Then
+												If Not types(0).IsAssignableFrom(i.GetType) Then
 													allGood = False
 													Exit For
 												End If
 											Next
 											If allGood Then
 												For Each i In CType(v, IEnumerable)
-													Dim current = i
-													i_arr.Add(current)
+													i_arr.Add(i)
 												Next
 											End If
 										End If
@@ -453,8 +448,7 @@ Namespace Powershell
 								i_arr.Add(v)
 							ElseIf f.Value.FieldType.HasElementType AndAlso vt.HasElementType AndAlso f.Value.FieldType.GetElementType.IsAssignableFrom(vt.GetElementType) Then
 								For Each i In CType(v, IEnumerable)
-									Dim current = i
-									i_arr.Add(current)
+									i_arr.Add(i)
 								Next
 							End If
 							f.Value.SetValue(t1, i_arr)
