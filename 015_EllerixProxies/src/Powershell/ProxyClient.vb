@@ -375,8 +375,8 @@ Namespace Powershell
 		''' its default, because each assignment's exception is swallowed.
 		''' </summary>
 		Private Function ConvertTo(Of T As New)(ByVal sourceValue As Dictionary(Of String, Object)) As T
-			Dim t1 As New T()
-			Dim tt As Type = CType(sourceValue, Object).GetType()
+			Dim result As New T()
+			Dim sourceType As Type = CType(sourceValue, Object).GetType()
 
 			Dim fields = GetType(T).GetFields(BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic).ToDictionary(Function(__) __.Name, StringComparer.OrdinalIgnoreCase)
 
@@ -384,13 +384,13 @@ Namespace Powershell
 				If sourceValue.ContainsKey(f.Key) Then
 					Dim v As Object = sourceValue(f.Key)
 					If v Is Nothing Then Continue For
-					Dim vt As Type = v.GetType()
+					Dim valueType As Type = v.GetType()
 					Try
-						If f.Value.FieldType.IsArray AndAlso vt.IsArray Then
-							If f.Value.FieldType.GetElementType Is vt.GetElementType Then
-								f.Value.SetValue(t1, v)
-							ElseIf f.Value.FieldType.GetElementType.IsAssignableFrom(vt) Then
-								f.Value.SetValue(t1, v)
+						If f.Value.FieldType.IsArray AndAlso valueType.IsArray Then
+							If f.Value.FieldType.GetElementType Is valueType.GetElementType Then
+								f.Value.SetValue(result, v)
+							ElseIf f.Value.FieldType.GetElementType.IsAssignableFrom(valueType) Then
+								f.Value.SetValue(result, v)
 							End If
 						ElseIf f.Value.FieldType.IsArray AndAlso TypeOf v Is IEnumerable AndAlso Not TypeOf v Is String Then
 							Dim allGood As Boolean = True
@@ -406,29 +406,29 @@ Namespace Powershell
 									arr(j) = i
 									j += 1
 								Next
-								f.Value.SetValue(t1, arr)
+								f.Value.SetValue(result, arr)
 							End If
 						ElseIf f.Value.FieldType.IsArray AndAlso f.Value.FieldType.HasElementType AndAlso f.Value.FieldType.GetElementType.IsAssignableFrom(v.GetType) Then
 							Dim arr As Array = Array.CreateInstance(f.Value.FieldType.GetElementType, 1)
 							arr(0) = v
-							f.Value.SetValue(t1, arr)
+							f.Value.SetValue(result, arr)
 						ElseIf f.Value.FieldType.Name = "System.Object" Then
-							f.Value.SetValue(t1, v)
-						ElseIf f.Value.FieldType Is vt Then
-							f.Value.SetValue(t1, v)
+							f.Value.SetValue(result, v)
+						ElseIf f.Value.FieldType Is valueType Then
+							f.Value.SetValue(result, v)
 						ElseIf GetType(IList).IsAssignableFrom(f.Value.FieldType) Then
-							Dim i_arr = DirectCast(Activator.CreateInstance(f.Value.FieldType), IList)
+							Dim list = DirectCast(Activator.CreateInstance(f.Value.FieldType), IList)
 							If f.Value.FieldType.IsGenericType Then
 								Dim types = f.Value.FieldType.GetGenericArguments
 								If types.Length Then
-									If types(0).IsAssignableFrom(vt) AndAlso Not vt.IsArray AndAlso Not GetType(IList).IsAssignableFrom(vt) Then
-										i_arr.Add(v)
+									If types(0).IsAssignableFrom(valueType) AndAlso Not valueType.IsArray AndAlso Not GetType(IList).IsAssignableFrom(valueType) Then
+										list.Add(v)
 									ElseIf types.Length Then
-										If vt.HasElementType AndAlso types(0).IsAssignableFrom(vt.GetElementType) Then
+										If valueType.HasElementType AndAlso types(0).IsAssignableFrom(valueType.GetElementType) Then
 											For Each i In CType(v, IEnumerable)
-												i_arr.Add(i)
+												list.Add(i)
 											Next
-										ElseIf types.Length AndAlso GetType(IList).IsAssignableFrom(vt) Then
+										ElseIf types.Length AndAlso GetType(IList).IsAssignableFrom(valueType) Then
 											Dim allGood As Boolean = True
 											For Each i In CType(v, IEnumerable)
 												If Not types(0).IsAssignableFrom(i.GetType) Then
@@ -438,20 +438,20 @@ Namespace Powershell
 											Next
 											If allGood Then
 												For Each i In CType(v, IEnumerable)
-													i_arr.Add(i)
+													list.Add(i)
 												Next
 											End If
 										End If
 									End If
 								End If
-							ElseIf f.Value.FieldType.HasElementType AndAlso f.Value.FieldType.GetElementType.IsAssignableFrom(vt) Then
-								i_arr.Add(v)
-							ElseIf f.Value.FieldType.HasElementType AndAlso vt.HasElementType AndAlso f.Value.FieldType.GetElementType.IsAssignableFrom(vt.GetElementType) Then
+							ElseIf f.Value.FieldType.HasElementType AndAlso f.Value.FieldType.GetElementType.IsAssignableFrom(valueType) Then
+								list.Add(v)
+							ElseIf f.Value.FieldType.HasElementType AndAlso valueType.HasElementType AndAlso f.Value.FieldType.GetElementType.IsAssignableFrom(valueType.GetElementType) Then
 								For Each i In CType(v, IEnumerable)
-									i_arr.Add(i)
+									list.Add(i)
 								Next
 							End If
-							f.Value.SetValue(t1, i_arr)
+							f.Value.SetValue(result, list)
 						End If
 					Catch ex As Exception
 					End Try
@@ -465,23 +465,23 @@ Namespace Powershell
 				If sourceValue.ContainsKey(p.Key) Then
 					Dim v As Object = sourceValue(p.Key)
 					If v Is Nothing Then Continue For
-					Dim vt As Type = v.GetType()
+					Dim valueType As Type = v.GetType()
 					Try
-						If p.Value.PropertyType.IsArray AndAlso vt.IsArray Then
-							If p.Value.PropertyType.GetElementType Is vt.GetElementType Then
-								p.Value.SetValue(t1, v, Nothing)
-							ElseIf p.Value.PropertyType.GetElementType.IsAssignableFrom(vt) Then
-								p.Value.SetValue(t1, v, Nothing)
+						If p.Value.PropertyType.IsArray AndAlso valueType.IsArray Then
+							If p.Value.PropertyType.GetElementType Is valueType.GetElementType Then
+								p.Value.SetValue(result, v, Nothing)
+							ElseIf p.Value.PropertyType.GetElementType.IsAssignableFrom(valueType) Then
+								p.Value.SetValue(result, v, Nothing)
 							End If
 						ElseIf p.Value.PropertyType.Name = "System.Object" Then
-							p.Value.SetValue(t1, v, Nothing)
+							p.Value.SetValue(result, v, Nothing)
 						End If
 					Catch ex As Exception
 					End Try
 				End If
 			Next
 
-			Return t1
+			Return result
 		End Function
 
 		''' <summary>
@@ -493,23 +493,23 @@ Namespace Powershell
 				Return ConvertTo(Of T)(DirectCast(sourceValue, Dictionary(Of String, Object)))
 			End If
 
-			Dim t1 As New T()
-			Dim tt As Type = sourceValue.GetType()
+			Dim result As New T()
+			Dim sourceType As Type = sourceValue.GetType()
 
 			Dim fields = GetType(T).GetFields(BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic).ToDictionary(Function(__) __.Name, StringComparer.OrdinalIgnoreCase)
-			Dim sourceFields = tt.GetFields(BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic).ToDictionary(Function(__) __.Name, StringComparer.OrdinalIgnoreCase)
+			Dim sourceFields = sourceType.GetFields(BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic).ToDictionary(Function(__) __.Name, StringComparer.OrdinalIgnoreCase)
 
 			For Each f As KeyValuePair(Of String, System.Reflection.FieldInfo) In fields
 				If sourceFields.ContainsKey(f.Key) Then
 					Try
 						If f.Value.FieldType.IsArray AndAlso sourceFields(f.Key).FieldType.IsArray Then
 							If f.Value.FieldType.GetElementType Is sourceFields(f.Key).FieldType.GetElementType Then
-								f.Value.SetValue(t1, sourceFields(f.Key).GetValue(sourceValue))
+								f.Value.SetValue(result, sourceFields(f.Key).GetValue(sourceValue))
 							ElseIf f.Value.FieldType.GetElementType.IsAssignableFrom(sourceFields(f.Key).FieldType.GetElementType) Then
-								f.Value.SetValue(t1, sourceFields(f.Key).GetValue(sourceValue))
+								f.Value.SetValue(result, sourceFields(f.Key).GetValue(sourceValue))
 							End If
 						ElseIf f.Value.FieldType.Name = "System.Object" Then
-							f.Value.SetValue(t1, sourceFields(f.Key).GetValue(sourceValue))
+							f.Value.SetValue(result, sourceFields(f.Key).GetValue(sourceValue))
 						End If
 					Catch ex As Exception
 					End Try
@@ -517,26 +517,26 @@ Namespace Powershell
 			Next
 
 			Dim props = GetType(T).GetProperties(BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic).ToDictionary(Function(__) __.Name, StringComparer.OrdinalIgnoreCase)
-			Dim sourceProps = tt.GetProperties(BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic).ToDictionary(Function(__) __.Name, StringComparer.OrdinalIgnoreCase)
+			Dim sourceProps = sourceType.GetProperties(BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic).ToDictionary(Function(__) __.Name, StringComparer.OrdinalIgnoreCase)
 
 			For Each p As KeyValuePair(Of String, System.Reflection.PropertyInfo) In props
 				If sourceProps.ContainsKey(p.Key) Then
 					Try
 						If p.Value.PropertyType.IsArray AndAlso sourceProps(p.Key).PropertyType.IsArray Then
 							If p.Value.PropertyType.GetElementType Is sourceProps(p.Key).PropertyType.GetElementType Then
-								p.Value.SetValue(t1, sourceProps(p.Key).GetValue(sourceValue, Nothing), Nothing)
+								p.Value.SetValue(result, sourceProps(p.Key).GetValue(sourceValue, Nothing), Nothing)
 							ElseIf p.Value.PropertyType.GetElementType.IsAssignableFrom(sourceProps(p.Key).PropertyType.GetElementType) Then
-								p.Value.SetValue(t1, sourceProps(p.Key).GetValue(sourceValue, Nothing), Nothing)
+								p.Value.SetValue(result, sourceProps(p.Key).GetValue(sourceValue, Nothing), Nothing)
 							End If
 						ElseIf p.Value.PropertyType.Name = "System.Object" Then
-							p.Value.SetValue(t1, sourceProps(p.Key).GetValue(sourceValue, Nothing), Nothing)
+							p.Value.SetValue(result, sourceProps(p.Key).GetValue(sourceValue, Nothing), Nothing)
 						End If
 					Catch ex As Exception
 					End Try
 				End If
 			Next
 
-			Return t1
+			Return result
 		End Function
 
 		Private Function DoMethodCall(ByVal m As Method) As [Return]
