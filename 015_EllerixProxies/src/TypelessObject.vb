@@ -261,7 +261,7 @@ Public Class TypelessObject
 
     Private Shared Function CreateComplexFromObject(obj As Object, objType As Type, propsToInclude As HashSet(Of String)) As ComplexType
         'Create an anonymous complex type
-        Dim ct2 As ComplexType
+        Dim result As ComplexType
 
         Dim interfaces As New HashSet(Of String)(objType.GetInterfaces.Select(Function(__) __.Name), StringComparer.OrdinalIgnoreCase)
         'See if this is one of the list types. 
@@ -275,15 +275,15 @@ Public Class TypelessObject
                     ' survive, as a ComplexList. Keys that share a string form overwrite each
                     ' other: 1 and "1" both become "1", and the later one wins.
                     If IsObjectCoreType(dictFace.GetGenericArguments()(0)) Then
-                        ct2 = New ComplexDictionary
-                        With DirectCast(ct2, ComplexDictionary)
+                        result = New ComplexDictionary
+                        With DirectCast(result, ComplexDictionary)
                             For Each kvp In obj
                                 ._dict(kvp.key.ToString) = CreateFromObject(kvp.value)
                             Next
                         End With
                     Else
-                        ct2 = New ComplexList
-                        With DirectCast(ct2, ComplexList)
+                        result = New ComplexList
+                        With DirectCast(result, ComplexList)
                             For Each kvp In obj.values
                                 ._values.Add(CreateFromObject(kvp))
                             Next
@@ -292,8 +292,8 @@ Public Class TypelessObject
                 Else
                     ' Non-generic dictionaries yield DictionaryEntry items, read here through late
                     ' binding.
-                    ct2 = New ComplexDictionary
-                    With DirectCast(ct2, ComplexDictionary)
+                    result = New ComplexDictionary
+                    With DirectCast(result, ComplexDictionary)
                         For Each item In obj
                             If IsObjectCoreType(item.key.GetType) Then
                                 ._dict(item.key.ToString) = CreateFromObject(item.value)
@@ -306,22 +306,22 @@ Public Class TypelessObject
                     End With
                 End If
             ElseIf interfaces.Contains("IList`1") OrElse interfaces.Contains("IList") Then
-                ct2 = New ComplexList
-                With DirectCast(ct2, ComplexList)
+                result = New ComplexList
+                With DirectCast(result, ComplexList)
                     For Each item In obj
                         ._values.Add(CreateFromObject(item))
                     Next
                 End With
             ElseIf interfaces.Contains("ICollection`1") OrElse interfaces.Contains("ICollection") Then
-                ct2 = New ComplexCollection
-                With DirectCast(ct2, ComplexCollection)
+                result = New ComplexCollection
+                With DirectCast(result, ComplexCollection)
                     For Each item In obj
                         ._values.Add(CreateFromObject(item))
                     Next
                 End With
             ElseIf interfaces.Contains("IEnumerable`1") OrElse interfaces.Contains("IEnumerable") Then
-                ct2 = New ComplexEnumerable
-                With DirectCast(ct2, ComplexEnumerable)
+                result = New ComplexEnumerable
+                With DirectCast(result, ComplexEnumerable)
                     For Each item In obj
                         ._values.Add(CreateFromObject(item))
                     Next
@@ -330,14 +330,14 @@ Public Class TypelessObject
 
             ' The collection's own public properties, such as Count, are stored in Properties
             ' beside its items, under the same filter.
-            SetPropertiesOnComplexType(obj, objType, ct2, propsToInclude)
+            SetPropertiesOnComplexType(obj, objType, result, propsToInclude)
         Else
             'Create a simple complex type
-            ct2 = New ComplexType
-            SetPropertiesOnComplexType(obj, objType, ct2, propsToInclude)
+            result = New ComplexType
+            SetPropertiesOnComplexType(obj, objType, result, propsToInclude)
         End If
 
-        Return ct2
+        Return result
     End Function
 
     Private Shared Sub SetPropertiesOnComplexType(obj As Object, ot As Type, complexType As ComplexType, hs As HashSet(Of String))
