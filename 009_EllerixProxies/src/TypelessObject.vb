@@ -370,12 +370,12 @@ Public Class TypelessObject
         End If
     End Function
 
-    Private Shared Sub SetPropertiesOnComplexType(ByVal obj As Object, ByVal ot As Type, ByVal complexType As ComplexType, ByVal hs As HashSet(Of String))
+    Private Shared Sub SetPropertiesOnComplexType(ByVal obj As Object, ByVal objType As Type, ByVal complexType As ComplexType, ByVal propsToInclude As HashSet(Of String))
         ' OriginalType is always the runtime type's full name, overwriting anything set earlier.
         complexType.OriginalType = obj.GetType().FullName
 
-        For Each p As PropertyInfo In ot.GetProperties(BindingFlags.Instance Or BindingFlags.Public).Where(Function(__) __.CanRead)
-            If hs.Count = 0 OrElse hs.Contains(p.Name) Then
+        For Each p As PropertyInfo In objType.GetProperties(BindingFlags.Instance Or BindingFlags.Public).Where(Function(__) __.CanRead)
+            If propsToInclude.Count = 0 OrElse propsToInclude.Contains(p.Name) Then
                 ' Indexed properties such as Item need arguments, so they are skipped. A getter
                 ' that throws ends the whole conversion with an exception.
                 If p.GetIndexParameters.Length = 0 Then
@@ -386,8 +386,8 @@ Public Class TypelessObject
 
         ' Fields are written after properties into a case-insensitive dictionary. A field whose
         ' name matches a property, ignoring case, replaces that property's value.
-        For Each fld As FieldInfo In ot.GetFields(BindingFlags.Instance Or BindingFlags.Public)
-            If hs.Count = 0 OrElse hs.Contains(fld.Name) Then
+        For Each fld As FieldInfo In objType.GetFields(BindingFlags.Instance Or BindingFlags.Public)
+            If propsToInclude.Count = 0 OrElse propsToInclude.Contains(fld.Name) Then
                 complexType.Properties(fld.Name) = CreateFromObject(fld.GetValue(obj), Nothing)
             End If
         Next

@@ -340,13 +340,13 @@ Public Class TypelessObject
         Return result
     End Function
 
-    Private Shared Sub SetPropertiesOnComplexType(obj As Object, ot As Type, complexType As ComplexType, hs As HashSet(Of String))
+    Private Shared Sub SetPropertiesOnComplexType(obj As Object, objType As Type, complexType As ComplexType, propsToInclude As HashSet(Of String))
         complexType.OriginalType = obj.GetType.FullName
 
         ' A getter that throws is not caught, so it ends the whole conversion.
-        For Each pi As PropertyInfo In ot.GetProperties(BindingFlags.Instance Or BindingFlags.Public).Where(Function(__) __.CanRead)
+        For Each pi As PropertyInfo In objType.GetProperties(BindingFlags.Instance Or BindingFlags.Public).Where(Function(__) __.CanRead)
 
-            If hs.Count <> 0 AndAlso hs.Contains(pi.Name) = False Then Continue For
+            If propsToInclude.Count <> 0 AndAlso propsToInclude.Contains(pi.Name) = False Then Continue For
             ' Indexers are skipped because GetValue with no index arguments cannot read them.
             If pi.GetIndexParameters.Length Then Continue For
 
@@ -354,8 +354,8 @@ Public Class TypelessObject
         Next
 
         Const flags = BindingFlags.Instance Or BindingFlags.Public
-        For Each fi As FieldInfo In ot.GetFields(flags)
-            If hs.Count <> 0 AndAlso hs.Contains(fi.Name) = False Then Continue For
+        For Each fi As FieldInfo In objType.GetFields(flags)
+            If propsToInclude.Count <> 0 AndAlso propsToInclude.Contains(fi.Name) = False Then Continue For
 
             ' Fields share the case-insensitive Properties table with properties. A field whose
             ' name matches an earlier property replaces it.
