@@ -290,8 +290,7 @@ Namespace Powershell
         Public Value As Object
 
         Public Shared Narrowing Operator CType(value As CmdletArg) As KeyValuePair(Of String, Object)
-            Dim result As New KeyValuePair(Of String, Object)(value.Name, value.Value)
-            Return result
+            Return New KeyValuePair(Of String, Object)(value.Name, value.Value)
         End Operator
 
         Public Shared Widening Operator CType(value As KeyValuePair(Of String, Object)) As CmdletArg
