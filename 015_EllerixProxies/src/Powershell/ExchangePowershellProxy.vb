@@ -143,8 +143,7 @@ Public Class ExchangePowershellProxy : Implements IDisposable
 
     Public ReadOnly Property SessionState() As String
         Get
-            Dim state = _ps.Runspace.RunspaceStateInfo.State
-            Return state.ToString()
+            Return _ps.Runspace.RunspaceStateInfo.State.ToString()
         End Get
     End Property
 
@@ -307,8 +306,7 @@ Public Class ExchangePowershellProxy : Implements IDisposable
                             _ps.AddParameter(arg.Key)
                         Else
                             If TypeOf arg.Value Is String AndAlso arg.Value.ToString().StartsWith("$") Then
-                                Dim varvalue = _ps.Runspace.SessionStateProxy.GetVariable(arg.Value.ToString().Substring(1))
-                                _ps.AddParameter(arg.Key, varvalue)
+                                _ps.AddParameter(arg.Key, _ps.Runspace.SessionStateProxy.GetVariable(arg.Value.ToString().Substring(1)))
                             Else
                                 _ps.AddParameter(arg.Key, arg.Value)
                             End If
@@ -719,8 +717,7 @@ Public Class ExchangePowershellProxy : Implements IDisposable
                 ' $sess exists only long enough to format the connection info for the trace, and
                 ' is cleared right after.
                 _ps.AddScript("$sess.Runspace.ConnectionInfo|fl|out-string -width 1024")
-                Dim sessInfo = _ps.Invoke()(0).ImmediateBaseObject
-                System.Diagnostics.Trace.TraceInformation("Powershell Runspace Details: " & sessInfo)
+                System.Diagnostics.Trace.TraceInformation("Powershell Runspace Details: " & _ps.Invoke()(0).ImmediateBaseObject)
 
                 _ps.Runspace.SessionStateProxy.SetVariable("sess", Nothing)
 
@@ -847,8 +844,7 @@ Public Class ExchangePowershellProxy : Implements IDisposable
             'Display Connection Info
             _ps.Runspace.SessionStateProxy.SetVariable("sess", _sess)
             _ps.AddScript("$sess.Runspace.ConnectionInfo|fl|out-string -width 1024")
-            Dim sessInfo = _ps.Invoke()(0).ImmediateBaseObject
-            System.Diagnostics.Trace.TraceInformation("Powershell Runspace Details: " & sessInfo)
+            System.Diagnostics.Trace.TraceInformation("Powershell Runspace Details: " & _ps.Invoke()(0).ImmediateBaseObject)
 
             _ps.Runspace.SessionStateProxy.SetVariable("sess", Nothing)
 
@@ -972,8 +968,7 @@ Public Class ExchangePowershellProxy : Implements IDisposable
             'Display Connection Info
             _ps.Runspace.SessionStateProxy.SetVariable("sess", _sess)
             _ps.AddScript("$sess.Runspace.ConnectionInfo|fl|out-string -width 1024")
-            Dim sessInfo = _ps.Invoke()(0).ImmediateBaseObject
-            System.Diagnostics.Trace.TraceInformation("Powershell Runspace Details: " & sessInfo)
+            System.Diagnostics.Trace.TraceInformation("Powershell Runspace Details: " & _ps.Invoke()(0).ImmediateBaseObject)
 
             _ps.Runspace.SessionStateProxy.SetVariable("sess", Nothing)
 
