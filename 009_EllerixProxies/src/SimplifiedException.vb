@@ -58,18 +58,18 @@ Public Class SimplifiedException
 
         ' This recurses down the whole InnerException chain before any of this exception's own
         ' details are copied.
-        Dim sex As New SimplifiedException(ex.Message, ex.InnerException)
+        Dim simplified As New SimplifiedException(ex.Message, ex.InnerException)
         ' REF: http://www.codeproject.com/KB/aspnet/AspNet2Exceptions.aspx
         ' Bypass the full-trust issue by prepending this as a custom exception.
-        GetType([Exception]).GetField("_stacktracestring", BindingFlags.IgnoreCase Or BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.FlattenHierarchy).SetValue(sex, "Original Exception of type '" + ex.[GetType]().FullName + "': " + ex.StackTrace)
+        GetType([Exception]).GetField("_stacktracestring", BindingFlags.IgnoreCase Or BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.FlattenHierarchy).SetValue(simplified, "Original Exception of type '" + ex.[GetType]().FullName + "': " + ex.StackTrace)
 
 
-        sex.Source = ex.Source()
+        simplified.Source = ex.Source()
 
         If ex.TargetSite IsNot Nothing Then
             ' TargetSite is Nothing for an exception that was never thrown. Only the method's text
             ' is kept, not the MethodBase.
-            sex.TargetSiteMethodName = ex.TargetSite.ToString()
+            simplified.TargetSiteMethodName = ex.TargetSite.ToString()
         End If
 
         ' Get Object Variables
@@ -77,7 +77,7 @@ Public Class SimplifiedException
             ' Field values are wrapped with TypelessObject.CreateFromObject, while property values
             ' further down are stored raw.
             If TypelessObject.IsTypePrimativeType(fi.FieldType) Then
-                sex.AdditionalProperties(fi.Name) = TypelessObject.CreateFromObject(fi.GetValue(ex))
+                simplified.AdditionalProperties(fi.Name) = TypelessObject.CreateFromObject(fi.GetValue(ex))
             End If
         Next
 
@@ -93,53 +93,53 @@ Public Class SimplifiedException
                 If TypelessObject.IsTypePrimativeType(pi.PropertyType) Then
                     ' Hashtable assignment replaces an existing key, so a property overwrites a
                     ' public field of the same name.
-                    sex.AdditionalProperties(pi.Name) = pi.GetValue(ex, Nothing)
+                    simplified.AdditionalProperties(pi.Name) = pi.GetValue(ex, Nothing)
                 End If
 
                 ' If the variable's value belongs to the error record
                 If pi.PropertyType Is GetType(System.Management.Automation.ErrorRecord) Then
                     Dim errRec As System.Management.Automation.ErrorRecord = pi.GetValue(ex, Nothing)
 
-                    sex.AdditionalProperties(pi.Name) = errRec.ToString()
+                    simplified.AdditionalProperties(pi.Name) = errRec.ToString()
 
                     If errRec.CategoryInfo IsNot Nothing Then
                         ' The keys are fixed dotted strings that do not include pi.Name, so a
                         ' second ErrorRecord property overwrites the first one's entries.
-                        sex.AdditionalProperties("ErrorRecord.CategoryInfo.Activity") = errRec.CategoryInfo.Activity
+                        simplified.AdditionalProperties("ErrorRecord.CategoryInfo.Activity") = errRec.CategoryInfo.Activity
                         ' The category enum is stored by name, for example "InvalidOperation".
-                        sex.AdditionalProperties("ErrorRecord.CategoryInfo.Category") = errRec.CategoryInfo.Category.ToString()
-                        sex.AdditionalProperties("ErrorRecord.CategoryInfo.Reason") = errRec.CategoryInfo.Reason
-                        sex.AdditionalProperties("ErrorRecord.CategoryInfo.TargetName") = errRec.CategoryInfo.TargetName
-                        sex.AdditionalProperties("ErrorRecord.CategoryInfo.TargetType") = errRec.CategoryInfo.TargetType
+                        simplified.AdditionalProperties("ErrorRecord.CategoryInfo.Category") = errRec.CategoryInfo.Category.ToString()
+                        simplified.AdditionalProperties("ErrorRecord.CategoryInfo.Reason") = errRec.CategoryInfo.Reason
+                        simplified.AdditionalProperties("ErrorRecord.CategoryInfo.TargetName") = errRec.CategoryInfo.TargetName
+                        simplified.AdditionalProperties("ErrorRecord.CategoryInfo.TargetType") = errRec.CategoryInfo.TargetType
                     End If
                     If errRec.ErrorDetails IsNot Nothing Then
-                        sex.AdditionalProperties("ErrorRecord.ErrorDetails.Message") = errRec.ErrorDetails.Message
-                        sex.AdditionalProperties("ErrorRecord.ErrorDetails.RecommendedAction") = errRec.ErrorDetails.RecommendedAction
+                        simplified.AdditionalProperties("ErrorRecord.ErrorDetails.Message") = errRec.ErrorDetails.Message
+                        simplified.AdditionalProperties("ErrorRecord.ErrorDetails.RecommendedAction") = errRec.ErrorDetails.RecommendedAction
                     End If
 
                     ' Prevent circular reference issue
                     If errRec.Exception IsNot Nothing Then
                         ' Only the exception's text is kept, so the table holds no exception
                         ' objects.
-                        sex.AdditionalProperties("ErrorRecord.Exception") = errRec.Exception.ToString()
+                        simplified.AdditionalProperties("ErrorRecord.Exception") = errRec.Exception.ToString()
                     End If
                     ' This key is written even when the parts above are Nothing.
-                    sex.AdditionalProperties("ErrorRecord.FullyQualifiedErrorId") = errRec.FullyQualifiedErrorId
+                    simplified.AdditionalProperties("ErrorRecord.FullyQualifiedErrorId") = errRec.FullyQualifiedErrorId
                     If errRec.InvocationInfo IsNot Nothing Then
-                        sex.AdditionalProperties("ErrorRecord.InvocationInfo") = errRec.InvocationInfo.ToString()
+                        simplified.AdditionalProperties("ErrorRecord.InvocationInfo") = errRec.InvocationInfo.ToString()
                         ' CommandOrigin is stored as its enum name. The other InvocationInfo
                         ' entries keep their raw values, such as Boolean and Int64.
-                        sex.AdditionalProperties("ErrorRecord.InvocationInfo.CommandOrigin") = errRec.InvocationInfo.CommandOrigin.ToString()
-                        sex.AdditionalProperties("ErrorRecord.InvocationInfo.ExpectingInput") = errRec.InvocationInfo.ExpectingInput
-                        sex.AdditionalProperties("ErrorRecord.InvocationInfo.HistoryId") = errRec.InvocationInfo.HistoryId
-                        sex.AdditionalProperties("ErrorRecord.InvocationInfo.InvocationName") = errRec.InvocationInfo.InvocationName
-                        sex.AdditionalProperties("ErrorRecord.InvocationInfo.Line") = errRec.InvocationInfo.Line
-                        sex.AdditionalProperties("ErrorRecord.InvocationInfo.OffsetInLine") = errRec.InvocationInfo.OffsetInLine
-                        sex.AdditionalProperties("ErrorRecord.InvocationInfo.PipelineLength") = errRec.InvocationInfo.PipelineLength
-                        sex.AdditionalProperties("ErrorRecord.InvocationInfo.PipelinePosition") = errRec.InvocationInfo.PipelinePosition
-                        sex.AdditionalProperties("ErrorRecord.InvocationInfo.PositionMessage") = errRec.InvocationInfo.PositionMessage
-                        sex.AdditionalProperties("ErrorRecord.InvocationInfo.ScriptLineNumber") = errRec.InvocationInfo.ScriptLineNumber
-                        sex.AdditionalProperties("ErrorRecord.InvocationInfo.ScriptName") = errRec.InvocationInfo.ScriptName
+                        simplified.AdditionalProperties("ErrorRecord.InvocationInfo.CommandOrigin") = errRec.InvocationInfo.CommandOrigin.ToString()
+                        simplified.AdditionalProperties("ErrorRecord.InvocationInfo.ExpectingInput") = errRec.InvocationInfo.ExpectingInput
+                        simplified.AdditionalProperties("ErrorRecord.InvocationInfo.HistoryId") = errRec.InvocationInfo.HistoryId
+                        simplified.AdditionalProperties("ErrorRecord.InvocationInfo.InvocationName") = errRec.InvocationInfo.InvocationName
+                        simplified.AdditionalProperties("ErrorRecord.InvocationInfo.Line") = errRec.InvocationInfo.Line
+                        simplified.AdditionalProperties("ErrorRecord.InvocationInfo.OffsetInLine") = errRec.InvocationInfo.OffsetInLine
+                        simplified.AdditionalProperties("ErrorRecord.InvocationInfo.PipelineLength") = errRec.InvocationInfo.PipelineLength
+                        simplified.AdditionalProperties("ErrorRecord.InvocationInfo.PipelinePosition") = errRec.InvocationInfo.PipelinePosition
+                        simplified.AdditionalProperties("ErrorRecord.InvocationInfo.PositionMessage") = errRec.InvocationInfo.PositionMessage
+                        simplified.AdditionalProperties("ErrorRecord.InvocationInfo.ScriptLineNumber") = errRec.InvocationInfo.ScriptLineNumber
+                        simplified.AdditionalProperties("ErrorRecord.InvocationInfo.ScriptName") = errRec.InvocationInfo.ScriptName
 
                     End If
                 End If
@@ -147,7 +147,7 @@ Public Class SimplifiedException
         Next
 
         ' The result holds no reference to ex, so later changes to ex are not reflected.
-        Return sex
+        Return simplified
     End Function
 
     ''' <summary>Retrieves or sets the hashtable used to store 'alternate' exception properties.  This replaces 'Data'</summary>

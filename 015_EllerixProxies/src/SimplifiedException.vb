@@ -84,7 +84,7 @@ Public Class SimplifiedException
     ''' inner-exception chain.
     ''' </summary>
     Public Shared Function CreateFromException(ByVal ex As Exception) As SimplifiedException
-        Dim p As SimplifiedException
+        Dim simplified As SimplifiedException
         Dim fi As FieldInfo
         Dim i As Integer
         Dim j As Integer
@@ -94,7 +94,7 @@ Public Class SimplifiedException
         End If
 
 
-        p = New SimplifiedException(ex.Message, ex.InnerException)
+        simplified = New SimplifiedException(ex.Message, ex.InnerException)
 
 
         ' StackTrace has no setter, so the private field behind it is written by reflection. The
@@ -102,13 +102,13 @@ Public Class SimplifiedException
         ' followed by the original trace.
         fi = GetType(Exception).GetField("_stacktracestring", BindingFlags.IgnoreCase Or BindingFlags.Instance Or BindingFlags.Public Or _
                                                         BindingFlags.NonPublic Or BindingFlags.FlattenHierarchy)
-        fi.SetValue(p, "Original Exception of type '" + ex.[GetType]().FullName + "': " + ex.StackTrace)
+        fi.SetValue(simplified, "Original Exception of type '" + ex.[GetType]().FullName + "': " + ex.StackTrace)
 
-        p.Source = ex.Source
+        simplified.Source = ex.Source
         ' Only the text of the target method is kept; TargetSite is also skipped among the
         ' properties below.
         If Not ex.TargetSite Is Nothing Then
-            p.TargetSiteMethodName = ex.TargetSite.ToString
+            simplified.TargetSiteMethodName = ex.TargetSite.ToString
         End If
 
 
@@ -119,7 +119,7 @@ Public Class SimplifiedException
         For i = 0 To exFields.Length - 1
             fi = exFields(i)
             If TypelessObject.IsTypePrimativeType(fi.FieldType) Then
-                p.AdditionalProperties(fi.Name) = TypelessObject.CreateFromObject(fi.GetValue(ex))
+                simplified.AdditionalProperties(fi.Name) = TypelessObject.CreateFromObject(fi.GetValue(ex))
             End If
         Next
 
@@ -130,7 +130,7 @@ Public Class SimplifiedException
             ' left out by name.
             If pi.CanRead AndAlso pi.GetIndexParameters().Length = 0 AndAlso pi.Name <> "Data" AndAlso pi.Name <> "TargetSite" Then
                 If TypelessObject.IsTypePrimativeType(pi.PropertyType) Then
-                    p.AdditionalProperties(pi.Name) = pi.GetValue(ex, Nothing)
+                    simplified.AdditionalProperties(pi.Name) = pi.GetValue(ex, Nothing)
                 End If
 
                 ' An ErrorRecord is kept as its text plus flattened entries. These keys always
@@ -138,43 +138,43 @@ Public Class SimplifiedException
                 ' property replaces the first one's entries.
                 If pi.PropertyType Is GetType(ErrorRecord) Then
                     'Special handling for error record...
-                    Dim rd As ErrorRecord
-                    rd = CType(pi.GetValue(ex, Nothing), ErrorRecord)
-                    p.AdditionalProperties(pi.Name) = rd.ToString
-                    If Not rd.CategoryInfo Is Nothing Then
-                        p.AdditionalProperties("ErrorRecord.CategoryInfo.Activity") = rd.CategoryInfo.Activity
+                    Dim errRec As ErrorRecord
+                    errRec = CType(pi.GetValue(ex, Nothing), ErrorRecord)
+                    simplified.AdditionalProperties(pi.Name) = errRec.ToString
+                    If Not errRec.CategoryInfo Is Nothing Then
+                        simplified.AdditionalProperties("ErrorRecord.CategoryInfo.Activity") = errRec.CategoryInfo.Activity
                         ' The category enum is stored as its name text.
-                        p.AdditionalProperties("ErrorRecord.CategoryInfo.Category") = rd.CategoryInfo.Category.ToString
-                        p.AdditionalProperties("ErrorRecord.CategoryInfo.Reason") = rd.CategoryInfo.Reason
-                        p.AdditionalProperties("ErrorRecord.CategoryInfo.TargetName") = rd.CategoryInfo.TargetName
-                        p.AdditionalProperties("ErrorRecord.CategoryInfo.TargetType") = rd.CategoryInfo.TargetType
+                        simplified.AdditionalProperties("ErrorRecord.CategoryInfo.Category") = errRec.CategoryInfo.Category.ToString
+                        simplified.AdditionalProperties("ErrorRecord.CategoryInfo.Reason") = errRec.CategoryInfo.Reason
+                        simplified.AdditionalProperties("ErrorRecord.CategoryInfo.TargetName") = errRec.CategoryInfo.TargetName
+                        simplified.AdditionalProperties("ErrorRecord.CategoryInfo.TargetType") = errRec.CategoryInfo.TargetType
                     End If
-                    If Not rd.ErrorDetails Is Nothing Then
-                        p.AdditionalProperties("ErrorRecord.ErrorDetails.Message") = rd.ErrorDetails.Message
-                        p.AdditionalProperties("ErrorRecord.ErrorDetails.RecommendedAction") = rd.ErrorDetails.RecommendedAction
+                    If Not errRec.ErrorDetails Is Nothing Then
+                        simplified.AdditionalProperties("ErrorRecord.ErrorDetails.Message") = errRec.ErrorDetails.Message
+                        simplified.AdditionalProperties("ErrorRecord.ErrorDetails.RecommendedAction") = errRec.ErrorDetails.RecommendedAction
                     End If
-                    If Not rd.Exception Is Nothing Then
-                        p.AdditionalProperties("ErrorRecord.Exception") = rd.Exception.ToString
+                    If Not errRec.Exception Is Nothing Then
+                        simplified.AdditionalProperties("ErrorRecord.Exception") = errRec.Exception.ToString
                     End If
-                    p.AdditionalProperties("ErrorRecord.FullyQualifiedErrorId") = rd.FullyQualifiedErrorId
-                    If Not rd.InvocationInfo Is Nothing Then
-                        p.AdditionalProperties("ErrorRecord.InvocationInfo") = rd.InvocationInfo.ToString
-                        p.AdditionalProperties("ErrorRecord.InvocationInfo.CommandOrigin") = rd.InvocationInfo.CommandOrigin.ToString
-                        p.AdditionalProperties("ErrorRecord.InvocationInfo.ExpectingInput") = rd.InvocationInfo.ExpectingInput
-                        p.AdditionalProperties("ErrorRecord.InvocationInfo.HistoryId") = rd.InvocationInfo.HistoryId
-                        p.AdditionalProperties("ErrorRecord.InvocationInfo.InvocationName") = rd.InvocationInfo.InvocationName
-                        p.AdditionalProperties("ErrorRecord.InvocationInfo.Line") = rd.InvocationInfo.Line
-                        p.AdditionalProperties("ErrorRecord.InvocationInfo.OffsetInLine") = rd.InvocationInfo.OffsetInLine
-                        p.AdditionalProperties("ErrorRecord.InvocationInfo.PipelineLength") = rd.InvocationInfo.PipelineLength
-                        p.AdditionalProperties("ErrorRecord.InvocationInfo.PipelinePosition") = rd.InvocationInfo.PipelinePosition
-                        p.AdditionalProperties("ErrorRecord.InvocationInfo.PositionMessage") = rd.InvocationInfo.PositionMessage
-                        p.AdditionalProperties("ErrorRecord.InvocationInfo.ScriptLineNumber") = rd.InvocationInfo.ScriptLineNumber
-                        p.AdditionalProperties("ErrorRecord.InvocationInfo.ScriptName") = rd.InvocationInfo.ScriptName
+                    simplified.AdditionalProperties("ErrorRecord.FullyQualifiedErrorId") = errRec.FullyQualifiedErrorId
+                    If Not errRec.InvocationInfo Is Nothing Then
+                        simplified.AdditionalProperties("ErrorRecord.InvocationInfo") = errRec.InvocationInfo.ToString
+                        simplified.AdditionalProperties("ErrorRecord.InvocationInfo.CommandOrigin") = errRec.InvocationInfo.CommandOrigin.ToString
+                        simplified.AdditionalProperties("ErrorRecord.InvocationInfo.ExpectingInput") = errRec.InvocationInfo.ExpectingInput
+                        simplified.AdditionalProperties("ErrorRecord.InvocationInfo.HistoryId") = errRec.InvocationInfo.HistoryId
+                        simplified.AdditionalProperties("ErrorRecord.InvocationInfo.InvocationName") = errRec.InvocationInfo.InvocationName
+                        simplified.AdditionalProperties("ErrorRecord.InvocationInfo.Line") = errRec.InvocationInfo.Line
+                        simplified.AdditionalProperties("ErrorRecord.InvocationInfo.OffsetInLine") = errRec.InvocationInfo.OffsetInLine
+                        simplified.AdditionalProperties("ErrorRecord.InvocationInfo.PipelineLength") = errRec.InvocationInfo.PipelineLength
+                        simplified.AdditionalProperties("ErrorRecord.InvocationInfo.PipelinePosition") = errRec.InvocationInfo.PipelinePosition
+                        simplified.AdditionalProperties("ErrorRecord.InvocationInfo.PositionMessage") = errRec.InvocationInfo.PositionMessage
+                        simplified.AdditionalProperties("ErrorRecord.InvocationInfo.ScriptLineNumber") = errRec.InvocationInfo.ScriptLineNumber
+                        simplified.AdditionalProperties("ErrorRecord.InvocationInfo.ScriptName") = errRec.InvocationInfo.ScriptName
                     End If
                 End If
             End If
         Next
-        Return p
+        Return simplified
     End Function
 
     Public Property AdditionalProperties() As Hashtable
