@@ -9,7 +9,7 @@ Public Class CoreType
     Public BaseType As Type
     Public Value As Object
 
-    'Fix for #13 - CoreType support for auto-marshall parsing.
+    'CoreType support for auto-marshall parsing.
     Friend Sub New()
 
     End Sub
