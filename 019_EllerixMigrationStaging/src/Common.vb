@@ -217,13 +217,13 @@ Public Class Common
 
     Private Shared _default As Dictionary(Of String, Object) = Nothing
 
-    Public Shared Function ObtainAppSetting(settingName As String, settingType As AppSettingType, Optional settingContainer As String = "Control", Optional UseHKML As Boolean = False, Optional RegistryLocation As String = "") As Object
+    Public Shared Function ObtainAppSetting(settingName As String, settingType As AppSettingType, Optional settingContainer As String = "Control", Optional UseHKLM As Boolean = False, Optional RegistryLocation As String = "") As Object
         Dim returnvalue As Object = Nothing
         Try
             ' Lookup order is the registry value, then the registered default, then the type
             ' fallback from ReturnDefault. If the key cannot be opened, GetValue on Nothing throws
             ' and the Catch supplies the registered default.
-            Using regkey As Microsoft.Win32.RegistryKey = Common.GetAppSettingContainerFromRegistry(settingContainer, UseHKML, RegistryLocation)
+            Using regkey As Microsoft.Win32.RegistryKey = Common.GetAppSettingContainerFromRegistry(settingContainer, UseHKLM, RegistryLocation)
                 returnvalue = regkey.GetValue(settingName, GetDefault(settingName))
                 If settingType = AppSettingType.COMPLEXTYPE And TypeOf (returnvalue) Is String Then
                     ' A single string stored for a complex setting is wrapped in a one-element
