@@ -202,6 +202,10 @@ Partial Public Class FZ
             bw.Write(e.Length)
 
             For Each value As Type In e
+                If value Is Nothing Then
+                    bw.Write("")
+                    Continue For
+                End If
 
                 Dim assemblyname As String = ""
 
