@@ -53,6 +53,16 @@ Public Class DirectoryLibTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' A setting persisted through the registry helpers is read back by ObtainAppSetting.
+    ''' </summary>
+    <Fact>
+    Public Sub SolutionSettingsReadBackAPersistedAppSetting()
+        SolutionSettings.Utility.PersistAppSetting("UnreachableCASTimeout", 15)
+        Assert.Equal(15, SolutionSettings.Utility.ObtainAppSetting("UnreachableCASTimeout", SolutionSettings.Utility.AppSettingType.NUMERICTYPE))
+        SolutionSettings.Utility.RemoveUISetting("UnreachableCASTimeout")
+    End Sub
+
     <Fact>
     Public Sub FindsCatalogsControllersAndTheExchangeTopology()
         Dim gc = Ellerix.CommonClasses.LDAP.ActiveDirectory.GetFirstGCInDomain("127.0.0.2", New NetworkCredential("Administrator", "Target#Pass1", "TARGET"), True)

@@ -651,7 +651,7 @@ Public Class SolutionSettings
 
 		Public Shared Function GetAppSettingContainerFromRegistry(Optional ByVal containerName As String = "Control", Optional ByVal UseHKLM As Boolean = False, Optional ByVal RegistryLocation As String = "") As RegistryKey
 			If RegistryLocation = String.Empty Then
-				Return GetRegistrySettingsKey(AppDomain.CurrentDomain.FriendlyName, Process.GetCurrentProcess.MainModule.FileVersionInfo.FileVersion, Process.GetCurrentProcess.MainModule.FileVersionInfo.CompanyName, containerName, UseHKLM, "")
+				Return GetRegistrySettingsKey(Process.GetCurrentProcess.MainModule.FileVersionInfo.ProductName, Process.GetCurrentProcess.MainModule.FileVersionInfo.FileVersion, Process.GetCurrentProcess.MainModule.FileVersionInfo.CompanyName, containerName, UseHKLM, "")
 			Else
 				Return GetRegistrySettingsKey(AppDomain.CurrentDomain.FriendlyName, Process.GetCurrentProcess.MainModule.FileVersionInfo.FileVersion, Process.GetCurrentProcess.MainModule.FileVersionInfo.CompanyName, containerName, UseHKLM, RegistryLocation)
 			End If
