@@ -264,6 +264,9 @@ Namespace System.DirectoryServices
             If propertyNames Is Nothing Then Throw New ArgumentNullException("propertyNames")
             Dim data = Snapshot(propertyNames)
             For Each requested In propertyNames
+                ' As in ADSI, a ranged slice ("member;range=0-999") is cached under the attribute's own name.
+                Dim semi = requested.IndexOf(";"c)
+                If semi > 0 Then data(requested.Substring(0, semi)) = data.Where(Function(kv) kv.Key.StartsWith(requested.Substring(0, semi) & ";range=", StringComparison.OrdinalIgnoreCase)).SelectMany(Function(kv) kv.Value).ToList()
                 If Not data.ContainsKey(requested) Then data(requested) = New List(Of Object)
             Next
             Properties.Fill(data, False, True)
