@@ -80,6 +80,29 @@ Public Class DirectoryLibTests
         Assert.Equal(4, database.MailboxCount)
     End Sub
 
+    ''' <summary>
+    ''' A mailbox database with more mailboxes than one ranged page holds lists each of them once.
+    ''' </summary>
+    <Fact>
+    Public Sub ListsEveryMailboxOfADatabaseBeyondOnePage()
+        Dim doc As New Xml.XmlDocument
+        doc.Load(_directory)
+        Dim alice = CType(doc.SelectSingleNode("//object[@sAMAccountName='aadams']"), Xml.XmlElement)
+        For i = 1 To 1000
+            Dim box = doc.CreateElement("object")
+            box.SetAttribute("dn", "CN=Box " & i & ",OU=Staff,DC=source,DC=example")
+            box.SetAttribute("class", "user")
+            box.SetAttribute("homeMDB", alice.GetAttribute("homeMDB"))
+            alice.ParentNode.AppendChild(box)
+        Next
+        doc.Save(_directory)
+
+        Dim source = Common.GetExchangeServersAndDatabases(Common.GetConfigContainer(Common.GetDirectoryEntry("127.0.0.1:389", "SOURCE\Administrator", "Source#Pass1", "/RootDSE"), ""))
+        Dim database = Assert.Single(source.MailboxDatabases)
+        Assert.Equal(1004, database.MailboxCount)
+        Assert.Equal(1004, database.Mailboxes.Select(Function(m) m.DN).Distinct(StringComparer.OrdinalIgnoreCase).Count())
+    End Sub
+
     <Fact>
     Public Sub MatchesASourceUserToItsTargetAccount()
         Dim source As New ADEnvironment With {.DomainController = New EllerixDomainController("127.0.0.1", "389", "Administrator", "SOURCE", "Source#Pass1", False)}

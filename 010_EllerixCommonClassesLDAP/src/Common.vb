@@ -2628,7 +2628,7 @@ Public Class Common
 
                         ' The attribute name is used with ranged retrieval, so GetProp asks for
                         ' that slice and strips ";range=..." before reading the cache.
-                        Dim mbxDnArray As String() = Common.GetStringArray(Me.Entry, "homeMDBBL;range=0-1000")
+                        Dim mbxDnArray As String() = Common.GetStringArray(Me.Entry, "homeMDBBL;range=0-999")
 
                         For Each mbxdn As String In mbxDnArray
                             Me._mailboxes.Add(New ExchangeMailbox(Me.Entry, mbxdn))
@@ -2638,7 +2638,7 @@ Public Class Common
                         ' 1000 values.
                         While mbxDnArray.Length = 1000
 
-                            mbxDnArray = Common.GetStringArray(Me.Entry, "homeMDBBL;range=" & mbxDnArray.Length.ToString() & "-" & (mbxDnArray.Length + 1000).ToString())
+                            mbxDnArray = Common.GetStringArray(Me.Entry, "homeMDBBL;range=" & Me._mailboxes.Count.ToString() & "-" & (Me._mailboxes.Count + 999).ToString())
 
                             For Each mbxdn As String In mbxDnArray
                                 Me._mailboxes.Add(New ExchangeMailbox(Me.Entry, mbxdn))
