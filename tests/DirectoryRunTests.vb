@@ -176,6 +176,15 @@ Public Class DirectoryRunTests
     End Sub
 
     <Fact>
+    Public Sub AnOffice365TargetRunGoesOnToTheSourceSearch()
+        Dim ca = NewAgreement("Office365", False, True)
+        Dim o = options.DeSerializeFromFile(Path.Combine(ca, "options.dat"))
+        o.IsOffice365BasedTarget = True
+        o.SerializeToFile(Path.Combine(ca, "options.dat"))
+        Assert.Contains("Searching for source users", RunEngine(ca))
+    End Sub
+
+    <Fact>
     Public Sub AWrongTargetPasswordEndsTheRunWithTheDirectorysError()
         Dim log = RunEngine(NewAgreement("BadPassword", False, False, "wrong"))
         Assert.Contains("The user name or password is incorrect.", log)

@@ -944,7 +944,7 @@ Module Module1
         End If
 
         'now we check to see if we have a match.
-        If IIf(CaOptions.LinkAttribute = iBase.LinkAttrib.Custom, CaOptions.CustomLinkAttribute, IIf(CaOptions.LinkAttribute = iBase.LinkAttrib.Custom, CaOptions.CustomLinkAttribute, [Enum].GetName(GetType(iBase.LinkAttrib), CaOptions.LinkAttribute))) <> PreviousUsedLinkAttribute Then
+        If CaOptions.IsOffice365BasedTarget = False AndAlso IIf(CaOptions.LinkAttribute = iBase.LinkAttrib.Custom, CaOptions.CustomLinkAttribute, IIf(CaOptions.LinkAttribute = iBase.LinkAttrib.Custom, CaOptions.CustomLinkAttribute, [Enum].GetName(GetType(iBase.LinkAttrib), CaOptions.LinkAttribute))) <> PreviousUsedLinkAttribute Then
             ' A mismatch stops the run before any source object is read.
             WriteConsole("The connection agreement link attribute '" & IIf(CaOptions.LinkAttribute = iBase.LinkAttrib.Custom, CaOptions.CustomLinkAttribute, IIf(CaOptions.LinkAttribute = iBase.LinkAttrib.Custom, CaOptions.CustomLinkAttribute, [Enum].GetName(GetType(iBase.LinkAttrib), CaOptions.LinkAttribute))) & "' is not the same as the previously used global link attribute '" & PreviousUsedLinkAttribute & "'. All agreements to this target Exchange forest must use the same link attribute. Please edit the agreement and use the global link attribute " & PreviousUsedLinkAttribute, True)
 
