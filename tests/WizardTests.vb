@@ -259,6 +259,38 @@ Public Class WizardTests
     End Sub
 
     <Fact>
+    Public Sub ModifyMode_SavesTheCustomLinkAttributeWhenPicked()
+        Dim folder As String = Path.Combine(Path.GetTempPath, "CA-" & Guid.NewGuid.ToString)
+        Directory.CreateDirectory(folder)
+        Try
+            Dim agreement As New options With {.AgreementDescription = "Custom link", .TargetLocation = "OU=Migrated,DC=target,DC=example",
+                .SourceCreds = New NetCredential With {.ServerName = "localhost", .Domain = "SOURCE", .Username = "Administrator", .Password = "Source#Pass1"},
+                .TargetCreds = New NetCredential With {.ServerName = "127.0.0.2", .Domain = "TARGET", .Username = "Administrator", .Password = "Target#Pass1"},
+                .LinkAttribute = iBase.LinkAttrib.extensionAttribute2, .CustomLinkAttribute = "employeeID"}
+            agreement.SourceFilter.SearchRootDN = "OU=Staff,DC=source,DC=example"
+            agreement.SerializeToFile(Path.Combine(folder, "options.dat"))
+            Logic.GetSchemaAttributes(agreement.SourceCreds, "user").SerializeToFile(Path.Combine(folder, "props.dat"))
+
+            Dim wiz As FrmWiz = OpenWizard(folder)
+            For tab As Integer = 1 To 3
+                ClickNext(wiz, tab)
+            Next
+            Answering(Sub() wiz.CmdTest.PerformClick())
+            ClickNext(wiz, 4)
+            wiz.cboLinkAttribute.SelectedIndex = 15
+            Assert.Equal("Custom", wiz.cboLinkAttribute.Text)
+            For tab As Integer = 5 To 7
+                ClickNext(wiz, tab)
+            Next
+            Finish(wiz, folder)
+
+            Assert.Equal(iBase.LinkAttrib.Custom, options.DeSerializeFromFile(Path.Combine(folder, "options.dat")).LinkAttribute)
+        Finally
+            Directory.Delete(folder, True)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub EmptyNameAndFailedCredentials_AreRefused()
         Dim wiz As FrmWiz = OpenWizard()
         ClickNext(wiz, 0)

@@ -591,8 +591,7 @@ Partial Public Class FrmWiz
 
                 Case 15
 
-                    ' Index 15 is the custom link attribute. The Tag mapping below has no case
-                    ' 15, so picking it leaves Tag at its previous value.
+                    ' Index 15 is the custom link attribute.
                     If _Options.LinkAttribute <> Migration.Staging.iBase.LinkAttrib.Custom Then AllowedToChange = True
 
 
@@ -670,6 +669,10 @@ Partial Public Class FrmWiz
             Case 14
 
                 cboLinkAttribute.Tag = [Migration].Staging.iBase.LinkAttrib.sn
+
+            Case 15
+
+                cboLinkAttribute.Tag = [Migration].Staging.iBase.LinkAttrib.Custom
 
         End Select
 
