@@ -163,6 +163,7 @@ Public Class DirectoryLibTests
     <InlineData("CN=Smith\, John,OU=Sales,DC=contoso,DC=com", "CN=Smith\, John,OU=Sales,DC=contoso,DC=com")>
     <InlineData("CN=""Smith, John"",OU=Sales;DC=x", "CN=Smith\, John,OU=Sales,DC=x")>
     <InlineData("cn=Jane+sn=Doe,dc=x", "cn=Jane+sn=Doe,dc=x")>
+    <InlineData("CN=""Jane""+SN=Doe,DC=x", "CN=Jane+SN=Doe,DC=x")>
     <InlineData("1.3.6.1.4.1.1466.0=#04024869,O=Test", "1.3.6.1.4.1.1466.0=#04024869,O=Test")>
     <InlineData("CN=Before\0DAfter,O=Test", "CN=Before\0DAfter,O=Test")>
     <InlineData("CN=Lu\C4\8Di\C4\87", "CN=Lučić")>

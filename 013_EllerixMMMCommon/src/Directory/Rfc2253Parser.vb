@@ -289,6 +289,7 @@ Namespace Directory
                             data.SetLength(0)
                             valueTypes.Add(RdnValueType.StringEncoded)
                         ElseIf input.Chars(index) = "+"c Then
+                            index += 1
                             values.Add(System.Text.Encoding.UTF8.GetString(data.ToArray()))
                             data.SetLength(0)
                             valueTypes.Add(RdnValueType.StringEncoded)
