@@ -351,4 +351,18 @@ Public Class ContactCleanupTests
         Assert.Equal({"gguest"}, Values("CN=Gina Guest" & Ou, "mailNickname"))
         wiz.Dispose()
     End Sub
+
+    ''' <summary>
+    ''' The container browser's child listing: a listing that fails part way (here a second one on
+    ''' the same helper, whose children are already held) reaches the caller instead of ending short.
+    ''' </summary>
+    <Fact>
+    Public Sub AChildListingThatFailsPartWayReachesTheCaller()
+        Dim helper As New AdClean.ADHelper
+        Dim auth As New AdClean.ADBrowserAuthPackage("127.0.0.2", 389, System.DirectoryServices.AuthenticationTypes.Secure, "TARGET\Administrator", "", "Target#Pass1")
+        Dim list = Sub() helper.GetChildEntries("LDAP://127.0.0.2/DC=target,DC=example", New ArrayList From {"organizationalUnit", "container", "domainDNS"}, auth, New ArrayList, AdClean.AdBrowser.AllowedObjectTypes.OnlyOUs)
+        list()
+        Assert.Contains(helper.Children.Values.Cast(Of AdClean.ADHelper.iObject), Function(c) c.ObjectName = "Contacts")
+        Assert.Throws(Of ArgumentException)(list)
+    End Sub
 End Class

@@ -44,7 +44,7 @@ Public Class ADHelper
     End Class
     ''' <summary>
     ''' Entries accumulate across calls and are never cleared here, so a second call on the same
-    ''' instance adds to the first listing.
+    ''' instance adds to the first listing, and one for a container already listed fails.
     ''' </summary>
     Private _htChildren As New Hashtable
     Dim entry As DirectoryEntry
@@ -160,6 +160,9 @@ Public Class ADHelper
                 Next
             End If
         Catch ex As Exception
+            If Not theseresults Is Nothing Then theseresults.Dispose()
+            If Not Me.entry Is Nothing Then entry.Close()
+            Throw
         End Try
 
         If Not theseresults Is Nothing Then theseresults.Dispose()
