@@ -174,10 +174,10 @@ Public Class ADHelper
                                 ' non-user children are always kept. mailNickName defaults to
                                 ' empty, so StartsWith is safe when the attribute is absent.
                                 If .ObjectClass = "user" And Not .mailNickName.StartsWith("MIG$") Then
-                                    ' Hashtable.Add throws on a path already present; the empty
-                                    ' Catch below then ends the listing, keeping only the children
-                                    ' added so far. The table is never cleared, so a second call
-                                    ' for the same container hits this.
+                                    ' Hashtable.Add throws on a path already present; the Catch
+                                    ' below then passes the error on to the caller. The table is
+                                    ' never cleared, so a second call for the same container hits
+                                    ' this.
                                     _htChildren.Add(sr.Path, obj)
                                 ElseIf .ObjectClass <> "user" Then
                                     _htChildren.Add(sr.Path, obj)
@@ -200,6 +200,14 @@ Public Class ADHelper
                 Next
             End If
         Catch ex As System.Exception
+            If Not (srcCollection Is Nothing) Then
+                srcCollection.Dispose()
+            End If
+            selector.Dispose()
+            If Not (entry Is Nothing) Then
+                entry.Close()
+            End If
+            Throw
         End Try
 
         Try
