@@ -621,13 +621,13 @@ Module modMain
                     SyncLock _sessionLocker
                         Dim username As String = CStr(m.MethodParameters("username"))
 
-                        If _msolPS.ContainsKey(m.CallerID) AndAlso _msolPS(m.CallerID).ContainsKey(username) Then
-                            ' This code ensures that the caller doesn't get a valid sessionID that doesn't exist in the server
-                            If Not _msolpsSessions(_msolPS(m.CallerID)(username).SessionID).ProcessExists() Then
-                                ' The caller probably crashed, and all msol sessions die when the caller dies
-                                _msolPS.Remove(m.CallerID)
-                            End If
+                        ' This code ensures that the caller doesn't get a valid sessionID that doesn't exist in the server
+                        If _msolPS.ContainsKey(m.CallerID) AndAlso _msolPS(m.CallerID).ContainsKey(username) AndAlso Not _msolpsSessions(_msolPS(m.CallerID)(username).SessionID).ProcessExists() Then
+                            ' The caller probably crashed, and all msol sessions die when the caller dies
+                            _msolPS.Remove(m.CallerID)
+                        End If
 
+                        If _msolPS.ContainsKey(m.CallerID) AndAlso _msolPS(m.CallerID).ContainsKey(username) Then
                             ret = New [Return](GetType(String), HttpStatusCode.OK, m.MethodID, _msolPS(m.CallerID)(username).SessionID, "Existing Office365 MSOL session found for user '" & username & "'.")
                         ElseIf (From cms In _msolPS Where cms.Value.ContainsKey(username) AndAlso cms.Value(username).ProcessExists()).Any() Then
                             Dim sess As MSOLProxyClient
