@@ -98,6 +98,8 @@ Public Class ProxyTests
 
             proxy.NewMailUser(Admin, AdminPassword, "Mia Mail", "Mia Mail", "mmail", "mia@partner.example", "mmail@source.example", "Mia#Pass1")
             Assert.Equal("SMTP:mia@partner.example", proxy.GetMailUser(Admin, AdminPassword, "mmail").Single().ExternalEmailAddress)
+            ' The new mail user signs in with its own password, not the administrator's.
+            Assert.Equal("Mia#Pass1", XDocument.Load(Environment.GetEnvironmentVariable("ELLERIX_DIRECTORY"))...<object>.Single(Function(o) o.@dn = "CN=Mia Mail,CN=Users,DC=source,DC=example").<a>.Single(Function(a) a.@n = "unicodePwd").Value)
             proxy.RemoveMailUser(Admin, AdminPassword, "mmail")
             Assert.Empty(proxy.GetMailUser(Admin, AdminPassword, GetALLMailUsers:=True))
         Finally
