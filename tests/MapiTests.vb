@@ -266,6 +266,7 @@ Public Class MapiTests
         db.TableDefs.Add(items.Name, items)
         db.SetupDB()
         db.SetupDB()
+        Dim secondWriter As Threading.Tasks.Task
         Using cn = db.GetCN(True), cmd = cn.CreateCommand
             cmd.CommandText = "select group_concat(name) from (select name from sqlite_master where name not like 'sqlite%' order by name)"
             Assert.Equal("IX_SyncItems_Target,SyncItems", cmd.ExecuteScalar)
@@ -275,7 +276,11 @@ Public Class MapiTests
             cmd.ExecuteNonQuery()
             cmd.Parameters("s").Value = "A2"
             Assert.Throws(Of Data.SQLite.SQLiteException)(Sub() cmd.ExecuteNonQuery())
+            ' A second writer waits until this connection is closed.
+            secondWriter = Threading.Tasks.Task.Run(Sub() db.GetCN(True).Dispose())
+            Assert.False(secondWriter.Wait(1000))
         End Using
+        Assert.True(secondWriter.Wait(10000))
     End Sub
     <Fact>
     Public Sub TokenFromMapiRCStartedByTokenCache()

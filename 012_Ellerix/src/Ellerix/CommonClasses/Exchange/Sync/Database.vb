@@ -72,11 +72,17 @@ Namespace Ellerix.CommonClasses.Exchange.Sync
                 End If
             Else
                 If LockForWrite Then
-                    ' The lock is held while the connection opens. It is released when the Using
-                    ' block exits on Return.
-                    Using New MutexThis(_dbPath)
-                        Return New SQLiteConnection(_dbPath).OpenAndReturn
-                    End Using
+                    ' The lock is held until the connection closes (Close or Dispose), on the
+                    ' thread that called GetCN; a connection that fails to open releases it at once.
+                    Dim writeLock As New MutexThis(_dbPath)
+                    Dim cn As New SQLiteConnection(_dbPath)
+                    AddHandler cn.StateChange, Sub(sender, e) If e.CurrentState = ConnectionState.Closed Then writeLock.Dispose()
+                    Try
+                        Return cn.OpenAndReturn
+                    Catch
+                        writeLock.Dispose()
+                        Throw
+                    End Try
                 Else
                     Return New SQLiteConnection(_dbPath).OpenAndReturn
                 End If
