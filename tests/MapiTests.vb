@@ -255,6 +255,29 @@ Public Class MapiTests
         Assert.False(RegProfs.Profile.Exists(name & " copy"))
     End Sub
     <Fact>
+    Public Sub ExchangeGlobalSectionNamedByTheServiceOnOutlook14()
+        Dim name = "Reg " & Guid.NewGuid.ToString("N")
+        Microsoft.Win32.Registry.CurrentUser.CreateSubKey(RegProfs.Profiles.ProfilesKeyPath & "\" & name).Close()
+        Dim profile As New RegProfs.Profile(name)
+        Dim service = profile.Services.AddNew()
+        service.PR_SERVICE_NAME = "MSEMS"
+        Dim globalID = Guid.NewGuid
+        profile.CreateSection(globalID)
+        service(&H3D150102UI).Value = RegProfs.Utility.GuidToRegBytes(globalID)
+        ' Outlook 2010 (version 14) as the installed Outlook.
+        Dim outlookExe = GetType(AutoDiscoverUtils).GetField("_outlookExe", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
+        Dim installed = outlookExe.GetValue(Nothing)
+        Dim outlook14 = Activator.CreateInstance(GetType(AutoDiscoverUtils.OutlookExecutable), True)
+        GetType(AutoDiscoverUtils.OutlookExecutable).GetField("Version").SetValue(outlook14, New Version(14, 0))
+        outlookExe.SetValue(Nothing, outlook14)
+        Try
+            Assert.Equal(globalID, service.ExchangeGlobalSection?.UID)
+        Finally
+            outlookExe.SetValue(Nothing, installed)
+            profile.Delete()
+        End Try
+    End Sub
+    <Fact>
     Public Sub SyncDatabaseIsSetUp()
         Directory.CreateDirectory(DataFolder)
         Dim db As New Sync.Database(Path.Combine(DataFolder, "sync.db"))

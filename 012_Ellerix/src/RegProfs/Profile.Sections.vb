@@ -417,11 +417,11 @@ Public Class ProfileExchangeGlobalSection : Inherits ProfileSection
         Else
 
             ' From version 14 on, if the service carries this entry, the section id is taken from
-            ' the service itself. Otherwise the fixed legacy global-section id is used, the same
-            ' one used below version 14.
+            ' the service itself (its bytes in the order section keys are named). Otherwise the
+            ' fixed legacy global-section id is used, the same one used below version 14.
             If service.Prop(1024786690UI).Exists Then
 
-                uid = service.Prop(0).Value
+                uid = service.Prop(1024786690UI)(True)
 
                 If (service.Profile.SectionExists(uid)) Then
                     Return New ProfileExchangeGlobalSection(service, uid, False)
