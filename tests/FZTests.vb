@@ -61,7 +61,7 @@ Public Class FZTests
 
     <Fact>
     Public Sub TypedArraysThawAloneAndInsideObjectArrays()
-        Dim arrays As Object() = {New Byte() {1, 2}, New SByte() {-1}, New Char() {"a"c, "b"c}, New Boolean() {True, False}, New String() {"a", "b", "a"},
+        Dim arrays As Object() = {New Byte() {1, 2}, New SByte() {-1}, New Char() {"a"c, "b"c}, New Boolean() {True, False}, New String() {"a", "b", "a"}, New String() {"c", Nothing, "c"},
                                   New Short() {1}, New Integer() {1, 2}, New Long() {3}, New UShort() {4}, New UInteger() {5}, New ULong() {6}, New Single() {1.5F},
                                   New Double() {2.5}, New Decimal() {1.1D}, New Date() {#3/4/2005#}, New Guid() {Guid.NewGuid}, New Type() {GetType(String), GetType(Node)}, New Type() {Nothing, GetType(Node)},
                                   New Spot() {New Spot With {.X = 1, .Label = "a"}}, New Object() {CByte(1), CByte(2)}, New Object() {"in", 2, Nothing}}

@@ -667,6 +667,10 @@ Partial Public Class FZ
             bw.Write(e.Length)
 
             For Each value As String In e
+                If value Is Nothing Then
+                    bw.Write(CUShort(GetMarker(Markers.ObjectIsEmpty)))
+                    Continue For
+                End If
                 Dim sidx As Integer = GetStrIndex(value, sref)
                 If sidx = -1 Then
                     sref.Add(value)

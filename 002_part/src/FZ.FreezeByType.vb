@@ -218,6 +218,10 @@ Partial Public Class FZ
             bw.Write(CType(GetMarker(Markers.ObjectIsStringArray), UInt16))
             bw.Write(obj.Length)
             For Each val As String In obj
+                If val Is Nothing Then
+                    bw.Write(CType(GetMarker(Markers.ObjectIsEmpty), UInt16))
+                    Continue For
+                End If
                 Dim strIdx As Integer = GetStrIndex(val, sref)
                 If (strIdx = -1) Then
                     ' this string is new
