@@ -385,6 +385,7 @@ Partial Public Class FZ
         If (idx <> -1) Then
             bw.Write(CType(GetMarker(Markers.ObjectIsLinkedRef), UInt16))
             bw.Write(idx)
+            bw.Write(CType(GetMarker(Markers.ObjectEnd), UInt16))
             Return CType((bw.BaseStream.Position - startPos),Integer)
         End If
         Dim s As String = ""
