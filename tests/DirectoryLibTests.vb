@@ -103,6 +103,27 @@ Public Class DirectoryLibTests
         Assert.Equal(1004, database.Mailboxes.Select(Function(m) m.DN).Distinct(StringComparer.OrdinalIgnoreCase).Count())
     End Sub
 
+    ''' <summary>
+    ''' A mailbox database without the offline flag is listed as online, and the database after it is
+    ''' listed too.
+    ''' </summary>
+    <Fact>
+    Public Sub ListsADatabaseThatHasNoOfflineFlag()
+        Dim doc As New Xml.XmlDocument
+        doc.Load(_directory)
+        Dim first = CType(doc.SelectSingleNode("//object[starts-with(@dn, 'CN=SourceDB01,')]"), Xml.XmlElement)
+        Dim second = CType(first.CloneNode(True), Xml.XmlElement)
+        second.SetAttribute("dn", first.GetAttribute("dn").Replace("CN=SourceDB01,", "CN=SourceDB02,"))
+        second.SetAttribute("msExchEDBOffline", "TRUE")
+        first.RemoveAttribute("msExchEDBOffline")
+        first.ParentNode.InsertAfter(second, first)
+        doc.Save(_directory)
+
+        Dim server As New EllerixADHelperClass.EllerixADHelper.EXStorageGroup With {.StorageGroupDN = "CN=SRCEX1,CN=Servers,CN=Exchange Administrative Group (FYDIBOHF23SPDLT),CN=Administrative Groups,CN=Source Org,CN=Microsoft Exchange,CN=Services,CN=Configuration,DC=source,DC=example"}
+        Dim stores = EllerixADHelperClass.EllerixADHelper.GetExchangeStores(server, "127.0.0.1", 389, "SOURCE", "Administrator", "Source#Pass1", True)
+        Assert.Equal({"SourceDB01 False", "SourceDB02 True"}, stores.Cast(Of EllerixADHelperClass.EllerixADHelper.EXStore).Select(Function(s) s.Name & " " & s.DatabaseOffline))
+    End Sub
+
     <Fact>
     Public Sub MatchesASourceUserToItsTargetAccount()
         Dim source As New ADEnvironment With {.DomainController = New EllerixDomainController("127.0.0.1", "389", "Administrator", "SOURCE", "Source#Pass1", False)}

@@ -349,8 +349,8 @@ Partial Public Class EllerixADHelperClass
                                 exst.DistinguishedName = sr.Properties("distinguishedName").Item(0).ToString
                                 exst.LegacyExchangeDN = sr.Properties("legacyExchangeDN").Item(0).ToString
                                 exst.Name = sr.Properties("name").Item(0).ToString
-                                ' Stored as the text "True" or "False".
-                                exst.DatabaseOffline = CStr(CBool(sr.Properties("msExchEDBOffline").Item(0)))
+                                ' Stored as the text "True" or "False"; a database without the flag is "False".
+                                exst.DatabaseOffline = CStr(GetSRBooleanProp(sr, "msExchEDBOffline"))
                                 exst.Installed = sr.Properties("whenCreated").Item(0).ToString
                                 exst.IssueWarningLimitKB = GetSRInt32Prop(sr, "mDBStorageQuota", False)
                                 exst.ProhibitSendAndReceiveLimitKB = GetSRInt32Prop(sr, "mDBOverHardQuotaLimit", False)
