@@ -124,6 +124,30 @@ Public Class DirectoryLibTests
         Assert.Equal({"SourceDB01 False", "SourceDB02 True"}, stores.Cast(Of EllerixADHelperClass.EllerixADHelper.EXStore).Select(Function(s) s.Name & " " & s.DatabaseOffline))
     End Sub
 
+    ''' <summary>
+    ''' An organization read through a domain controller without extended information is stored in
+    ''' AD LDS (here an application partition added to the source forest) under the controller's name.
+    ''' </summary>
+    <Fact>
+    Public Sub StoresAnOrganizationReadWithoutDomainInformation()
+        Dim doc As New Xml.XmlDocument
+        doc.Load(_directory)
+        Dim partition = doc.CreateDocumentFragment()
+        partition.InnerXml = "<object dn='CN=Ellerix,CN=Partitions,CN=Configuration,DC=source,DC=example' class='crossRef' nCName='DC=Ellerix,DC=Application'/>" &
+            "<object dn='DC=Ellerix,DC=Application' class='container'/><object dn='CN=Exchange Organizations,DC=Ellerix,DC=Application' class='container'/>"
+        doc.SelectSingleNode("//forest[@default='true']").AppendChild(partition)
+        doc.Save(_directory)
+
+        Dim lds As New EllerixADHelperClass.EllerixADHelper.ADLds.ADLDSInfo With {.ServerName = "127.0.0.1", .Port = 389, .Domain = "SOURCE", .UserName = "Administrator", .Password = "Source#Pass1"}
+        Dim org As New EllerixADHelperClass.EllerixADHelper.EXOrgInfo With {.Name = "Target Org", .OrgGUID = Guid.NewGuid().ToString(), .ExchangeVersionString = "Version 15.1 (Build 1713.5)", .ExchangeVersionCode = "15"}
+        Dim controller As New EllerixDomainController("127.0.0.2", "389", "Administrator", "TARGET", "Target#Pass1", False)
+        Dim orgDn As String = Nothing, adDn As String = Nothing
+        Using helper As New EllerixADHelperClass.EllerixADHelper.ADLds
+            helper.UpdateExchangeOrgObject(lds, org, controller, orgDn, adDn)
+        End Using
+        Assert.Equal("CN=tgtdc1.target.example,CN=" & org.OrgGUID & ",CN=Exchange Organizations,DC=Ellerix,DC=Application", adDn)
+    End Sub
+
     <Fact>
     Public Sub MatchesASourceUserToItsTargetAccount()
         Dim source As New ADEnvironment With {.DomainController = New EllerixDomainController("127.0.0.1", "389", "Administrator", "SOURCE", "Source#Pass1", False)}

@@ -342,8 +342,8 @@ Partial Public Class EllerixADHelperClass
                 Dim ADLDS_AD As DirectoryEntry = Nothing
                 Dim objADContainerName As String = String.Empty
 
-                'Determine the name of the AD environment, if 5.5 then use the DC hostname as the name of the object in AD, else use the AD name in the dc.info object
-                If ExOrg.ExchangeVersionString.Contains("5.5") Then
+                'Determine the name of the AD environment, if 5.5 or there is no dc.info object then use the DC hostname as the name of the object in AD, else use the AD name in the dc.info object
+                If ExOrg.ExchangeVersionString.Contains("5.5") OrElse DC.DcInfo Is Nothing Then
                     objADContainerName = DC.DomainControllerFQDN
                 Else
                     objADContainerName = DC.DcInfo.DCMemberofDomain
