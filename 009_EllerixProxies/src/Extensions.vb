@@ -142,8 +142,11 @@ Public Module Extensions
                         Dim res = New List(Of Integer)
                         For Each v In CType(kv.Value, ComplexEnumerable)
 
-                            ' Every element must be a CoreType, or the cast throws.
-                            If TypeOf (CType(v, CoreType).Value) Is Integer Then
+                            ' EnumType items go in by value. Every other element must be a
+                            ' CoreType, or the cast throws.
+                            If TypeOf (v) Is EnumType Then
+                                res.Add(CInt(CType(v, EnumType).EnumValue))
+                            ElseIf TypeOf (CType(v, CoreType).Value) Is Integer Then
                                 res.Add(CType(v, CoreType).Value)
                             ElseIf TypeOf (CType(v, CoreType).Value) Is String AndAlso IsNumeric(CType(v, CoreType).Value) Then
                                 ' CDbl parses with the current culture, like IsNumeric, and returns a
