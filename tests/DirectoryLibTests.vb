@@ -105,7 +105,7 @@ Public Class DirectoryLibTests
 
     ''' <summary>
     ''' A mailbox database without the offline flag is listed as online, and the database after it is
-    ''' listed too.
+    ''' listed too, by 013's helper and by 019's two lookups.
     ''' </summary>
     <Fact>
     Public Sub ListsADatabaseThatHasNoOfflineFlag()
@@ -122,6 +122,9 @@ Public Class DirectoryLibTests
         Dim server As New EllerixADHelperClass.EllerixADHelper.EXStorageGroup With {.StorageGroupDN = "CN=SRCEX1,CN=Servers,CN=Exchange Administrative Group (FYDIBOHF23SPDLT),CN=Administrative Groups,CN=Source Org,CN=Microsoft Exchange,CN=Services,CN=Configuration,DC=source,DC=example"}
         Dim stores = EllerixADHelperClass.EllerixADHelper.GetExchangeStores(server, "127.0.0.1", 389, "SOURCE", "Administrator", "Source#Pass1", True)
         Assert.Equal({"SourceDB01 False", "SourceDB02 True"}, stores.Cast(Of EllerixADHelperClass.EllerixADHelper.EXStore).Select(Function(s) s.Name & " " & s.DatabaseOffline))
+        Dim group As New Ellerix.Migration.Staging.EXStorageGroup With {.StorageGroupDN = server.StorageGroupDN}
+        Assert.Equal({"SourceDB01 False", "SourceDB02 True"}, Ellerix.Migration.Staging.Logic.GetExchangeStores(group, "127.0.0.1", 389, "SOURCE", "Administrator", "Source#Pass1", True).Select(Function(s) s.Name & " " & s.DatabaseOffline))
+        Assert.Equal({"SourceDB01 False", "SourceDB02 True"}, Ellerix.Migration.Staging.Logic.GetExchangeStoresFromBrowser(group, "127.0.0.1", 389, "SOURCE", "Administrator", "Source#Pass1", True).Cast(Of Ellerix.Migration.Staging.EXStore).Select(Function(s) s.Name & " " & s.DatabaseOffline))
     End Sub
 
     ''' <summary>

@@ -358,9 +358,8 @@ Partial Public Class Logic
                         exStoreEntry.DistinguishedName = sRes.Properties(My.Resources.Strings.DistinguishedName)(0).ToString
                         exStoreEntry.LegacyExchangeDN = sRes.Properties(My.Resources.Strings.LegacyExchangeDN)(0).ToString
                         exStoreEntry.Name = sRes.Properties("name")(0).ToString
-                        ' CBool throws if msExchEDBOffline is missing, with the same effect on the
-                        ' scan.
-                        exStoreEntry.DatabaseOffline = CBool(sRes.Properties("msExchEDBOffline")(0))
+                        ' A database without msExchEDBOffline is online.
+                        exStoreEntry.DatabaseOffline = LDAP.Common.GetSRBooleanProp(sRes, "msExchEDBOffline", False)
                         exStoreEntry.Installed = sRes.Properties("whenCreated")(0).ToString
 
                         exStore.Add(exStoreEntry)
@@ -456,7 +455,7 @@ Partial Public Class Logic
                                 exStoreEntry.DistinguishedName = dirSearchResult.Properties("distinguishedName")(0).ToString
                                 exStoreEntry.LegacyExchangeDN = dirSearchResult.Properties("legacyExchangeDN")(0).ToString
                                 exStoreEntry.Name = dirSearchResult.Properties("name")(0).ToString
-                                exStoreEntry.DatabaseOffline = CBool(dirSearchResult.Properties("msExchEDBOffline")(0))
+                                exStoreEntry.DatabaseOffline = LDAP.Common.GetSRBooleanProp(dirSearchResult, "msExchEDBOffline", False)
                                 exStoreEntry.Installed = dirSearchResult.Properties("whenCreated")(0).ToString
                                 ' Quota values are kept in KB. warning = mDBStorageQuota, prohibit
                                 ' send = mDBOverQuotaLimit, prohibit send and receive =
