@@ -238,9 +238,13 @@ Public Module Extensions
 
                         For Each n In DirectCast(prop.Value, Proxies.ComplexEnumerable)
 
-                            ' Every element must be a CoreType here, because this DirectCast
-                            ' throws InvalidCastException on any other proxy.
-                            If TypeOf DirectCast(n, Proxies.CoreType).Value Is Integer Then
+                            ' EnumType items go in by value. Every other element must be a CoreType
+                            ' here, because this DirectCast throws InvalidCastException on any other proxy.
+                            If TypeOf n Is Proxies.EnumType Then
+
+                                l.Add(CType(DirectCast(n, Proxies.EnumType).EnumValue, Integer))
+
+                            ElseIf TypeOf DirectCast(n, Proxies.CoreType).Value Is Integer Then
 
                                 l.Add(DirectCast(n, Proxies.CoreType).Value)
 
