@@ -163,6 +163,15 @@ Public Class DirectoryRunTests
         o.SerializeToFile(Path.Combine(ca, "options.dat"))
         RunEngine(ca)
         Assert.Contains("aadams CN=Alice Adams,OU=Staff,DC=source,DC=example SMTP:alice.adams@source.example|smtp:aadams@source.example", File.ReadAllLines(seen))
+        ' Without ScriptParameters.xml the arguments go to the script as they were given.
+        Dim list = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ScriptParameters.xml")
+        File.Move(list, list & ".off")
+        Try
+            RunEngine(ca)
+        Finally
+            File.Move(list & ".off", list)
+        End Try
+        Assert.Contains("%SourceSamAccountName% %SourceDN% %SourceProxyAddresses%", File.ReadAllLines(seen))
     End Sub
 
     <Fact>

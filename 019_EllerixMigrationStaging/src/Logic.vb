@@ -175,7 +175,7 @@ Partial Public Class Logic
         End If
       Next
     Catch ex As Exception
-      Return String.Empty
+      Return newpath
     End Try
     Return newpath
   End Function
