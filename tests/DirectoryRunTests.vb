@@ -175,6 +175,18 @@ Public Class DirectoryRunTests
     End Sub
 
     <Fact>
+    Public Sub ACustomLinkAttributeGetsTheSourceGuidWhenATargetIsChecked()
+        Dim o As New options With {.TargetObjectType = iBase.ObjectType.MailboxEnabledUser, .LinkAttribute = iBase.LinkAttrib.Custom, .CustomLinkAttribute = "extensionAttribute10"}
+        Dim linked = Function() ObjectsUnder("CN=Users,DC=target,DC=example")("CN=Tara Tanner,CN=Users,DC=target,DC=example")("extensionAttribute10").SingleOrDefault()
+        Using source As New DirectoryServices.DirectoryEntry("LDAP://127.0.0.1/CN=Alice Adams,OU=Staff,DC=source,DC=example", "SOURCE\Administrator", "Source#Pass1"),
+              target As New DirectoryServices.DirectoryEntry("LDAP://127.0.0.2/CN=Tara Tanner,CN=Users,DC=target,DC=example", "TARGET\Administrator", "Target#Pass1")
+            Dim isNew, cleared As Boolean
+            Logic.DoCheckObjectRequiredProps(isNew, cleared, o, target, o.LinkAttribute, source.Guid.ToString)
+            Assert.Equal(source.Guid.ToString, linked())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub MailboxEnablingAUserWhoAlreadyHasAMailboxOnTheDatabaseReturnsThatMailbox()
         Dim target As New NetCredential With {.ServerName = "127.0.0.2", .LdapPort = 389, .Domain = "TARGET", .Username = "Administrator", .Password = "Target#Pass1"}
         Dim exchange As New Exchange2010.Exchange2010Administration("http://tgtex1.target.example/PowerShell/?serializationLevel=Full", target)

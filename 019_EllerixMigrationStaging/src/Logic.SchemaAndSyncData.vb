@@ -387,7 +387,7 @@ Partial Public Class Logic
 
         ' The source GUID is written to the link attribute for every object type, whether or
         ' not a reset occurred.
-        LDAP.Common.SetProp(TargetDirObject, System.Enum.GetName(GetType(iBase.LinkAttrib), LinkAttribute), SourceGuid, True)
+        LDAP.Common.SetProp(TargetDirObject, CStr(IIf(LinkAttribute = iBase.LinkAttrib.Custom, options.CustomLinkAttribute, System.Enum.GetName(GetType(iBase.LinkAttrib), LinkAttribute))), SourceGuid, True)
 
     End Function
 
