@@ -181,7 +181,7 @@ Public Class DirectoryRunTests
         Using source As New DirectoryServices.DirectoryEntry("LDAP://127.0.0.1/CN=Alice Adams,OU=Staff,DC=source,DC=example", "SOURCE\Administrator", "Source#Pass1"),
               target As New DirectoryServices.DirectoryEntry("LDAP://127.0.0.2/CN=Tara Tanner,CN=Users,DC=target,DC=example", "TARGET\Administrator", "Target#Pass1")
             Dim isNew, cleared As Boolean
-            Logic.DoCheckObjectRequiredProps(isNew, cleared, o, target, o.LinkAttribute, source.Guid.ToString)
+            Assert.NotNull(Logic.DoCheckObjectRequiredProps(isNew, cleared, o, target, o.LinkAttribute, source.Guid.ToString))
             Assert.Equal(source.Guid.ToString, linked())
         End Using
     End Sub

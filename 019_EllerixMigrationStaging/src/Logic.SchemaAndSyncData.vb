@@ -389,6 +389,8 @@ Partial Public Class Logic
         ' not a reset occurred.
         LDAP.Common.SetProp(TargetDirObject, CStr(IIf(LinkAttribute = iBase.LinkAttrib.Custom, options.CustomLinkAttribute, System.Enum.GetName(GetType(iBase.LinkAttrib), LinkAttribute))), SourceGuid, True)
 
+        Return New iBase.Status(iBase.ErrStatus.None, "", "")
+
     End Function
 
     Public Shared Sub DoAddx500FromTargetToSource(ObjectWasCleared As Boolean, PowerShellReturnObject As System.Object, _Options As options, _TargetDirObject As DirectoryEntry, _BaseDirObject As DirectoryEntry, _UseLinkAttribute As Boolean, _LinkAttribute As iBase.LinkAttrib)
