@@ -175,13 +175,17 @@ Public Class DirectoryRunTests
     End Sub
 
     <Fact>
-    Public Sub ACustomLinkAttributeGetsTheSourceGuidWhenATargetIsChecked()
-        Dim o As New options With {.TargetObjectType = iBase.ObjectType.MailboxEnabledUser, .LinkAttribute = iBase.LinkAttrib.Custom, .CustomLinkAttribute = "extensionAttribute10"}
+    Public Sub ACustomLinkAttributeGetsTheSourceGuidWhenATargetIsCheckedAndWhenItIsRelinked()
+        Dim o As New options With {.TargetObjectType = iBase.ObjectType.MailboxEnabledUser, .LinkAttribute = iBase.LinkAttrib.Custom, .CustomLinkAttribute = "extensionAttribute10", .UpdateSourceWithX500 = True}
         Dim linked = Function() ObjectsUnder("CN=Users,DC=target,DC=example")("CN=Tara Tanner,CN=Users,DC=target,DC=example")("extensionAttribute10").SingleOrDefault()
         Using source As New DirectoryServices.DirectoryEntry("LDAP://127.0.0.1/CN=Alice Adams,OU=Staff,DC=source,DC=example", "SOURCE\Administrator", "Source#Pass1"),
               target As New DirectoryServices.DirectoryEntry("LDAP://127.0.0.2/CN=Tara Tanner,CN=Users,DC=target,DC=example", "TARGET\Administrator", "Target#Pass1")
             Dim isNew, cleared As Boolean
             Assert.NotNull(Logic.DoCheckObjectRequiredProps(isNew, cleared, o, target, o.LinkAttribute, source.Guid.ToString))
+            Assert.Equal(source.Guid.ToString, linked())
+            target.Properties("extensionAttribute10").Clear()
+            target.CommitChanges()
+            Logic.DoAddx500FromTargetToSource(True, Nothing, o, target, source, True, o.LinkAttribute)
             Assert.Equal(source.Guid.ToString, linked())
         End Using
     End Sub

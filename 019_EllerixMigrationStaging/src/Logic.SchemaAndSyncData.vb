@@ -512,7 +512,7 @@ Partial Public Class Logic
 
                 If _UseLinkAttribute Then
 
-                    _TargetDirObject.Properties(System.Enum.GetName(GetType(iBase.LinkAttrib), _LinkAttribute)).Value = _BaseDirObject.Guid.ToString
+                    _TargetDirObject.Properties(CStr(IIf(_LinkAttribute = iBase.LinkAttrib.Custom, _Options.CustomLinkAttribute, System.Enum.GetName(GetType(iBase.LinkAttrib), _LinkAttribute)))).Value = _BaseDirObject.Guid.ToString
 
                 End If
 
