@@ -191,6 +191,33 @@ Public Class DirectoryRunTests
     End Sub
 
     <Fact>
+    Public Sub AGroupFoundByItsAddressIsLinkedThroughTheCustomLinkAttribute()
+        ' The found group is bound without a server, as from a machine of the target forest.
+        Dim doc = XDocument.Load(_directoryFile)
+        For Each forest In doc.Root.Elements("forest")
+            forest.SetAttributeValue("default", If(forest.Attribute("default") Is Nothing, "true", Nothing))
+        Next
+        doc.Save(_directoryFile)
+        Dim ca = NewAgreement("Groups", True, False)
+        Dim o = options.DeSerializeFromFile(Path.Combine(ca, "options.dat"))
+        o.LinkAttribute = iBase.LinkAttrib.Custom
+        o.CustomLinkAttribute = "extensionAttribute10"
+        o.FailObjectifTargetExists = False
+        o.TreatMatchingObjectsAsMatch = True
+        o.SerializeToFile(Path.Combine(ca, "options.dat"))
+        RunEngine(ca)
+        Using team As New DirectoryServices.DirectoryEntry("LDAP://127.0.0.2/CN=Sales Team,OU=Migrated,DC=target,DC=example", "TARGET\Administrator", "Target#Pass1")
+            Dim linked = team.Properties("extensionAttribute10").Value
+            team.Properties("extensionAttribute10").Clear()
+            team.CommitChanges()
+            RunEngine(ca)
+            Dim found = ObjectsUnder("OU=Migrated,DC=target,DC=example")("CN=Sales Team,OU=Migrated,DC=target,DC=example")
+            Assert.Equal(linked, found("extensionAttribute10").SingleOrDefault())
+            Assert.Empty(found("Custom"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub MailboxEnablingAUserWhoAlreadyHasAMailboxOnTheDatabaseReturnsThatMailbox()
         Dim target As New NetCredential With {.ServerName = "127.0.0.2", .LdapPort = 389, .Domain = "TARGET", .Username = "Administrator", .Password = "Target#Pass1"}
         Dim exchange As New Exchange2010.Exchange2010Administration("http://tgtex1.target.example/PowerShell/?serializationLevel=Full", target)

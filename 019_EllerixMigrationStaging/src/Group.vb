@@ -599,10 +599,10 @@ EndChecks:
                     Try
                         If UseLinkAttribute = True Then
                             ' The directory attribute written is the name of the LinkAttrib
-                            ' member, holding the source GUID string. CommitChanges runs even when
-                            ' UseLinkAttribute is False, and any failure stops the run before
-                            ' enabling.
-                            Me._TargetDirObject.Properties(System.Enum.GetName(GetType(iBase.LinkAttrib), Me.LinkAttribute)).Value = Me._BaseDirObject.Guid.ToString
+                            ' member, or the custom attribute under Custom, holding the source GUID
+                            ' string. CommitChanges runs even when UseLinkAttribute is False, and any
+                            ' failure stops the run before enabling.
+                            Me._TargetDirObject.Properties(CStr(IIf(Me.LinkAttribute = iBase.LinkAttrib.Custom, Me._Options.CustomLinkAttribute, System.Enum.GetName(GetType(iBase.LinkAttrib), Me.LinkAttribute)))).Value = Me._BaseDirObject.Guid.ToString
                         End If
                         Me._TargetDirObject.CommitChanges()
                     Catch ex As Exception
