@@ -80,4 +80,24 @@ Public Class HttpRpcTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ConnectingAgainKeepsOneConnectionWatcher()
+        Using server = StartServer(New Dictionary(Of String, Object))
+            Dim c As New Client(server.Port)
+            Dim fails As Integer
+            AddHandler c.ConnectionFail, Sub() Threading.Interlocked.Increment(fails)
+            ' Connecting again, and again after a refused connect, leaves one watcher: a lost
+            ' connection is reported once.
+            Assert.True(c.Connect("tester", True))
+            Assert.True(c.Connect("tester", True))
+            Assert.False(c.Connect("stranger"))
+            Assert.True(c.Connect("tester", True))
+            Threading.Thread.Sleep(500)
+            fails = 0
+            c.ConnectionLostWaitHandle.Set()
+            Threading.Thread.Sleep(1000)
+            Assert.Equal(1, fails)
+        End Using
+    End Sub
+
 End Class

@@ -74,7 +74,6 @@ Label1:
 
         Dim req As WebRequest = WebRequest.Create(String.Format("http://{0}:{1}{2}/connect?clientTime={3}&utcOffset={4}", _remoteHost, _remotePort, _baseUrl, DateTime.Now.ToString("o"), TimeZoneInfo.Local.BaseUtcOffset.TotalHours))
         req.Headers.Add("X-AuthID", AuthID)
-        _connected = False
 
         Dim resp As WebResponse = Nothing
         Try
@@ -83,6 +82,7 @@ Label1:
         Catch ex As WebException
             If _connected Then
                 RaiseEvent ConnectionFail()
+                _connectionLostSignaler.Set()
             End If
             _connected = False
             resp = ex.Response 'This way it will get to the cleanup area and dispose of it which closes it and possible releases a connection they have an open pool.  I hope...
