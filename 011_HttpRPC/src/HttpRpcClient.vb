@@ -85,49 +85,51 @@ Label1:
                 _connectionLostSignaler.Set()
             End If
             _connected = False
-            resp = ex.Response 'This way it will get to the cleanup area and dispose of it which closes it and possible releases a connection they have an open pool.  I hope...
-            If resp IsNot Nothing AndAlso resp.ContentLength <> 0 Then
-                If resp.ContentType = "object/exception" Then
-                    Dim remoteException As Exception = Nothing
-                    Try
-                        Using rs As Stream = resp.GetResponseStream
-                            Using ms As New MemoryStream(CInt(resp.ContentLength))
-                                StreamHelper.CopyTo(rs, ms)
-                                ms.Position = 0
-                                remoteException = CType(FZ.Thaw(CType(ms, Stream)), Exception)
+            resp = ex.Response 'Closed at End Using, whichever way the block below is left, so its pooled connection is released.
+            Using resp
+                If resp IsNot Nothing AndAlso resp.ContentLength <> 0 Then
+                    If resp.ContentType = "object/exception" Then
+                        Dim remoteException As Exception = Nothing
+                        Try
+                            Using rs As Stream = resp.GetResponseStream
+                                Using ms As New MemoryStream(CInt(resp.ContentLength))
+                                    StreamHelper.CopyTo(rs, ms)
+                                    ms.Position = 0
+                                    remoteException = CType(FZ.Thaw(CType(ms, Stream)), Exception)
+                                End Using
                             End Using
-                        End Using
-                    Catch ex2 As Exception
-                    End Try
-                    If remoteException IsNot Nothing AndAlso ThrowExceptions Then Throw remoteException
-                    Return False
-                ElseIf resp.ContentType = "authentication/tokenexpired" Then
-                    'Special status returned from the client server - should have been caught earlier but wasn't for some reason, like the client lost power and just restarted but it's prior token identifiers where lost...
-                    Dim suppress As Boolean, retry As Boolean
-                    onAuthTokenExpired(suppress, retry)
-                    If retry Then GoTo Label1 'The event handler has updated the _authToken so try again, perhaps... I considered recursion (calling the same function with suppress set as the retry) but it's not worth it in this case.
-                    'perhaps?  It means something went wrong with the event handler (out of tokens, etc.), so throw the intended exception
-                    If Not suppress Then Throw New RpcAuthTokenExpiredException()
-                ElseIf resp.ContentType = "authentication/nulltoken" Then
-                    'Special status returned from the client server - should have been caught earlier but wasn't for some reason, like the client lost power and just restarted but it's prior token identifiers where lost...
-                    Dim suppress As Boolean, retry As Boolean
-                    onAuthTokenNull(suppress, retry)
-                    If retry Then GoTo Label1 'The event handler has updated the _authToken so try again, perhaps... I considered recursion (calling the same function with suppress set as the retry) but it's not worth it in this case.
-                    'perhaps?  It means something went wrong with the event handler (out of tokens, etc.), so throw the intended exception
-                    If Not suppress Then Throw New RpcAuthTokenNullException()
-                ElseIf resp.ContentType = "authentication/tokennotfound" Then
-                    'Special status returned from the client server - should have been caught earlier but wasn't for some reason, like the client lost power and just restarted but it's prior token identifiers where lost...
-                    Dim suppress As Boolean, retry As Boolean
-                    onAuthTokenNotFound(suppress, retry)
-                    If retry Then GoTo Label1 'The event handler has updated the _authToken so try again, perhaps... I considered recursion (calling the same function with suppress set as the retry) but it's not worth it in this case.
-                    'perhaps?  It means something went wrong with the event handler (out of tokens, etc.), so throw the intended exception
-                    If Not suppress Then Throw New RpcAuthTokenNotFoundException()
+                        Catch ex2 As Exception
+                        End Try
+                        If remoteException IsNot Nothing AndAlso ThrowExceptions Then Throw remoteException
+                        Return False
+                    ElseIf resp.ContentType = "authentication/tokenexpired" Then
+                        'Special status returned from the client server - should have been caught earlier but wasn't for some reason, like the client lost power and just restarted but it's prior token identifiers where lost...
+                        Dim suppress As Boolean, retry As Boolean
+                        onAuthTokenExpired(suppress, retry)
+                        If retry Then GoTo Label1 'The event handler has updated the _authToken so try again, perhaps... I considered recursion (calling the same function with suppress set as the retry) but it's not worth it in this case.
+                        'perhaps?  It means something went wrong with the event handler (out of tokens, etc.), so throw the intended exception
+                        If Not suppress Then Throw New RpcAuthTokenExpiredException()
+                    ElseIf resp.ContentType = "authentication/nulltoken" Then
+                        'Special status returned from the client server - should have been caught earlier but wasn't for some reason, like the client lost power and just restarted but it's prior token identifiers where lost...
+                        Dim suppress As Boolean, retry As Boolean
+                        onAuthTokenNull(suppress, retry)
+                        If retry Then GoTo Label1 'The event handler has updated the _authToken so try again, perhaps... I considered recursion (calling the same function with suppress set as the retry) but it's not worth it in this case.
+                        'perhaps?  It means something went wrong with the event handler (out of tokens, etc.), so throw the intended exception
+                        If Not suppress Then Throw New RpcAuthTokenNullException()
+                    ElseIf resp.ContentType = "authentication/tokennotfound" Then
+                        'Special status returned from the client server - should have been caught earlier but wasn't for some reason, like the client lost power and just restarted but it's prior token identifiers where lost...
+                        Dim suppress As Boolean, retry As Boolean
+                        onAuthTokenNotFound(suppress, retry)
+                        If retry Then GoTo Label1 'The event handler has updated the _authToken so try again, perhaps... I considered recursion (calling the same function with suppress set as the retry) but it's not worth it in this case.
+                        'perhaps?  It means something went wrong with the event handler (out of tokens, etc.), so throw the intended exception
+                        If Not suppress Then Throw New RpcAuthTokenNotFoundException()
+                    Else
+                        If ThrowExceptions Then Throw New WebException(ex.Status.ToString & "+" & CType(resp, HttpWebResponse).StatusCode.ToString & ". Server responded with a content of: '" & resp.ContentType & "'.", WebExceptionStatus.UnknownError)
+                    End If
                 Else
-                    If ThrowExceptions Then Throw New WebException(ex.Status.ToString & "+" & CType(resp, HttpWebResponse).StatusCode.ToString & ". Server responded with a content of: '" & resp.ContentType & "'.", WebExceptionStatus.UnknownError)
+                    If ThrowExceptions Then Throw New WebException("Error during connection response from remote: " & ex.Status)
                 End If
-            Else
-                If ThrowExceptions Then Throw New WebException("Error during connection response from remote: " & ex.Status)
-            End If
+            End Using
             If resp IsNot Nothing Then resp.Close()
             If ThrowExceptions Then Throw ex Else Return False
         Catch ex As Exception
