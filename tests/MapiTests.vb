@@ -225,6 +225,9 @@ Public Class MapiTests
         Dim message = folder.CreateMessageID(New Guid(db), &H5678L)
         Assert.Equal(&H5678L, message.MessageGlobalCounter)
         Assert.Equal(&H1234L, message.FolderEntryID.FolderGlobalCounter)
+        ' A mailbox message's folder ID is a private folder's, a public folder message's a public one's.
+        Assert.Equal({MapiNET.Flags.ExchangeFolderTypeFromEntryID.PrivateFolder, MapiNET.Flags.ExchangeFolderTypeFromEntryID.PrivateFolder, MapiNET.Flags.ExchangeFolderTypeFromEntryID.PublicFolder},
+                     {message.FolderEntryID.FolderType, MapiNET.EIDs.ExchangeFolderEntryID.FromMessageID(message).FolderType, MapiNET.EIDs.ExchangeFolderEntryID.FromMessageID(folder.CreateMessageID(New Guid(db), 1L, True)).FolderType})
     End Sub
     <Fact>
     Public Sub RegistryProfileWithPstIsCopied()

@@ -536,10 +536,9 @@ Namespace MapiNET.EIDs
         Public ReadOnly Property FolderEntryID As ExchangeFolderEntryID
             Get
                 ' The type change and the truncation are applied to the result of Clone(), not to
-                ' Me. The returned folder id always has PublicFolder as its type, whatever type
-                ' this message had.
+                ' Me. A public folder message gives a PublicFolder id, any other a PrivateFolder id.
                 Dim cln = DirectCast(Clone(), ExchangeMessageEntryID)
-                cln.FolderType = flags.ExchangeFolderTypeFromEntryID.PublicFolder
+                cln.FolderType = If(MessageType = Flags.ExchangeMessageTypeFromEntryID.PublicMessage, flags.ExchangeFolderTypeFromEntryID.PublicFolder, flags.ExchangeFolderTypeFromEntryID.PrivateFolder)
                 ' This keeps the first FolderEntryIDLength bytes and drops the message GUID and
                 ' counter.
                 cln.Bytes = cln.Bytes.Take(FolderEntryIDLength).ToArray
@@ -623,9 +622,7 @@ Namespace MapiNET.EIDs
 #Region "shared Methods"
         Public Shared Shadows Function FromMessageID(ByVal messageID As ExchangeMessageEntryID) As ExchangeFolderEntryID
             Dim msgID = DirectCast(messageID.Clone(), ExchangeMessageEntryID)
-            ' FolderEntryID also sets PublicFolder, so the result is the same with or without this
-            ' line.
-            msgID.FolderType = ExchangeFolderTypeFromEntryId.PublicFolder
+            ' FolderEntryID takes the folder type from the message type, so the clone's type is left as it is.
             Return msgID.FolderEntryID
         End Function
 #End Region
