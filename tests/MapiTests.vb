@@ -95,7 +95,7 @@ Public Class MapiTests
             Assert.Equal(3, projects.Messages.Count)
             Assert.Equal(2, New MessagesClass(projects, "ipm.note").Count)
 
-            ' A copy's entry ID, from either overload, opens the copy (the first in subject order).
+            ' A copy's entry ID, from either overload, opens the copy.
             Dim copyID As MAPI33.ENTRYID = Nothing
             Assert.True(listed(0).CopyMessage(archive, False, True, copyID).Success)
             Using copy = store.MessageFromID(copyID)
@@ -115,6 +115,18 @@ Public Class MapiTests
                 Assert.Equal("IPM.Note: figures", copy(StringTags.PR_SUBJECT_W, "|"))
             End Using
             Assert.Equal(3, archive.Messages.Count)
+
+            ' Into a folder that already holds messages, the ID given is the new copy's, from either
+            ' overload.
+            Dim before = archive.MessageList().Keys.ToList
+            Assert.True(listed(0).CopyMessage(archive, False, True, copyID).Success)
+            Assert.DoesNotContain(copyID, before)
+            Using copy = store.MessageFromID(copyID)
+                Assert.Equal("IPM.Note: figures", copy(StringTags.PR_SUBJECT_W, "|"))
+            End Using
+            Using copy = store.MessageFromID(listed(1).CopyMessage(archive, False, copiedProps, MAPI33.Tags.PR_MESSAGE_CLASS_W))
+                Assert.Equal({"IPM.Note", "IPM.Note"}, {Utility.GetString(copiedProps.Single), copy(StringTags.PR_MESSAGE_CLASS_W, "|")})
+            End Using
             listed.ForEach(Sub(m) m.Dispose())
 
             ' A folder made after the messages and copies has a counter of 10 or more (a short-term ID).

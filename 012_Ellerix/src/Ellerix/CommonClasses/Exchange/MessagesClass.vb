@@ -1904,9 +1904,10 @@ Namespace Ellerix.CommonClasses.Exchange
 
 
             ''' <summary>
-            ''' Copies with CopyMessages, then reads the first row of TargetFolder's contents table
-            ''' sorted ascending by PR_SUBJECT_W. That row's entry ID and any requested columns are
-            ''' returned. Returns Nothing when any step fails.
+            ''' Copies with CopyMessages, then reads TargetFolder's contents table, sorted ascending
+            ''' by PR_SUBJECT_W, up to the first row whose entry ID the folder did not hold before
+            ''' the copy. That row's entry ID and any requested columns are returned. Returns Nothing
+            ''' when any step fails.
             ''' </summary>
             Public Function CopyMessage(ByVal TargetFolder As FolderClass, ByVal CopyAsAssociatedMessage As Boolean _
                                    , ByRef CopiedMessageProperties As MAPI33.MapiTypes.Value() _
@@ -1924,6 +1925,7 @@ Namespace Ellerix.CommonClasses.Exchange
                 If resultCode = 0 Then
 
                     Dim theContentsTable As MAPI33.IMAPITable = TargetFolder.MapiContentsTable
+                    Dim IDsBeforeCopy As New HashSet(Of MAPI33.ENTRYID)(Utility.GetListFromTable(Of MAPI33.ENTRYID)(theContentsTable, MAPI33.Tags.PR_LONGTERM_ENTRYID_FROM_TABLE, Nothing, 200, Nothing))
 
                     Dim tagsList As New List(Of MAPI33.Tags)
                     tagsList.Add(MAPI33.Tags.PR_LONGTERM_ENTRYID_FROM_TABLE)
@@ -1959,13 +1961,15 @@ Namespace Ellerix.CommonClasses.Exchange
                             If resultCode = 0 Then
 
 
-                                ' The table is moved back to its start, so the row read is the
-                                ' first in subject order.
+                                ' The table is moved back to its start and read row by row up to
+                                ' the first row that was not in the folder before, the copy.
                                 Dim seekResult As MAPI33.Error = theContentsTable.SeekRow(0, 0, Nothing)
                                 If seekResult = 0 Then
                                     Dim CopiedMessageIDResult(0, 0) As MAPI33.MapiTypes.Value
-                                    seekResult = theContentsTable.QueryRows(1, 1, CopiedMessageIDResult)
-                                    If seekResult = 0 Then
+                                    Do
+                                        seekResult = theContentsTable.QueryRows(1, 0, CopiedMessageIDResult)
+                                    Loop While seekResult = 0 AndAlso CopiedMessageIDResult.GetLength(0) = 1 AndAlso IDsBeforeCopy.Contains(MAPI33.ENTRYID.Create(CopiedMessageIDResult(0, 0)))
+                                    If seekResult = 0 AndAlso CopiedMessageIDResult.GetLength(0) = 1 Then
 
                                         If CopiedMessagePropertiesToReturn IsNot Nothing AndAlso _
                                          CopiedMessagePropertiesToReturn.Length <> 0 Then
@@ -2017,6 +2021,7 @@ Namespace Ellerix.CommonClasses.Exchange
                     If resultCode = 0 Then
 
                         Dim theContentsTable As MAPI33.IMAPITable = TargetFolder.MapiContentsTable
+                        Dim IDsBeforeCopy As New HashSet(Of MAPI33.ENTRYID)(Utility.GetListFromTable(Of MAPI33.ENTRYID)(theContentsTable, MAPI33.Tags.PR_LONGTERM_ENTRYID_FROM_TABLE, Nothing, 200, Nothing))
 
                         resultCode = theContentsTable.SetColumns(New MAPI33.Tags() {MAPI33.Tags.PR_LONGTERM_ENTRYID_FROM_TABLE, _
                                                                                 MAPI33.Tags.PR_SUBJECT_W}, 0)
@@ -2035,11 +2040,14 @@ Namespace Ellerix.CommonClasses.Exchange
                                 If resultCode = 0 Then
 
 
+                                    ' The copy is the first row that was not in the folder before.
                                     Dim seekResult As MAPI33.Error = theContentsTable.SeekRow(0, 0, Nothing)
                                     If seekResult = 0 Then
                                         Dim CopiedMessageIDResult(0, 0) As MAPI33.MapiTypes.Value
-                                        seekResult = theContentsTable.QueryRows(1, 1, CopiedMessageIDResult)
-                                        If seekResult = 0 Then CopiedMessageEntryID = MAPI33.ENTRYID.Create(CopiedMessageIDResult(0, 0))
+                                        Do
+                                            seekResult = theContentsTable.QueryRows(1, 0, CopiedMessageIDResult)
+                                        Loop While seekResult = 0 AndAlso CopiedMessageIDResult.GetLength(0) = 1 AndAlso IDsBeforeCopy.Contains(MAPI33.ENTRYID.Create(CopiedMessageIDResult(0, 0)))
+                                        If seekResult = 0 AndAlso CopiedMessageIDResult.GetLength(0) = 1 Then CopiedMessageEntryID = MAPI33.ENTRYID.Create(CopiedMessageIDResult(0, 0))
                                     End If
                                 End If
                             End If
