@@ -117,7 +117,7 @@ Public Class MapiTests
             Assert.Equal(3, archive.Messages.Count)
 
             ' Into a folder that already holds messages, the ID given is the new copy's, from either
-            ' overload.
+            ' overload and through a temporary folder; a failed copy gives none and leaves no folder.
             Dim before = archive.MessageList().Keys.ToList
             Assert.True(listed(0).CopyMessage(archive, False, True, copyID).Success)
             Assert.DoesNotContain(copyID, before)
@@ -127,6 +127,12 @@ Public Class MapiTests
             Using copy = store.MessageFromID(listed(1).CopyMessage(archive, False, copiedProps, MAPI33.Tags.PR_MESSAGE_CLASS_W))
                 Assert.Equal({"IPM.Note", "IPM.Note"}, {Utility.GetString(copiedProps.Single), copy(StringTags.PR_MESSAGE_CLASS_W, "|")})
             End Using
+            Using copy = store.MessageFromID(listed(1).CopyMessageUsingTempFolder(archive, False, copiedProps))
+                Assert.Equal({"\Archive", "IPM.Note: figures"}, {copy.FolderPath(), copy(StringTags.PR_SUBJECT_W, "|")})
+            End Using
+            Assert.True(projects.DeleteMessage(listed(2).EntryID))
+            Assert.Null(listed(2).CopyMessageUsingTempFolder(archive, False, copiedProps))
+            Assert.Empty(archive.SubFolderList(False, Nothing))
             listed.ForEach(Sub(m) m.Dispose())
 
             ' A folder made after the messages and copies has a counter of 10 or more (a short-term ID).

@@ -1120,7 +1120,8 @@ Namespace Ellerix.CommonClasses.Exchange
 
             ''' <summary>
             ''' Copies into a new temporary subfolder of TargetFolder and reads the copy there. The
-            ''' copy is then moved into TargetFolder and the subfolder is deleted.
+            ''' copy is then moved into TargetFolder, whose ID for it is returned, and the subfolder
+            ''' is deleted.
             ''' </summary>
             Public Function CopyMessageUsingTempFolder(ByVal TargetFolder As FolderClass, ByVal CopyAsAssociatedMessage As Boolean _
                                            , ByRef CopiedMessageProperties As MAPI33.MapiTypes.Value() _
@@ -1150,7 +1151,7 @@ Namespace Ellerix.CommonClasses.Exchange
                                     ' the copy.
                                     For Each currentMessage As MAPI33.ENTRYID In TempFolder.MessageListAssociated().Keys
                                         NewMessageEntryID = currentMessage
-                                        Return NewMessageEntryID
+                                        Exit For
                                     Next
                                 Else
                                     For Each currentMessage As MessagesClass.MessageClass In TempFolder.Messages(True, False)
@@ -1164,7 +1165,7 @@ Namespace Ellerix.CommonClasses.Exchange
                                                 Next
                                                 CopiedMessageProperties = propertiesToCopy.ToArray
                                                 NewMessageEntryID = currentMessage.EntryID(True)
-                                                Return NewMessageEntryID
+                                                Exit For
                                             End Using
                                         End If
                                     Next
@@ -1174,7 +1175,7 @@ Namespace Ellerix.CommonClasses.Exchange
                                  CopiedMessagePropertiesToReturn.Length = 0 Then
                                     For Each currentMessage As MAPI33.ENTRYID In TempFolder.MessageList().Keys
                                         NewMessageEntryID = currentMessage
-                                        Return NewMessageEntryID
+                                        Exit For
                                     Next
                                 Else
                                     For Each currentMessage As MessagesClass.MessageClass In TempFolder.Messages(False, False)
@@ -1187,7 +1188,7 @@ Namespace Ellerix.CommonClasses.Exchange
                                                 Next
                                                 CopiedMessageProperties = propertiesToCopy.ToArray
                                                 NewMessageEntryID = currentMessage.EntryID(True)
-                                                Return NewMessageEntryID
+                                                Exit For
                                             End Using
                                         End If
                                     Next
@@ -1196,9 +1197,14 @@ Namespace Ellerix.CommonClasses.Exchange
                         End If
                     Finally
                         ' The copy is moved out into TargetFolder before the temporary folder is
-                        ' deleted, so deleting the folder does not take the copy with it.
-                        TempFolder.thisFolder.CopyMessages(New MAPI33.ENTRYID() {NewMessageEntryID} _
-                                                , Nothing, TargetFolder.IUknown, IntPtr.Zero, Nothing, __MAPI33__INTERNALS__.MAPIFolder.FLAGS.MoveMessage)
+                        ' deleted, so deleting the folder does not take the copy with it. Its ID
+                        ' there is the one TargetFolder did not list before the move.
+                        If NewMessageEntryID IsNot Nothing Then
+                            Dim IDsBeforeMove As New HashSet(Of MAPI33.ENTRYID)(TargetFolder.MessageList(CopyAsAssociatedMessage).Keys)
+                            TempFolder.thisFolder.CopyMessages(New MAPI33.ENTRYID() {NewMessageEntryID} _
+                                                    , Nothing, TargetFolder.IUknown, IntPtr.Zero, Nothing, __MAPI33__INTERNALS__.MAPIFolder.FLAGS.MoveMessage)
+                            NewMessageEntryID = TargetFolder.MessageList(CopyAsAssociatedMessage).Keys.FirstOrDefault(Function(id) Not IDsBeforeMove.Contains(id))
+                        End If
                         TargetFolder.DeleteSubFolder(TempFolderID)
                     End Try
                 Finally
