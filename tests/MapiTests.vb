@@ -95,11 +95,12 @@ Public Class MapiTests
             Assert.Equal(3, projects.Messages.Count)
             Assert.Equal(2, New MessagesClass(projects, "ipm.note").Count)
 
-            ' A copy's entry ID, from either overload, opens the copy.
+            ' A copy's entry ID, from either overload, opens the copy, which can be copied again.
             Dim copyID As MAPI33.ENTRYID = Nothing
             Assert.True(listed(0).CopyMessage(archive, False, True, copyID).Success)
             Using copy = store.MessageFromID(copyID)
                 Assert.Equal({"\Archive", "IPM.Note: figures"}, {copy.FolderPath(), copy(StringTags.PR_SUBJECT_W, "|")})
+                Assert.True(copy.CopyMessage(projects).Success)
             End Using
             Dim copiedProps As MAPI33.MapiTypes.Value() = Nothing
             Using copy = store.MessageFromID(listed(2).CopyMessage(archive, False, copiedProps, MAPI33.Tags.PR_MESSAGE_CLASS_W))

@@ -2017,6 +2017,16 @@ Namespace Ellerix.CommonClasses.Exchange
                     CopyFlags = 0
                 End If
 
+                ' Messages opened from a session or a store have no folder. As in the overload
+                ' above, the parent folder is opened from the saved PR_PARENT_ENTRYID here and
+                ' released in Dispose.
+                If thatFolder Is Nothing Then
+                    If parentFolderEntryID IsNot Nothing Then
+                        thatFolder = New FolderClass(thatStore, parentFolderEntryID, False)
+                        thatFolderNeedsDisposing = True
+                    End If
+                End If
+
                 ' Only this branch opens the target contents table. Without it, the copy is a
                 ' single CopyMessages call and CopiedMessageEntryID is left unchanged.
                 If ReturnEntryIDOfCopiedMessage Then
