@@ -475,14 +475,13 @@ Partial Public Class Logic
 
                             ' CommitChanges sends every pending property change on the entry.
                             ' Discarding pending local changes first keeps unrelated earlier
-                            ' edits out of the commits below.
+                            ' edits out of the commit below.
                             _BaseDirObject.RefreshCache()
 
-                            ' There are two separate commits. The first empties proxyAddresses
-                            ' on the server, and the second writes the whole list, including
-                            ' the new X500 entry.
+                            ' One commit empties proxyAddresses and writes the whole list,
+                            ' including the new X500 entry, so a failed write leaves the
+                            ' addresses on the server as they were.
                             _BaseDirObject.Properties(My.Resources.Strings.ProxyAddresses).Clear()
-                            _BaseDirObject.CommitChanges()
                             _BaseDirObject.Properties(My.Resources.Strings.ProxyAddresses).AddRange(Proxies.ToArray)
                             _BaseDirObject.CommitChanges()
 
