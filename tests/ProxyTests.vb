@@ -144,6 +144,26 @@ Public Class ProxyTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Two callers of the proxy and their MSOnline sessions, each in its own MSOLProxy.exe.
+    ''' </summary>
+    <Fact>
+    Public Sub KeepsEachCallersMSOnlineSessions()
+        Dim first As New ProxyClient(), second As New ProxyClient()
+        first.ConnectToProxy()
+        second.ConnectToProxy()
+        Try
+            Dim taken As Guid = first.ConnectToMSOLPowershell("first@target.example", "x").SessionID
+            Dim own As Guid = second.ConnectToMSOLPowershell("second@target.example", "x").SessionID
+            ' Taking up the first caller's session leaves the second caller's own one to it.
+            Assert.Equal(taken, second.ConnectToMSOLPowershell("first@target.example", "x").SessionID)
+            Assert.Equal(own, second.ConnectToMSOLPowershell("second@target.example", "x").SessionID)
+        Finally
+            first.DisconnectFromProxy()
+            second.DisconnectFromProxy()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub TrayShutdownEndsTheProxyOnceNoCallerIsLeft()
         Dim proxy As New PowershellProxyInstance()

@@ -540,7 +540,11 @@ Module modMain
                                 Dim callerSessions As Dictionary(Of String, ExchangePowershellProxy) = (From exchSess In _exchPS Where exchSess.Value.ContainsKey(username)).First().Value
                                 sess = callerSessions(username)
                                 sess.AddRef()
-                                _exchPS(m.CallerID) = callerSessions
+                                If Not _exchPS.ContainsKey(m.CallerID) Then
+                                    _exchPS(m.CallerID) = New Dictionary(Of String, ExchangePowershellProxy)(StringComparer.OrdinalIgnoreCase)
+                                End If
+
+                                _exchPS(m.CallerID)(username) = sess
                             End SyncLock
 
                             SyncLock _expsSessions
@@ -585,7 +589,11 @@ Module modMain
                                 Dim callerSessions As Dictionary(Of String, ExchangePowershellProxy) = (From exchSess In _exchPS Where exchSess.Value.ContainsKey(username)).First().Value
                                 sess = callerSessions(username)
                                 sess.AddRef()
-                                _exchPS(m.CallerID) = callerSessions
+                                If Not _exchPS.ContainsKey(m.CallerID) Then
+                                    _exchPS(m.CallerID) = New Dictionary(Of String, ExchangePowershellProxy)(StringComparer.OrdinalIgnoreCase)
+                                End If
+
+                                _exchPS(m.CallerID)(username) = sess
                             End SyncLock
 
                             SyncLock _expsSessions
@@ -635,7 +643,11 @@ Module modMain
                                 Dim callerSessions As Dictionary(Of String, MSOLProxyClient) = (From cms In _msolPS Where cms.Value.ContainsKey(username)).First().Value
                                 sess = callerSessions(username)
                                 sess.AddRef()
-                                _msolPS(m.CallerID) = callerSessions
+                                If Not _msolPS.ContainsKey(m.CallerID) Then
+                                    _msolPS(m.CallerID) = New Dictionary(Of String, MSOLProxyClient)(StringComparer.OrdinalIgnoreCase)
+                                End If
+
+                                _msolPS(m.CallerID)(username) = sess
                             End SyncLock
 
                             SyncLock _msolpsSessions
