@@ -158,6 +158,8 @@ Public Class ProxyTests
             ' Taking up the first caller's session leaves the second caller's own one to it.
             Assert.Equal(taken, second.ConnectToMSOLPowershell("first@target.example", "x").SessionID)
             Assert.Equal(own, second.ConnectToMSOLPowershell("second@target.example", "x").SessionID)
+            ' A variable read from an MSOnline session is of the type of the value its process sent.
+            Assert.Equal(GetType(String), second.GetVariable(own, "x").ValueType)
         Finally
             first.DisconnectFromProxy()
             second.DisconnectFromProxy()

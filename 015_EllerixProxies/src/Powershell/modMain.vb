@@ -757,7 +757,7 @@ Module modMain
                         ret = New [Return](result.GetType(), HttpStatusCode.OK, m.MethodID, m.SessionID, TypelessObject.CreateFromObject(result))
                     ElseIf _msolpsSessions.ContainsKey(m.SessionID) Then
                         Dim result As [Return] = _msolpsSessions(m.SessionID).GetVariable(m)
-                        ret = New [Return](result.GetType(), HttpStatusCode.OK, m.MethodID, m.SessionID, result.Value)
+                        ret = New [Return](result.ValueType, HttpStatusCode.OK, m.MethodID, m.SessionID, result.Value)
                     End If
                 Case Method.Methods.ClearVariables
                     Dim varlst As String() = CType(m.MethodParameters("varnames"), String())
