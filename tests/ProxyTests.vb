@@ -160,6 +160,16 @@ Public Class ProxyTests
             Assert.Equal(own, second.ConnectToMSOLPowershell("second@target.example", "x").SessionID)
             ' A variable read from an MSOnline session is of the type of the value its process sent.
             Assert.Equal(GetType(String), second.GetVariable(own, "x").ValueType)
+
+            ' A session process that ends before it answers a call ends the call.
+            Dim helper As String = Directory.GetDirectories("/proc").Select(AddressOf Path.GetFileName).Single(Function(pid) pid.All(AddressOf Char.IsDigit) AndAlso File.Exists("/proc/" & pid & "/cmdline") AndAlso File.ReadAllText("/proc/" & pid & "/cmdline").Contains("/msolInstanceID=" & taken.ToString()))
+            Dim signal = Sub(name As String) Process.Start(New ProcessStartInfo("kill", "-" & name & " " & helper) With {.UseShellExecute = False}).WaitForExit()
+            signal("STOP")
+            Dim unanswered = Tasks.Task.Run(Function() first.CallMSOLPowershellScript(taken, "Get-MsolDomain"))
+            Thread.Sleep(2000)
+            signal("KILL")
+            Assert.True(unanswered.Wait(30000), "The call still waits.")
+            Assert.Equal(Net.HttpStatusCode.ServiceUnavailable, unanswered.Result.Code)
         Finally
             first.DisconnectFromProxy()
             second.DisconnectFromProxy()

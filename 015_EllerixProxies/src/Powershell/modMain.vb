@@ -1565,8 +1565,12 @@ Module modMain
                         Return New [Return](GetType(Boolean), HttpStatusCode.OK, m.MethodID, m.SessionID, True)
                     End If
 
-                    ' Wait until the MSOL proxy sends the result back
-                    Threading.Monitor.Wait(_methodCallLockers(m.MethodID))
+                    ' Wait until the MSOL proxy sends the result back, or its process has ended
+                    Do While Not Threading.Monitor.Wait(_methodCallLockers(m.MethodID), 1000)
+                        If Not ProcessExists() Then
+                            Return New [Return](GetType(Boolean), HttpStatusCode.ServiceUnavailable, m.MethodID, m.SessionID, False)
+                        End If
+                    Loop
 
                     SyncLock _methodCallLockers
                         _methodCallLockers.Remove(m.MethodID)
