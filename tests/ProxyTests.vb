@@ -170,6 +170,9 @@ Public Class ProxyTests
             signal("KILL")
             Assert.True(unanswered.Wait(30000), "The call still waits.")
             Assert.Equal(Net.HttpStatusCode.ServiceUnavailable, unanswered.Result.Code)
+            ' Once the proxy has dropped the ended session, the callers keep their others.
+            Assert.True(SpinWait.SpinUntil(Function() Not CBool(CType(first.MSOLSessionExists("first@target.example").Value, Ellerix.Proxies.CoreType).Value), 10000))
+            Assert.Equal(own, second.ConnectToMSOLPowershell("second@target.example", "x").SessionID)
         Finally
             first.DisconnectFromProxy()
             second.DisconnectFromProxy()

@@ -631,8 +631,8 @@ Module modMain
 
                         ' This code ensures that the caller doesn't get a valid sessionID that doesn't exist in the server
                         If _msolPS.ContainsKey(m.CallerID) AndAlso _msolPS(m.CallerID).ContainsKey(username) AndAlso Not _msolpsSessions(_msolPS(m.CallerID)(username).SessionID).ProcessExists() Then
-                            ' The caller probably crashed, and all msol sessions die when the caller dies
-                            _msolPS.Remove(m.CallerID)
+                            ' The session's process has ended, so the caller's session for this user is dropped and made anew below
+                            _msolPS(m.CallerID).Remove(username)
                         End If
 
                         If _msolPS.ContainsKey(m.CallerID) AndAlso _msolPS(m.CallerID).ContainsKey(username) Then
@@ -1175,7 +1175,7 @@ Module modMain
 
                 For Each kvp As KeyValuePair(Of Guid, Dictionary(Of String, MSOLProxyClient)) In msolPSMark
                     If kvp.Value.ContainsKey(msolClient) Then
-                        _msolPS.Remove(kvp.Key)
+                        kvp.Value.Remove(msolClient)
                     End If
                 Next
             End SyncLock
