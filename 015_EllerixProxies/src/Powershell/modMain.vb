@@ -682,6 +682,9 @@ Module modMain
                                     _msolPS.Remove(m.CallerID)
                                     ret = New [Return](ret.ValueType, ret.Code, m.MethodID, sess.SessionID, ret.Value)
                                 End If
+                            Else
+                                sess.Shutdown(New Method(Method.Methods.ShutdownProxy, m.CallerID, True))
+                                ret = New [Return](connectResult.ValueType, connectResult.Code, m.MethodID, sess.SessionID, connectResult.Value)
                             End If
                         End If
                     End SyncLock
