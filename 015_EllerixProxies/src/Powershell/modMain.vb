@@ -679,7 +679,7 @@ Module modMain
                                     ret = New [Return](GetType(String), HttpStatusCode.OK, m.MethodID, sess.SessionID, "New Office365 MSOL Powershell session for user '" & username & "' was created. Reference count is now: " & sess.ReferenceCount & ".")
                                 Else
                                     sess.Shutdown(New Method(Method.Methods.ShutdownProxy, m.CallerID, True))
-                                    _msolPS.Remove(m.CallerID)
+                                    _msolPS(m.CallerID).Remove(username)
                                     ret = New [Return](ret.ValueType, ret.Code, m.MethodID, sess.SessionID, ret.Value)
                                 End If
                             Else
