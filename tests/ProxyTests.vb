@@ -160,6 +160,10 @@ Public Class ProxyTests
             Assert.Equal(own, second.ConnectToMSOLPowershell("second@target.example", "x").SessionID)
             ' A variable read from an MSOnline session is of the type of the value its process sent.
             Assert.Equal(GetType(String), second.GetVariable(own, "x").ValueType)
+            ' A value that cannot be sent fails its call at once.
+            Dim unsent = Tasks.Task.Run(Function() second.SetVariable(own, "address", New Net.Mail.MailAddress("second@target.example")))
+            Assert.True(unsent.Wait(30000), "The call waits for the answer to a message never sent.")
+            Assert.Equal(Net.HttpStatusCode.InternalServerError, unsent.Result.Code)
 
             ' A session process that ends before it answers a call ends the call.
             Dim helper As String = Directory.GetDirectories("/proc").Select(AddressOf Path.GetFileName).Single(Function(pid) pid.All(AddressOf Char.IsDigit) AndAlso File.Exists("/proc/" & pid & "/cmdline") AndAlso File.ReadAllText("/proc/" & pid & "/cmdline").Contains("/msolInstanceID=" & taken.ToString()))

@@ -559,11 +559,12 @@ Namespace Powershell
 				Try
 					_out.WriteData(CType(m, Byte()), False)
 				Catch ex As Exception
-					' A failed write becomes a reply only once the client is exiting; otherwise
-					' the call goes on to wait.
+					' A failed write becomes a reply at once, as nothing was sent to answer; once
+					' the client is exiting it is the shutdown reply.
 					If _exiting Then
 						Return New [Return](Nothing, HttpStatusCode.ServiceUnavailable, Guid.Empty, Guid.Empty, Nothing)
 					End If
+					Return New [Return](GetType(Exception), HttpStatusCode.InternalServerError, m.MethodID, m.SessionID, CType(ex, CoreType))
 				End Try
 
 				' ClientDisconnect never waits for a reply; it always reports ServiceUnavailable.
