@@ -150,7 +150,11 @@ Public Class ProxyTests
     <Fact>
     Public Sub KeepsEachCallersMSOnlineSessions()
         Dim first As New ProxyClient(), second As New ProxyClient()
-        first.ConnectToProxy()
+        ' Two loaded assemblies share a simple name.
+        For i As Integer = 1 To 2
+            AppDomain.CurrentDomain.DefineDynamicAssembly(New Reflection.AssemblyName("Ellerix.Twin"), Reflection.Emit.AssemblyBuilderAccess.Run)
+        Next
+        Assert.Equal(Net.HttpStatusCode.Accepted, first.ConnectToProxy().Code)
         second.ConnectToProxy()
         Try
             Dim taken As Guid = first.ConnectToMSOLPowershell("first@target.example", "x").SessionID

@@ -147,8 +147,8 @@ Namespace Powershell
 
 		Function ConnectToProxy() As [Return]
 			Dim m As New Method(Method.Methods.ClientConnect, CallerID, True)
-			' ToDictionary throws if two loaded assemblies share a simple name.
-			_loadedAssemblies = AppDomain.CurrentDomain.GetAssemblies.ToDictionary(Function(__) __.GetName().Name, StringComparer.OrdinalIgnoreCase)
+			' Of loaded assemblies that share a simple name, the first is kept.
+			_loadedAssemblies = AppDomain.CurrentDomain.GetAssemblies.GroupBy(Function(__) __.GetName().Name, StringComparer.OrdinalIgnoreCase).ToDictionary(Function(__) __.Key, Function(__) __.First(), StringComparer.OrdinalIgnoreCase)
 			m.MethodParameters("acceptedAssemblies") = _loadedAssemblies.Keys.ToArray
 			Return DoMethodCall(m)
 		End Function
