@@ -391,8 +391,10 @@ Module modMain
                             End Try
                         End If
 
+                        Dim copied As Boolean = False
                         Try
                             System.IO.File.Copy(_logFile, newLogFile)
+                            copied = True
                         Catch ex As Exception
 
                         End Try
@@ -411,7 +413,7 @@ Module modMain
                         _traceLog = newLogger
 
                         Try
-                            System.IO.File.Delete(oldFile)
+                            If copied Then System.IO.File.Delete(oldFile)
                         Catch ex As Exception
                             Trace.TraceWarning("Unable to remove old log file from previous location: " & ex.Message)
                         End Try
