@@ -188,6 +188,21 @@ Public Class ProxyTests
     End Sub
 
     <Fact>
+    Public Sub RefusesALogPathItCannotCreate()
+        Dim client As New ProxyClient()
+        client.ConnectToProxy()
+        Dim inTheWay As String = Path.GetTempFileName()
+        Try
+            Assert.Equal(Net.HttpStatusCode.NotFound, CType(client.SetProxyLogPath(Path.Combine(inTheWay, "logs")), [Return]).Code)
+        Finally
+            client.DisconnectFromProxy()
+            File.Delete(inTheWay)
+        End Try
+        ' The proxy goes on with its log where it was.
+        Assert.True(File.Exists(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ProxyLog.svclog")))
+    End Sub
+
+    <Fact>
     Public Sub TrayShutdownEndsTheProxyOnceNoCallerIsLeft()
         Dim proxy As New PowershellProxyInstance()
         Dim exited As New ManualResetEvent(False)

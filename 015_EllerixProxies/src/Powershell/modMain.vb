@@ -374,6 +374,7 @@ Module modMain
                                 Directory.CreateDirectory(CStr(mkvp.Value))
                             Catch ex As Exception
                                 ret = New [Return](GetType(System.Exception), HttpStatusCode.NotFound, method.MethodID, Guid.Empty, CType(ex, CoreType))
+                                Continue For
                             End Try
                         End If
 
