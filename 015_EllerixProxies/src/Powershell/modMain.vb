@@ -201,7 +201,7 @@ Module modMain
         If Not createdNew Then
             Trace.TraceWarning("Another instance of the proxy exists...")
 
-            If Microsoft.VisualBasic.Command().IndexOf("/waitclose") <> 0 Then
+            If Microsoft.VisualBasic.Command().IndexOf("/waitclose") <> -1 Then
                 Dim timer As Integer
                 Dim timeout As Integer = 30
                 timer = 0
